@@ -804,7 +804,7 @@ Module ManageTableModule
         AddNewTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, transactionID, computerID, clsUtilData.POSStaffData.iStaffID, szCustomerName, saleMode, noOfCustomer, clsUtilData.POSCurrentDate, createDateTime, clsUtilData.POSShopID, reserveData.ReserveMemberID, memberPriceID)
         UpdateReserveTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transactionID, computerID, resetTime, reserveData.UpdateStaffID)
         UpdateTableIDInOrderTransactionFront(clsVariable.POSDBUtil, clsVariable.POSConn, transactionID, computerID, tableID)
-        InsertNewReserveLink(clsVariable.POSDBUtil, clsVariable.POSConn, reserveData.ReserveID, reserveData.ReserveProductLevelID, transactionID, computerID)
+        POSRestaurantReserveSQL.InsertNewReserveLink(clsVariable.POSDBUtil, clsVariable.POSConn, reserveData.ReserveID, reserveData.ReserveProductLevelID, transactionID, computerID)
     End Sub
 
     Friend Function OpenNewTransactionFromReserveTable(ByVal clsVariable As ClassGlobalVariable, ByVal reserveID As Integer, ByVal reserveProductLevelID As Integer, ByVal tableID As Integer, ByVal noOfCustomer As Integer, ByVal saleMode As Integer, ByRef transactionID As Integer, ByRef computerID As Integer, ByRef resultText As String) As Boolean
@@ -869,7 +869,7 @@ Module ManageTableModule
             UpdateTableStatusWhenCreateNewTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, tableID, clsUtilData.POSComputerID) ' Update tableForTable
             AddNewTableNoForOrder(clsVariable.POSDBUtil, clsVariable.POSConn, transactionID, computerID, tableID, 0)
 
-            Call UpdateReserveStatus(clsVariable.POSDBUtil, clsVariable.POSConn, reserveID, reserveProductLevelID, ReserveStatus.CustomerIsComing)
+            Call POSRestaurantReserveSQL.UpdateReserveStatus(clsVariable.POSDBUtil, clsVariable.POSConn, reserveID, reserveProductLevelID, ReserveStatus.CustomerIsComing)
 
             If bIsDummyTable = True Then SetDeletedForDummyTable(clsVariable.POSDBUtil, clsVariable.POSConn, tableID, 0)
 

@@ -1,0 +1,4 @@
+Namespace FrontCenterObjectLib
+    Public Class clsProductDeptInfo
+    End Class
+End Namespace

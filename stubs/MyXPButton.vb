@@ -1,0 +1,5 @@
+Namespace MyXPButton
+    Public Class MyXPButton
+        Inherits Global.System.Windows.Forms.Button
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace POSInventoryStockCardModule
+    Public Class MaterialForDisplayMinimumStock_Data
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace POSManageOrderModule
+    Public Class POSManageOrderModule
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace POSMySQL.POSControl
+    Public Class CDBUtil
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace POSPaymentModule
+    Public Class POSPayment
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace POSPrintReceiptModule
+    Public Class POSReceipt
+    End Class
+End Namespace

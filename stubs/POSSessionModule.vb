@@ -1,0 +1,4 @@
+Namespace POSSessionModule
+    Public Class POSSessionModule
+    End Class
+End Namespace
