@@ -543,16 +543,16 @@ Module ManageTableModule
         Select Case currentTableStatus
             Case TableStatus.emptytable_or_available, TableStatus.ReserveTable
                 Select Case frm.OpenTransactionResult
-                    Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenNewTransaction
+                    Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenFromReserve
                         ' customerName is passed ByVal, so this value is not seen by the caller.
                         customerName = frm.ReserveName
 
                         Return OpenNewTransactionFromReserveTable(clsVariable, frm.ReserveID, frm.ReserveProductLevelID, tableID, frm.ReserveNoOfCustomer, saleMode, transactionID, computerID, resultText)
 
-                    ' OpenNormalEmptyTable reaches the end of the function without a Return.
+                    ' OpenNormal reaches the end of the function without a Return.
                     ' Visual Basic then returns False and leaves returnTableStatus and resultText
                     ' unchanged.
-                    Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenNormalEmptyTable
+                    Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenNormal
 
                 End Select
 

@@ -649,7 +649,7 @@ Module MoveOrderModule
                 If clsUtilData.POSMainSystemCompany = MainSystemForCompany.TelvoNex Then
                     tmpTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransactionID, fromComputerID, True)
                     If tmpTable.Rows.Count > 0 Then
-                        If TransactionModule.TelvoNex_CanCloseOrCancelTransaction(clsVariable, tmpTable) = False Then
+                        If TransactionModule.SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, tmpTable) = False Then
                             resultText = GetLanguageText(1, 106, "Can not move to this table because this bill is already print bill.")
                             Return False
                         End If
@@ -775,7 +775,7 @@ Module MoveOrderModule
                 If clsUtilData.POSMainSystemCompany = MainSystemForCompany.TelvoNex Then
                     tmpTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, toTransactionID, toComputerID, True)
                     If tmpTable.Rows.Count > 0 Then
-                        If TransactionModule.TelvoNex_CanCloseOrCancelTransaction(clsVariable, tmpTable) = False Then
+                        If TransactionModule.SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, tmpTable) = False Then
                             resultText = GetLanguageText(1, 106, "Can not move to this table because this bill is already print bill.")
                             Return False
                         End If

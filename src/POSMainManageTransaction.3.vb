@@ -75,7 +75,7 @@ Partial Public Class POSMainManageTransaction
     Public Function PrintBillDetail(transDetail As Data_TransactionDetail, ByRef resultText As String) As Boolean
         ' The literal 0 is passed to a ByRef result ID, so any result ID the process writes is
         ' discarded.
-        Return PrintBillDetailProcess(clsVariable, transDetail, False, New Data_POSAuthorize, PrintBillFrom.ManageTransaction, False, False, New List(Of PrintReceiptOrder_Data), 0, resultText)
+        Return PrintBillDetailProcess(clsVariable, transDetail, False, New Data_POSAuthorize, PrintBillFrom.Front, False, False, New List(Of PrintReceiptOrder_Data), 0, resultText)
     End Function
 
     ''' <summary>
@@ -84,7 +84,7 @@ Partial Public Class POSMainManageTransaction
     ''' </summary>
     Public Function WebService_CheckAuthorizeForPrintBillDetail(transDetail As Data_TransactionDetail, ByRef resultID As Integer, ByRef resultText As String) As Boolean
         '20170504
-        Return PrintBillDetailProcess(clsVariable, transDetail, False, New Data_POSAuthorize, PrintBillFrom.WebServicePrintBill, True, False, New List(Of PrintReceiptOrder_Data), resultID, resultText)
+        Return PrintBillDetailProcess(clsVariable, transDetail, False, New Data_POSAuthorize, PrintBillFrom.WebService, True, False, New List(Of PrintReceiptOrder_Data), resultID, resultText)
     End Function
 
 #End Region

@@ -285,7 +285,7 @@ Partial Public Class POSMainManageTransaction
             Dim printOrderList As New List(Of PrintReceiptOrder_Data)
             Dim printOrderCount As Integer = 0
 
-            If TransactionModule.PrintBillDetailProcess(clsVariable, transDetail, True, New Data_POSAuthorize, PrintBillFrom.Normal, False, False, printOrderList, printOrderCount, resultText) = False Then
+            If TransactionModule.PrintBillDetailProcess(clsVariable, transDetail, True, New Data_POSAuthorize, PrintBillFrom.Front, False, False, printOrderList, printOrderCount, resultText) = False Then
                 Return False
             End If
         End If

@@ -62,15 +62,15 @@ Partial Module TransactionModule
                     ' Cancel returns True with nothing done. An option not listed here leaves the
                     ' permission result in the flag.
                     Select Case frmSelectOption.SelectEditOption
-                        Case frmSelectEditVoidTransactionType.EditCloneReceipt_Option.Option_Cancel
+                        Case frmSelectEditVoidTransactionType.EditCloneReceipt_Option.Cancel
                             resultText = ""
                             Return True
 
 
-                        Case frmSelectEditVoidTransactionType.EditCloneReceipt_Option.Option_BackDate_Sale
+                        Case frmSelectEditVoidTransactionType.EditCloneReceipt_Option.EditFromVoidTransaction
                             bIsAllowToForceSaleDate = False
 
-                        Case frmSelectEditVoidTransactionType.EditCloneReceipt_Option.Option_Normal_FromOtherTransOrder
+                        Case frmSelectEditVoidTransactionType.EditCloneReceipt_Option.NewBackSaleReceipt
                             bIsAllowToForceSaleDate = True
 
                     End Select
