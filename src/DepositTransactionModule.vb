@@ -514,7 +514,7 @@ Module DepositTransactionModule
             Case 3  ' Delivery
                 '=============================================================================================================================
                 'Get New Transaction Detail After Add Key Information
-                dtWaitTrans = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, createStaffID, createComputerID, True)
+                dtWaitTrans = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, createStaffID, createComputerID, True)
                 ' Row 0 is read without a count check, so the transaction committed above must be
                 ' found. A delivery record is added only when that transaction carries a member.
                 If dtWaitTrans.Rows(0)("MemberDiscountID") <> 0 Then

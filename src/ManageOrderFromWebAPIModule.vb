@@ -39,7 +39,7 @@ Module ManageOrderFromWebAPIModule
 
         Dim dt As DataTable
 
-        dt = POSDBSQLFront.POSTransactionSQL.GetTransactionFromWebAPIDetail(clsVariable.POSDBUtil, _
+        dt = POSTransactionSQL.GetTransactionFromWebAPIDetail(clsVariable.POSDBUtil, _
                                                                  clsVariable.POSConn, _
                                                                  transID, _
                                                                  transComID, True)
@@ -228,7 +228,7 @@ Module ManageOrderFromWebAPIModule
 
         strAcknowledgeTime = pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForMySQL(currentDateTime)
 
-        POSDBSQLFront.POSTransactionSQL.UpdateAcknowledgeTimeInWebAPIDetail(clsVariable.POSDBUtil, _
+        POSTransactionSQL.UpdateAcknowledgeTimeInWebAPIDetail(clsVariable.POSDBUtil, _
                                                                        clsVariable.POSConn, _
                                                                        transAPIDetail.TransactionID, _
                                                                        transAPIDetail.ComputerID, _
@@ -259,7 +259,7 @@ Module ManageOrderFromWebAPIModule
         Dim dt As DataTable
         Dim strDate As String = pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(clsUtilData.POSCurrentDate)
 
-        dt = POSDBSQLFront.POSTransactionSQL.SearchTransactionFromWebAPIDetailFromReferenceNo(clsVariable.POSDBUtil, _
+        dt = POSTransactionSQL.SearchTransactionFromWebAPIDetailFromReferenceNo(clsVariable.POSDBUtil, _
                                                                  clsVariable.POSConn, _
                                                                  refNo, _
                                                                  strDate, clsUtilData.POSShopID)

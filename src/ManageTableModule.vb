@@ -126,7 +126,7 @@ Module ManageTableModule
         ' exits before any table or transaction is changed.
         If clsUtilData.POSMainSystemCompany = MainSystemForCompany.SYREBEXINDONESIA Then
             If Not (iTransID = 0 And iComID = 0) Then
-                dtTransactionDetail = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, iTransID, iComID, True)
+                dtTransactionDetail = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, iTransID, iComID, True)
 
                 If SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, dtTransactionDetail) = False Then
                     resultText = POSLanguageFunction.GetLanguageText(1, 10, "เนื่องจากใบเสร็จนี้ได้ทำการพิมพ์ใบลองบิลแล้ว โปรแกรมไม่อนุญาตให้แก้ไขรายการ")
@@ -186,7 +186,7 @@ Module ManageTableModule
 
                 'ส่วนของการ confirm finish
                 If clsUtilData.POSOrderingFromWebAPIFeature = True Then
-                    Dim dtOrder As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, ListOfTransID(iIndex), ListOfComID(iIndex), True)
+                    Dim dtOrder As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, ListOfTransID(iIndex), ListOfComID(iIndex), True)
 
                     If dtOrder.Rows.Count > 0 Then
                         ' Only transactions whose TransactionAdditionalType is 10 get a
@@ -1584,7 +1584,7 @@ Module ManageTableModule
                             End If
 
                             If clsUtilData.POSMainSystemCompany = MainSystemForCompany.SYREBEXINDONESIA Then
-                                dtTransaction = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransID, fromTransComID, True)
+                                dtTransaction = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransID, fromTransComID, True)
                                 If dtTransaction.Rows.Count > 0 Then
                                     If SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, dtTransaction) = False Then
                                         resultText = POSLanguageFunction.GetLanguageText(1, 106, "Can not move to this table because this bill is already print bill.")
@@ -1740,7 +1740,7 @@ Module ManageTableModule
                             afterProcessTransComID = tableDetail.iComputerID
 
                             If clsUtilData.POSMainSystemCompany = MainSystemForCompany.SYREBEXINDONESIA Then
-                                dtTransaction = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransID, fromTransComID, True)
+                                dtTransaction = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransID, fromTransComID, True)
                                 If dtTransaction.Rows.Count > 0 Then
                                     If SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, dtTransaction) = False Then
                                         resultText = POSLanguageFunction.GetLanguageText(1, 107, "Can not merge to this table because this bill is already print bill.")
@@ -2191,7 +2191,7 @@ Module ManageTableModule
             Return True
         End If
 
-        dtTransaction = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
+        dtTransaction = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
         If dtTransaction.Rows.Count = 0 Then
             resultID = 0
             resultText = ""

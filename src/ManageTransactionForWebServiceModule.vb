@@ -363,7 +363,7 @@ Module ManageTransactionForWebServiceModule
 
     Public Function GetLastTransactionOrderAndProcessListFromTransactionID(ByVal clsVariable As ClassGlobalVariable, ByVal transID As Integer, ByVal transComID As Integer, ByRef orderAndProcessList As List(Of POSTypeClass.Data_OrderAndProcessDetail), ByRef resultID As Integer, ByRef resultText As String) As Boolean
         ' The transaction counts as closed when this query returns any row.
-        Dim dtTransDetail As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
+        Dim dtTransDetail As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
         Dim isClosed As Boolean
         If dtTransDetail.Rows.Count <> 0 Then
             isClosed = True

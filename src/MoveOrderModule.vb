@@ -647,7 +647,7 @@ Module MoveOrderModule
                 ' For this company setting, a bill that can't be closed or cancelled blocks the
                 ' merge, and no price history is collected.
                 If clsUtilData.POSMainSystemCompany = MainSystemForCompany.TelvoNex Then
-                    tmpTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransactionID, fromComputerID, True)
+                    tmpTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransactionID, fromComputerID, True)
                     If tmpTable.Rows.Count > 0 Then
                         If TransactionModule.SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, tmpTable) = False Then
                             resultText = GetLanguageText(1, 106, "Can not move to this table because this bill is already print bill.")
@@ -773,7 +773,7 @@ Module MoveOrderModule
                 Dim openTime As Date = Nothing
                 Dim toTotalPrice As Decimal = 0
                 If clsUtilData.POSMainSystemCompany = MainSystemForCompany.TelvoNex Then
-                    tmpTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, toTransactionID, toComputerID, True)
+                    tmpTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, toTransactionID, toComputerID, True)
                     If tmpTable.Rows.Count > 0 Then
                         If TransactionModule.SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, tmpTable) = False Then
                             resultText = GetLanguageText(1, 106, "Can not move to this table because this bill is already print bill.")

@@ -38,7 +38,7 @@ Partial Public Class POSMainManageTransaction
                                       ByRef resultText As String) As Boolean
 
         'Check payment
-        Dim checkPaymentTable As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
+        Dim checkPaymentTable As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
         ' A voided sale must not already be paid. An empty result or a ReceiptID of 0 lets the
         ' void go ahead. Any other ReceiptID stops it before authorization is asked for.
         If checkPaymentTable.Rows.Count <> 0 Then

@@ -12,7 +12,7 @@ Module SplitTransactionModule
     ''' when the feature is on and one of the chosen orders is an e-voucher product.
     ''' </summary>
     Private Function CheckCanSplitTransaction(ByVal clsVariable As ClassGlobalVariable, ByVal transID As Integer, ByVal transComID As Integer, ByVal splitOrderList As List(Of Data_OrderAndAmount), ByRef resultText As String) As Boolean
-        Dim HasReturnOrder As Boolean = POSDBSQLFront.POSTransactionSQL.IsTransactionHasReturnOrder(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID)
+        Dim HasReturnOrder As Boolean = POSTransactionSQL.IsTransactionHasReturnOrder(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID)
 
         If HasReturnOrder = True Then
             resultText = POSLanguageFunction.GetLanguageText(1, 96, "เนื่องจากใบเสร็จนี้มีการคืนสินค้าหรือเปลี่ยนสินค้า โปรแกรมไม่อนุญาตให้ทำการแยกใบเสร็จได้")
@@ -30,7 +30,7 @@ Module SplitTransactionModule
                 OrderIDList = Mid(OrderIDList, 1, Len(OrderIDList) - 2)
             End If
 
-            Dim HasEVoucherProduct As Boolean = POSDBSQLFront.POSTransactionSQL.IsTransactionHasEVoucherProduct(clsVariable.POSDBUtil, clsVariable.POSConn, _
+            Dim HasEVoucherProduct As Boolean = POSTransactionSQL.IsTransactionHasEVoucherProduct(clsVariable.POSDBUtil, clsVariable.POSConn, _
                                                                                                                transID, transComID, OrderIDList)
 
             If HasEVoucherProduct = True Then
@@ -71,7 +71,7 @@ Module SplitTransactionModule
                                                  ByVal toSplitNo As Integer, ByVal splitStaffID As Integer, _
                                                  ByRef resultTransID As Integer, ByRef resultTransComID As Integer, ByRef resultText As String) As Boolean
 
-        Dim dtSplitDetail As DataTable = POSDBSQLFront.SplitTransactionSQL.GetSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, splitTransID, splitTransComID)
+        Dim dtSplitDetail As DataTable = SplitTransactionSQL.GetSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, splitTransID, splitTransComID)
         If dtSplitDetail.Rows.Count = 0 Then
             resultText = "Split Transaction Not Found."
             Return False
@@ -121,7 +121,7 @@ Module SplitTransactionModule
             'Split from Other Split Transaction
             IsMoveSplitFromOriginal = False
         End If
-        dtOriginalTransaction = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, True)
+        dtOriginalTransaction = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, True)
 
         Dim HasSplitTransaction As Boolean = False
         ' One server timestamp is used for both the new split record and the move, so they carry
@@ -137,7 +137,7 @@ Module SplitTransactionModule
             splitToTransComID = originalTransComID
         Else
             'Get To Transaction ID
-            Dim dtToSplitDetail As DataTable = POSDBSQLFront.SplitTransactionSQL.GetSplitTransactionFromOriginalTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, toSplitNo)
+            Dim dtToSplitDetail As DataTable = SplitTransactionSQL.GetSplitTransactionFromOriginalTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, toSplitNo)
 
             Dim IsHasToSplitDetail As Boolean
             ' An existing split is reused only while its status is 1. A missing split, or one in
@@ -210,7 +210,7 @@ Module SplitTransactionModule
             ' Under Syrebex_Indo the empty split is cleared only if it may be closed or cancelled.
             ' If its header row is missing, the flag stays False.
             If FrontUtil.clsUtilData.POSMainSystemCompany = POSTypeClass.MainSystemForCompany.Syrebex_Indo Then
-                Dim dtSplitUndoTransactionHeader As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, splitFromTransID, splitFromTransComID, True)
+                Dim dtSplitUndoTransactionHeader As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, splitFromTransID, splitFromTransComID, True)
 
                 If dtSplitUndoTransactionHeader.Rows.Count > 0 Then
                     If TransactionModule.SyrebexIndo_CanCloseOrCancelTransaction(clsVariable, dtSplitUndoTransactionHeader) = False Then
@@ -231,13 +231,13 @@ Module SplitTransactionModule
                     UpdateNoCustomerInOriginalTransaction(clsVariable, dtOriginalTransaction, True)
 
                     If ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 1075, 0) = 2 Then
-                        POSDBSQLFront.POSTransactionSQL.Melvilor_DeleteQuestionDefineDetailForDeleteTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, _
+                        POSTransactionSQL.Melvilor_DeleteQuestionDefineDetailForDeleteTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, _
                                                                                                splitFromTransID, splitFromTransComID)
                     End If
                 End If
 
                 'Check have other Split Transaction
-                HasSplitTransaction = POSDBSQLFront.SplitTransactionSQL.IsTransactionHasSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0, 0)
+                HasSplitTransaction = SplitTransactionSQL.IsTransactionHasSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0, 0)
 
             Else
                 'Dont Check has order
@@ -258,9 +258,9 @@ Module SplitTransactionModule
 
         ' The flag is written only when it differs from the value read at the start of this call.
         If dtOriginalTransaction.Rows(0)("IsSplitTransaction") = 0 And HasSplitTransaction = True Then
-            POSDBSQLFront.SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 1)
+            SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 1)
         ElseIf dtOriginalTransaction.Rows(0)("IsSplitTransaction") = 1 And HasSplitTransaction = False Then
-            POSDBSQLFront.SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0)
+            SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0)
         End If
 
         resultText = ""
@@ -425,7 +425,7 @@ Module SplitTransactionModule
                                                1, dtOriginalTransaction.Rows(0)("SaleDate"), _
                                                pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForMySQL(dtOriginalTransaction.Rows(0)("OpenTime")), dtOriginalTransaction.Rows(0)("ShopID"), _
                                                dtOriginalTransaction.Rows(0)("MemberDiscountID"), dtOriginalTransaction.Rows(0)("MemberPriceGroupID"))
-            POSDBSQLFront.POSTransactionSQL.UpdateTableIDInOrderTransactionFront(clsVariable.POSDBUtil, clsVariable.POSConn, newSplitTransID, newSplitTransComID, dtOriginalTransaction.Rows(0)("TableID"))
+            POSTransactionSQL.UpdateTableIDInOrderTransactionFront(clsVariable.POSDBUtil, clsVariable.POSConn, newSplitTransID, newSplitTransComID, dtOriginalTransaction.Rows(0)("TableID"))
             ' Each new split takes one guest from the original, but the original never goes below
             ' 1.
             UpdateNoCustomerInOriginalTransaction(clsVariable, dtOriginalTransaction, False)
@@ -439,7 +439,7 @@ Module SplitTransactionModule
                 ManageTableModule.UpdateBuffetTimeFromOtherTransaction(clsVariable, dtOriginalTransaction.Rows(0)("TransactionID"), dtOriginalTransaction.Rows(0)("ComputerID"), newSplitTransID, newSplitTransComID)
             End If
 
-            POSDBSQLFront.SplitTransactionSQL.InsertNewSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, newSplitTransID, newSplitTransComID, _
+            SplitTransactionSQL.InsertNewSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, newSplitTransID, newSplitTransComID, _
                                                                         dtOriginalTransaction.Rows(0)("TransactionID"), dtOriginalTransaction.Rows(0)("ComputerID"), splitNo, pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForMySQL(insertDate), splitStaffID, FrontUtil.clsUtilData.POSComputerID)
 
             POSDBSQLFront.POSManageTransaction.UpdateTransactionStatus(clsVariable.POSDBUtil, clsVariable.POSConn, newSplitTransID, newSplitTransComID, True, 15)
@@ -468,7 +468,7 @@ Module SplitTransactionModule
                                                      ByVal originalTransID As Integer, ByVal originalTransComID As Integer, _
                                                      ByVal clearStaffID As Integer, _
                                                      ByRef resultText As String) As Boolean
-        Dim dtOriginalTransaction As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, True)
+        Dim dtOriginalTransaction As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, True)
         ' Split number 0 here returns every split of the original.
         Dim dtSplitDetail As DataTable = SplitTransactionSQL.GetSplitTransactionFromOriginalTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0)
         Dim dtOrder As DataTable = SplitTransactionSQL.GetAllOrderDetailFromSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID)
@@ -546,12 +546,12 @@ Module SplitTransactionModule
     Friend Sub CheckAndUpdateIsSplitTransaction(ByVal clsVariable As ClassGlobalVariable, ByVal originalTransID As Integer, ByVal originalTransComID As Integer, _
                                                 ByVal notIncludeTransID As Integer, ByVal notIncludeTransComID As Integer, _
                                                 ByVal checkHasOrderForOriginal As Boolean)
-        If POSDBSQLFront.SplitTransactionSQL.IsTransactionHasSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, notIncludeTransID, notIncludeTransComID) = False Then
+        If SplitTransactionSQL.IsTransactionHasSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, notIncludeTransID, notIncludeTransComID) = False Then
             'Not have Split Transaction
-            POSDBSQLFront.SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0)
+            SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 0)
         Else
             'Have Split Transaction
-            POSDBSQLFront.SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 1)
+            SplitTransactionSQL.UpdateIsSplitTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, originalTransID, originalTransComID, 1)
         End If
 
         If checkHasOrderForOriginal = True Then
@@ -579,7 +579,7 @@ Module SplitTransactionModule
             End If
         End If
 
-        POSDBSQLFront.POSTransactionSQL.UpdateNumberOfCustomerInOrderTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, dtOriginalTransDetail.Rows(0)("TransactionID"), dtOriginalTransDetail.Rows(0)("ComputerID"), noCustomer)
+        POSTransactionSQL.UpdateNumberOfCustomerInOrderTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, dtOriginalTransDetail.Rows(0)("TransactionID"), dtOriginalTransDetail.Rows(0)("ComputerID"), noCustomer)
         dtOriginalTransDetail.Rows(0)("NoCustomer") = noCustomer
     End Sub
 End Module

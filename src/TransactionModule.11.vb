@@ -333,7 +333,7 @@ Partial Module TransactionModule
 
             Dim dtTransDetail As DataTable
 
-            dtTransDetail = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
+            dtTransDetail = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
 
             If dtTransDetail.Rows.Count > 0 Then
 

@@ -55,7 +55,7 @@ Partial Module TransactionModule
         tableBarCodeAndOrderDetail.iTransactionID = CInt(currentTransactionData.Rows(0).Item("TransactionID"))
         tableBarCodeAndOrderDetail.iComputerID = CInt(currentTransactionData.Rows(0).Item("ComputerID"))
 
-        currentTransactionData = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, tableBarCodeAndOrderDetail.iTransactionID, tableBarCodeAndOrderDetail.iComputerID, True)
+        currentTransactionData = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, tableBarCodeAndOrderDetail.iTransactionID, tableBarCodeAndOrderDetail.iComputerID, True)
         If IsDBNull(currentTransactionData.Rows(0).Item("TransactionName")) = True Then
             currentTransactionData.Rows(0).Item("TransactionName") = ""
         End If

@@ -277,7 +277,7 @@ Partial Module TransactionModule
                 ' The reference number is written only when the KDS header table has the
                 ' TransactionReferenceNo column.
                 If POSDBSQLFront.POSUtilSQL.IsFieldNameExist(clsVariable.POSDBUtil, clsVariable.POSConn, "KDS_OrderProcessHeaderFront", "TransactionReferenceNo") = True Then
-                    Dim dtOrg As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
+                    Dim dtOrg As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
                     If dtOrg.Rows.Count > 0 Then
                         Dim refNo As String = pRoMiSeUtil.pRoMiSeUtil.CreateStringForPrintDepositDeliveryBarCode(CInt(dtOrg.Rows(0)("CloseComputerID")), CInt(dtOrg.Rows(0)("DocType")), CStr(dtOrg.Rows(0)("ReceiptYear")), CInt(dtOrg.Rows(0)("ReceiptMonth")), CInt(dtOrg.Rows(0)("ReceiptID")))
                         POSOrderProcessSQL.POSOrderProcessSQL.KDS_UpdateTransactionReferenceNoAndIsPaidInHeader(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, refNo, 1)

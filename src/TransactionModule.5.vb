@@ -27,7 +27,7 @@ Partial Module TransactionModule
         ' check is needed.
         authorizeStaffID = clsUtilData.POSStaffData.iStaffID
         Dim r As New Data_POSAuthorize
-        Dim dtt As DataTable = POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
+        Dim dtt As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
         ' With no detail row this returns False and leaves resultText unchanged.
         If dtt.Rows.Count = 0 Then Return False
         ' The lock applies only once the preview bill has been printed at least once.

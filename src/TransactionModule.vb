@@ -122,7 +122,7 @@ Partial Module TransactionModule
 
         Dim mainSystem As POSTypeClass.MainSystemForCompany = FrontUtil.clsUtilData.POSMainSystemCompany
         If mainSystem = POSTypeClass.MainSystemForCompany.SyreBexT_1 Then
-            Dim tblInfo As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
+            Dim tblInfo As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
             If tblInfo.Rows.Count > 0 Then
                 ' A CloseComputerID of 0 means the bill was not closed on any computer. A non-zero
                 ' value from another computer blocks payment, except in the special sale mode,
@@ -184,7 +184,7 @@ Partial Module TransactionModule
                 ' Stock-only payment is recognised only on SyreBexT_1. On other systems it is
                 ' validated like a normal payment, including the print-bill-first rule.
                 If paymentOperation = POSTypeClass.ManageOrderOperation.k_PayForStockOnly Then
-                    Dim tblInfo As DataTable = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
+                    Dim tblInfo As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, True)
                     If tblInfo.Rows.Count > 0 Then
                         ' A non-zero ReceiptID means a normal receipt was already printed, so a
                         ' stock-only payment is refused.

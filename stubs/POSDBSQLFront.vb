@@ -1,0 +1,392 @@
+' Stand-in for the maker's POSDBSQLFront library: its front-end SQL helper classes (Public Shared functions
+' taking a CDBUtil and an open MySqlConnection), rebuilt from their callers in src/. Only the members src/ calls.
+Namespace POSDBSQLFront
+
+    Public Class POSUtilSQL
+
+        Public Shared Function CreateNewGUID() As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetPrinter(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal printerID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetServerCurrentDateTime(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection) As DateTime
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTableInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertErrorDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal errorText As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsEndDaySession(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal sessionDate As Date) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsFieldNameExist(ByVal dtField As DataTable, ByVal fieldName As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsFieldNameExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String, ByVal fieldName As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsTableExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UnLockAllTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSManageTransaction
+
+        Public Shared Function AddNewDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function AddNewDeliveryTransactionAddressBaseOnMemberID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal memberID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function AddNewTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal transactionName As String, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal shopID As Integer, ByVal memberID As Integer, ByVal memberPriceGroupID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function CopyTransactionToNewTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal newTransID As Integer, ByVal newTransComID As Integer, ByVal staffID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal shopID As Integer, ByVal memberID As Integer, ByVal transactionName As String, ByVal noOfCustomer As Integer, ByVal transactionStatus As Integer, ByVal copyOrderDetail As Boolean, ByVal copyPayDetail As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function CreateAndUpdateBillDetailReferenceNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal shopID As Integer, ByVal saleDate As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function DeleteChangeTransactionOrderLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetAllBuffetProductAmountInOrder(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal productCategoryList As String) As Decimal
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetAndUpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal startQueueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetCloneFromTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetCurrentOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetCurrentOrderDetailFromCompleteTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetCurrentTransactionIDComputerID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal transactionStatusList As String, ByVal shopID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetCurrentTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetDeliveryCustomerAddress(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal customerAddressID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetDepositTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal depositTransID As Integer, ByVal depositComID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetGroupOfTransactionOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transIDList() As Integer, ByVal transComIDList() As Integer, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable, ByVal posComputerID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetMinBuffetTimeInEachBuffetProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal buffetPromotionList As String, ByVal defaultBuffetTime As Integer, ByVal isFrontTable As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetNewTransactionID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal computerID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub GetOrderForReturn(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal posComputerID As Integer, ByVal isFrontTable As Boolean, ByVal langID As Integer, ByRef dtOrderForReturn As DataTable)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Function GetOrderProductForCopyOrderTo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTableName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTableNoForTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTransactionName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTransactionReceiptNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTransactionSaleDate(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Date
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTransactionSaleMode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertChangeTransactionLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal changeReason As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal changeDateTime As Date) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsDeliveryTransactionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsEVoucherProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productID As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function NotOrderTogether_GetProductCanNotOrderTogetherWithGroupOfProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productIDListFrom As String, ByVal productIDListTo As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_ClearOrderingCodeAndRequestForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_DeleteOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_DeleteRequestReference(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_GetNumberOfRequestReference(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal saleDate As String, ByVal shopID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_GetOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal saleDate As String, ByVal shopID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_GetRequestOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal saleDate As String, ByVal shopID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_InsertOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal saleDate As String, ByVal shopID As Integer, ByVal orderingCode As String, ByVal insertDateTime As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function OrderFromWebAPI_ListCurrentOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal saleDate As String, ByVal shopID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function ProductionProgram_GetDocumentTypeForPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function ProductionProgram_GetPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function SetBeginTimeInTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal beginTime As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateAmountInOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal transComID As Integer, ByVal amount As Decimal) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer, ByVal deliveryAddress1 As String, ByVal deliveryAddress2 As String, ByVal deliveryCity As String, ByVal provinceID As Integer, ByVal deliveryZipCode As String, ByVal deliveryTelephone As String, ByVal deliveryMobile As String, ByVal deliveryNote As String, ByVal deliveryDateTime As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer, ByVal customerID As Integer, ByVal addressName As String, ByVal buildingNo As String, ByVal floor As String, ByVal roomNumber As String, ByVal addressArea As String, ByVal addressNumber As String, ByVal soi As String, ByVal moo As String, ByVal address1 As String, ByVal address2 As String, ByVal city As String, ByVal district As String, ByVal provinceID As Integer, ByVal countryID As Integer, ByVal zipCode As String, ByVal generalDirection As String, ByVal areaLV1ID As Integer, ByVal areaLV2ID As Integer, ByVal areaLV3ID As Integer, ByVal telephone As String, ByVal mobile As String, ByVal deliveryNote As String, ByVal deliveryQuoteTime As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateNoPrintBillDetailInOrderTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal noPrintBillDetail As Integer, ByVal printBillDetailStatus As Integer, ByVal printBillDetailDateTime As String, ByVal isFrontTable As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal queueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateTransactionDeliveryName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateTransactionFromReserveDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal transactionName As String, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal tableID As Integer, ByVal shopID As Integer, ByVal memberID As Integer, ByVal memberPriceGroupID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function UpdateTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean, ByVal transactionStatus As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSMemberStaff
+
+        Public Shared Function GetGroupOfStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffIDList As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetMemberActivateReNewSetting(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal settingFor As Integer, ByVal memberGroupID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberCode As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetMemberFullDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer, ByVal langID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function IsPermissionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal permissionItemID As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSManageTransactionHistory
+
+        Public Shared Function GetDetailOfPrintBillDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertCreateTransactionFromVoidHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal newTransID As Integer, ByVal newTransComID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal createDateTime As Date, ByVal frontFunctionID As Integer, ByVal transactionStatus As Integer, ByVal note As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertFeatureOnComputerHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal actionDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertFeatureOnComputerHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal tableID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal actionDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertMoveOrderHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveOrderDetailField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal productID As Integer, ByVal otherFoodName As String, ByVal fromAmount As Decimal, ByVal price As Decimal, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal alreadyProcessAmount As Decimal, ByVal moveAmount As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal submitOrderDateTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertMoveTableHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveTableField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toTableID As Integer, ByVal totalPrice As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal openTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertPrintBillHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal printDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function InsertReasonOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal reasonIDList() As Integer, ByVal frontFunctionID As Integer, ByVal reasonDateTime As Date) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSManagePriceAndDiscountSQL
+
+        Public Shared Function DeleteCalculatePrice(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function DeleteUseVoucherCoupon(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal voucherTypeID As Integer, ByVal voucherID As Integer, ByVal voucherComputerID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSProductSQL
+
+        Public Shared Function GetGroupOfProductDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productIDList As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetGroupOfProductDetailByCode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productCodeList() As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetProductDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productID As Integer) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetProductDetailByCode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal productCode As String, ByVal saleMode As Integer, ByVal saleDate As Date) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function SearchProductByCodeAndName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal searchCode As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal searchFlag As Boolean, ByVal searchMode As Integer, ByVal searchFilter As String, ByVal searchText As String, ByVal searchByPartial As Boolean) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSSyncAndActionDataSQL
+
+        Public Shared Function ActionData_InsertMemberAction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal objTrans As MySqlTransaction, ByVal actionType As Integer, ByVal memberID As Integer, ByVal actionNote As String, ByVal actionDateTime As String, ByVal shopID As Integer, ByVal staffID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function SynctData_InsertActivateOrUpdateMember(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal objTrans As MySqlTransaction, ByVal shopID As Integer, ByVal saleDate As String, ByVal memberID As Integer, ByVal syncDataType As Integer, ByVal note As String, ByVal insertDateTime As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    Public Class POSGenerateDBSQL
+
+        Public Shared Function GenerateAllColumnSQL(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal objTrans As MySqlTransaction, ByVal tableName As String, ByVal excludeColumns() As String, ByVal withTableNamePrefix As Boolean) As String
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    ' Imported by src/ files (Imports POSDBSQLFront.X); no member of theirs is called from src/.
+    ' src/ calls its own POSMainManageTransaction.POSTransactionSQL for these members (see the report's src edits).
+    Public Class POSTransactionSQL
+    End Class
+    Public Class POSCashTransactionSQL
+    End Class
+    Public Class POSVatTransactionSQL
+    End Class
+    Public Class POSRestaurantReserveSQL
+    End Class
+    Public Class POSMoveTable
+    End Class
+    Public Class POSManageFrontTransactionSQL
+    End Class
+    Public Class POSMainManageTransactionSQL
+    End Class
+    Public Class POSDBSQLFront
+    End Class
+
+End Namespace
