@@ -150,13 +150,13 @@ Partial Module TransactionModule
         ' 1 also gets none.
         If curSaleMode <> 1 Then
             For i = 0 To clsUtilData.POSShopSaleModeProperty.Rows.Count - 1
-                If clsUtilData.POSShopSaleModeProperty(i)("SaleMode") = transDetail.SaleMode Then
+                If clsUtilData.POSShopSaleModeProperty.Rows(i)("SaleMode") = transDetail.SaleMode Then
                     ' A null prefix is replaced with "" in the shared sale mode table itself, so
                     ' the concatenation below never meets DBNull.
-                    If IsDBNull(clsUtilData.POSShopSaleModeProperty(i)("PrefixQueue")) Then
-                        clsUtilData.POSShopSaleModeProperty(i)("PrefixQueue") = ""
+                    If IsDBNull(clsUtilData.POSShopSaleModeProperty.Rows(i)("PrefixQueue")) Then
+                        clsUtilData.POSShopSaleModeProperty.Rows(i)("PrefixQueue") = ""
                     End If
-                    queueNumberText = clsUtilData.POSShopSaleModeProperty(i)("PrefixQueue") & " " & queueNumberText
+                    queueNumberText = clsUtilData.POSShopSaleModeProperty.Rows(i)("PrefixQueue") & " " & queueNumberText
                     Exit For
                 End If
             Next

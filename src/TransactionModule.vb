@@ -22,7 +22,7 @@ Partial Module TransactionModule
         Dim trans As MySqlTransaction = clsVariable.POSConn.BeginTransaction(IsolationLevel.Serializable)
         Try
             POSTransactionSQL.InsertNewRecordTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, trans, iNewTransactionID, _
-                    transDetail.TransactionID, transDetail.ComputerID, frontFunctionID, jalneNoUtil.jalneNoUtil.FormatDateForMySQL(transDetail.SaleDate), FrontUtil.clsUtilData.POSShopID, _
+                    transDetail.TransactionID, transDetail.ComputerID, frontFunctionID, pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(transDetail.SaleDate), FrontUtil.clsUtilData.POSShopID, _
                     transDetail.TableID, transDetail.TransactionSummary.ServiceCharge.fServiceChargeWithoutVAT, transDetail.TransactionSummary.ServiceCharge.fServiceChargeExcludeVAT, _
                     transDetail.TransactionSummary.TransactionProductVAT.fPriceExcludeVAT, iSET, FrontUtil.clsUtilData.POSServiceCharge, FrontUtil.clsUtilData.POSShopVAT, _
                     transDetail.TransactionSummary.fDiscount_OtherAmount, transDetail.TransactionSummary.fTotalProductAmount, _

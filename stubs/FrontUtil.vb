@@ -1,0 +1,293 @@
+' Stand-in for the maker's FrontUtil library: the state the restaurant front-end program keeps
+' for its whole run (shop, computer, staff, sale date, properties, settings) as shared fields of
+' clsUtilData, and the language texts of POSLanguageFunction; rebuilt from its callers in src/.
+' The fields hold only defaults (0, Nothing, empty, settings switched off); the host program
+' and the tests set them from database rows.
+Namespace FrontUtil
+
+    ''' <summary>The function a front-end computer runs as (ComputerName.POSFunction); 0 is an ordinary POS.</summary>
+    Public Enum ProgramFunction
+        FrontViewOnly = 1
+        TrainingMode = 2
+        ReverseTrainingMode = 3
+        E_DATA_SENDER = 4
+    End Enum
+
+    Public Class clsUtilData
+
+        '==== Kinds and settings records ======================================================
+
+        ''' <summary>Which build of the front-end program is running.</summary>
+        Public Enum ProgramFor
+            k_Production_Program
+            Kiosk
+        End Enum
+
+        ''' <summary>Which language a product name is shown in.</summary>
+        Public Enum CurrentLangIDFor
+            AlternateLanguage
+        End Enum
+
+        ''' <summary>Cash-deposit feature: limit and running amounts of the current session.</summary>
+        Public Class DepositCashSetting_Data
+            Public HasDepositCashFeature As Boolean
+            Public CalculateOnlyInCurrentSession As Boolean
+            Public ClearDepositWhenCloseSession As Integer
+            Public DepositAmount As Decimal
+            Public CurrentCashSaleAmount As Decimal
+            Public CurrentDepositAmount As Decimal
+        End Class
+
+        Public Class EVoucherSetting_Data
+            Public HasEVoucherFeature As Boolean
+        End Class
+
+        Public Class Link2OtherSystem_Data
+            Public HasValueDesignCashCardFeature As Boolean
+        End Class
+
+        Public Class ConvertNPromoToBonusProduct_Data
+            Public IsConvertData As Boolean
+        End Class
+
+        ''' <summary>How a scanned material barcode splits into code, amount and price.</summary>
+        Public Class BarcodeReadingSetting_Data
+            ''' <summary>-1 means no barcode reading setting (the caller tests for -1).</summary>
+            Public CodeStartPosition As Integer = -1
+        End Class
+
+        ''' <summary>One sale mode of ordering from the web API.</summary>
+        Public Class OrderingFromWebAPISaleMode_Data
+            Public APISaleType As Integer
+            Public ToSaleMode As Integer
+            Public AutoSubmitOrderWhenAddOrder As Boolean
+        End Class
+
+        '==== Shop, computer, staff and day ====================================================
+
+        Public Shared POSShopID As Integer
+        Public Shared POSComputerID As Integer
+        Public Shared POSInvID As Integer
+        Public Shared POSStaffData As POSTypeClass.Data_StaffDetail
+        Public Shared POSCurrentDate As Date
+        Public Shared POSCurrentSessionID As Integer
+        Public Shared POSCurrentSessionDate As Date
+        Public Shared POSShopOpenTime As Date
+        Public Shared POSShopCloseTime As Date
+        Public Shared POSCurrentInterface As POSTypeClass.ShopType
+        Public Shared POSFunction As ProgramFunction
+        Public Shared POSFrontProgramFor As ProgramFor
+        Public Shared POSMainSystemCompany As POSTypeClass.MainSystemForCompany
+
+        '==== Property rows and tables (filled from the database) ==============================
+
+        ''' <summary>Program properties: columns PropertyID, PropertyValue, PropertyTextValue.</summary>
+        Public Shared POSProgramPropertyList As New DataTable()
+        ''' <summary>The shop's property row, read by column name.</summary>
+        Public Shared POSShopProperty As DataRow
+        ''' <summary>The main (head office) property row, read by column name.</summary>
+        Public Shared POSMainProperty As DataRow
+        Public Shared POSDefaultMainProperty As DataRow
+        ''' <summary>This computer's property row, read by column name.</summary>
+        Public Shared POSComputerProperty As DataRow
+        ''' <summary>One row per sale mode of the shop (column SaleMode, PrefixQueue, ...).</summary>
+        Public Shared POSShopSaleModeProperty As New DataTable()
+        ''' <summary>One row per sale mode for the kitchen display (SaleMode, InsertDataToKDSTransactionAfterPaid).</summary>
+        Public Shared POSKDSSaleModeProperty As New DataTable()
+        ''' <summary>Column lists of tables, for checking whether a column exists.</summary>
+        Public Shared dtOrderTransactionField As New DataTable()
+        Public Shared dtProductField As New DataTable()
+        Public Shared dtHistoryOfMoveTableField As New DataTable()
+        Public Shared dtHistoryOfMoveOrderDetailField As New DataTable()
+
+        '==== Settings ==========================================================================
+
+        Public Shared POSShopVAT As Decimal
+        Public Shared POSServiceCharge As Decimal
+        Public Shared POSServiceChargeType As Integer
+        Public Shared POSResetReceiptType As Integer
+        Public Shared POS2ReceiptAccountType As POSTypeClass.ReceiptAccountType
+        Public Shared POSCloneTransactionType As POSTypeClass.CloneTransactionType
+        Public Shared POSCreateReferenceNoForTransaction As Integer
+        Public Shared POSBuffet_AddOrderAfterPaidTransaction As Integer
+        Public Shared POSBuffet_SaveNoCustomerByBuffetProductType As Integer
+        Public Shared POSExportMemberTextFileWhenFinishPayment As Integer
+        Public Shared POSJobOrderToDBFeature As Integer
+        Public Shared POSPromotionPackageFeature As Integer
+        Public Shared POSLangIDForProductNameIn2dScreen As Integer
+        Public Shared POSPrintProductNameLangIDInReceipt As Integer
+        Public Shared noRangeInHour As Integer
+        Public Shared noMinuteInRange As Integer
+        Public Shared POSDisplayOrderAtEndOfList As Boolean
+        Public Shared POSUseLockTableFunction As Boolean
+        Public Shared POSUseDatabaseForEachTerminal As Boolean
+        Public Shared POSSaveToLogFile As Boolean
+        Public Shared POSRecordDetailWhenPrintReceipt As Boolean
+        Public Shared POSCalculateAllStepProcessTime As Boolean
+        Public Shared POSCheckNewChangeWhenPrintBillDetail As Boolean
+        Public Shared POSCheckProductCanOrderTogetherFeature As Boolean
+        Public Shared POSCRMFeature As Boolean
+        Public Shared POSDiscountFromRedeemPoint As Boolean
+        Public Shared POSHasCashOutFeature As Boolean
+        Public Shared POSHasComanchePMSHotelSystem As Boolean
+        Public Shared POSHasKDSSystem As Boolean
+        Public Shared POSHasOfflineMemberForReward As Boolean
+        Public Shared POSHasPMSHotelSystem As Boolean
+        Public Shared POSHasPrepaidCardFeature As Boolean
+        Public Shared POSHasRedeemPoint As Boolean
+        Public Shared POSHasSCDPromotion As Boolean
+        Public Shared POSHasShopExpenseFeature As Boolean
+        Public Shared POSOrderingFromWebAPIFeature As Boolean
+        Public Shared HasSaleMode_Deposit As Boolean
+        Public Shared CMCPMS_ExportUsageStockToTextFile As Boolean
+
+        Public Shared POSDepositCashSetting As New DepositCashSetting_Data()
+        Public Shared POSEVoucherSetting As New EVoucherSetting_Data()
+        Public Shared POSLink2OtherSystem As New Link2OtherSystem_Data()
+        Public Shared POSConvertNPromoToBonusProduct As New ConvertNPromoToBonusProduct_Data()
+        Public Shared POSBarcodeReadingSetting As New BarcodeReadingSetting_Data()
+        Public Shared POSOrderingFromWebAPISaleModeList As New List(Of OrderingFromWebAPISaleMode_Data)()
+        Public Shared DepositSaleMode_ConfigSetting As New POSTypeClass.DepositSaleModeSetting_Data()
+        ''' <summary>Magnetic card reader format; Nothing when none is set.</summary>
+        Public Shared POSMagneticReaderProperty As Object
+        ''' <summary>Staff card reader format; Nothing when none is set.</summary>
+        Public Shared POSStaffBarCodeReaderSetting As Object
+        Public Shared POSReceiptPrinter As POSTypeClass.ReceiptPrinterDetail_Data
+        ''' <summary>
+        ''' The link to the export system (AOT, TR Cloud ...), set by the host to the export
+        ''' library's object; its type is not named by the callers, so it is used late-bound.
+        ''' </summary>
+        Public Shared POSExportToOtherSystem As Object
+        ''' <summary>The PTT loyalty link, set by the host to the PTT library's object (late-bound).</summary>
+        Public Shared POSPTTProperty As Object
+
+        '==== Display formats ==================================================================
+
+        Public Shared StringFormat_Amount As String = ""
+        Public Shared StringFormat_Price As String = ""
+        Public Shared StringFormat_Date As String = ""
+        Public Shared StringFormat_Time As String = ""
+        Public Shared StringFormat_PrintReceiptDateTime As String = ""
+        Public Shared CurrentCultureString As String = ""
+
+        '==== Functions ========================================================================
+
+        ''' <summary>The ProgramFunction of a ComputerName.POSFunction value.</summary>
+        Public Shared Function GetComputerPOSFunction(ByVal posFunction As Integer) As ProgramFunction
+            Return CType(posFunction, ProgramFunction)
+        End Function
+
+        ''' <summary>The language in which product names are shown: the program's current language.</summary>
+        Public Shared Function GetCurrentLangIDForProductName() As Integer
+            Return POSLanguageFunction.POSLangID
+        End Function
+
+        ''' <summary>
+        ''' Appends one line (time, text, extra text) to the day's log file, Log\FrontLog_yyyyMMdd.txt
+        ''' under the program's folder. Logging never stops the caller: write errors are ignored.
+        ''' </summary>
+        Public Shared Sub WriteDataToLogFile(ByVal logText As String, ByVal extraText As String)
+            Try
+                Dim folder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Log")
+                IO.Directory.CreateDirectory(folder)
+                Dim fileName As String = IO.Path.Combine(folder, "FrontLog_" & Date.Now.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & ".txt")
+                Dim line As String = Date.Now.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & " " & logText
+                If Not String.IsNullOrEmpty(extraText) AndAlso extraText.Trim() <> "" Then line &= " " & extraText
+                IO.File.AppendAllText(fileName, line & Environment.NewLine)
+            Catch ex As IO.IOException
+            Catch ex As UnauthorizedAccessException
+            End Try
+        End Sub
+
+        Public Shared Function CreateSplitTableName(ByVal tableName As String, ByVal splitNo As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetTableNoForPrintReceipt(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                                         ByVal transDetail As POSTypeClass.Data_TransactionDetail) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function ListSpecificPaymentDataTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                                            ByVal payTypeIDList As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub OpenCashDrawer()
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Function PrintDocumentDefaultPrinter(ByVal printerSettings As System.Drawing.Printing.PrinterSettings) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub RefreshCurrentDepositCashAmount(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub SendMessageToPrintManager(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                                    ByVal transactionID As Integer, ByVal computerID As Integer,
+                                                    ByVal fromComputerID As Integer, ByVal staffID As Integer,
+                                                    ByVal tableID As Integer, ByVal messageText As String)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub SetAllPropertyBySaleMode(ByVal saleMode As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Function SetCustomerDetailData(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                                     ByVal transactionRow As DataRow) As Object
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub SetPOSComputerPropertyAndPaymentAvailable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                                                    ByVal computerID As Integer, ByVal staffID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub SetPOSMainProperty(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub SetProductNameBaseOnCurrentLanguageID(ByVal langIDFor As CurrentLangIDFor, ByVal productTable As DataTable)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                                           ByVal shopID As Integer, ByVal computerID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub SetStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+    End Class
+
+    Public Class POSLanguageFunction
+
+        ''' <summary>The language the program shows its texts in.</summary>
+        Public Shared POSLangID As Integer
+
+        ''' <summary>Groups of language texts (first argument of GetLanguageText).</summary>
+        Public Enum LanguageGroup
+            FrontEnd = 1
+        End Enum
+
+        ''' <summary>Forms whose texts are looked up with GetLanguageText.</summary>
+        Public Enum LanguageForm
+            frmSelectEditVoidTransactionType
+        End Enum
+
+        ''' <summary>
+        ''' Text number textID of group langGroup in the current language. No language text
+        ''' table is kept here, so the caller's default text is returned.
+        ''' </summary>
+        Public Shared Function GetLanguageText(ByVal langGroup As Integer, ByVal textID As Integer, ByVal defaultText As String) As String
+            Return defaultText
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,156 @@
+' Stand-in for the maker's pRoMiSeUtil library: formatting of dates and text for SQL and
+' display, time comparisons and small parsing helpers, rebuilt from its callers in src/.
+' The SQL literals carry their own quotes: callers write "SaleDate = " & FormatDateForMySQL(d).
+Namespace pRoMiSeUtil
+
+    Public Class pRoMiSeUtil
+
+        ''' <summary>The date as a quoted MySQL date literal: 'yyyy-MM-dd'.</summary>
+        Public Shared Function FormatDateForMySQL(ByVal dateValue As Date) As String
+            Return "'" & dateValue.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture) & "'"
+        End Function
+
+        ''' <summary>The date and time as a quoted MySQL datetime literal: 'yyyy-MM-dd HH:mm:ss'.</summary>
+        Public Shared Function FormatDateTimeForMySQL(ByVal dateTimeValue As Date) As String
+            Return "'" & dateTimeValue.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "'"
+        End Function
+
+        ''' <summary>
+        ''' The date formatted with formatString in the culture named by cultureString (the
+        ''' current culture when cultureString is empty).
+        ''' </summary>
+        Public Shared Function FormatDateTimeForDisplay(ByVal dateValue As Date, ByVal formatString As String, ByVal cultureString As String) As String
+            Dim culture As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
+            If Not String.IsNullOrEmpty(cultureString) Then culture = New Globalization.CultureInfo(cultureString)
+            Return dateValue.ToString(formatString, culture)
+        End Function
+
+        ''' <summary>
+        ''' Text made safe to place between single quotes, in SQL and in DataTable.Select
+        ''' filters: each single quote is doubled.
+        ''' </summary>
+        Public Shared Function ReplaceSuitableStringForSQL(ByVal text As String) As String
+            If text Is Nothing Then Return ""
+            Return text.Replace("'", "''")
+        End Function
+
+        ''' <summary>
+        ''' A SQL value for a text column: NULL for empty text, otherwise the quoted, escaped text.
+        ''' </summary>
+        Public Shared Function ConvertEmptyString(ByVal text As String) As String
+            If String.IsNullOrEmpty(text) Then Return "NULL"
+            Return "'" & ReplaceSuitableStringForSQL(text) & "'"
+        End Function
+
+        ''' <summary>
+        ''' True when the time of day of checkTime lies from startTime to endTime, both included.
+        ''' Only the times count; a range whose end is before its start runs over midnight.
+        ''' </summary>
+        Public Shared Function IsTimeBetween(ByVal checkTime As Date, ByVal startTime As Date, ByVal endTime As Date) As Boolean
+            Dim t As TimeSpan = checkTime.TimeOfDay
+            Dim s As TimeSpan = startTime.TimeOfDay
+            Dim e As TimeSpan = endTime.TimeOfDay
+            If s <= e Then
+                Return t >= s AndAlso t <= e
+            End If
+            Return t >= s OrElse t <= e
+        End Function
+
+        ''' <summary>Compares only the times of day: -1, 0 or 1 as firstTime is before, equal to or after secondTime.</summary>
+        Public Shared Function CompareOnlyTime(ByVal firstTime As Date, ByVal secondTime As Date) As Integer
+            Return TimeSpan.Compare(firstTime.TimeOfDay, secondTime.TimeOfDay)
+        End Function
+
+        ''' <summary>True when the table has a column named fieldName.</summary>
+        Public Shared Function HasFieldInDataTable(ByVal dt As DataTable, ByVal fieldName As String) As Boolean
+            If dt Is Nothing Then Return False
+            Return dt.Columns.Contains(fieldName)
+        End Function
+
+        Public Shared Function GetOperateDay(ByVal serverDateTime As Date, ByVal shopOpenTime As Date, ByVal shopCloseTime As Date) As Date
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetReceiptHeader(ByVal documentTypeHeader As String, ByVal receiptYear As Integer,
+                                                ByVal receiptMonth As Integer, ByVal receiptID As String) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function CreateStringForPrintDepositDeliveryBarCode(ByVal closeComputerID As Integer, ByVal docType As Integer,
+                                                                          ByVal receiptYear As String, ByVal receiptMonth As Integer,
+                                                                          ByVal receiptID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetDataFromStringForPrintDepositDeliveryBarCode(ByVal barCodeString As String, ByRef orderNo As Integer,
+                                                                               ByRef balcony As Integer, ByRef refDate As Integer,
+                                                                               ByRef shopID As Integer, ByRef refMonth As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function CreateTransKeyForSyncLog(ByVal transID As Integer, ByVal transComID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function ExtractTextFromMagneticFormat(ByVal inputText As String, ByVal magneticReaderProperty As Object,
+                                                             ByRef errorText As String) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub ExtractStaffUserNamePasswordTextFromReadingSetting(ByVal extractedText As String, ByVal inputText As String,
+                                                                             ByVal staffBarCodeReaderSetting As Object,
+                                                                             ByRef userName As String, ByRef password As String)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Function MaterialParsingToCodeAmountAndPrice(ByVal barcodeReadingSetting As FrontUtil.clsUtilData.BarcodeReadingSetting_Data,
+                                                                   ByVal barCode As String, ByRef productCode As String,
+                                                                   ByRef amount As Decimal, ByRef price As Decimal) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    ''' <summary>
+    ''' The same helpers as a standard module, for files that import the pRoMiSeUtil namespace
+    ''' (or this module) rather than the pRoMiSeUtil class; the date formatters are also
+    ''' extension methods (someDate.FormatDateTimeForMySQL).
+    ''' </summary>
+    Public Module ExtendedFunction
+
+        <System.Runtime.CompilerServices.Extension()>
+        Public Function FormatDateForMySQL(ByVal dateValue As Date) As String
+            Return pRoMiSeUtil.FormatDateForMySQL(dateValue)
+        End Function
+
+        <System.Runtime.CompilerServices.Extension()>
+        Public Function FormatDateTimeForMySQL(ByVal dateTimeValue As Date) As String
+            Return pRoMiSeUtil.FormatDateTimeForMySQL(dateTimeValue)
+        End Function
+
+        Public Function FormatDateTimeForDisplay(ByVal dateValue As Date, ByVal formatString As String, ByVal cultureString As String) As String
+            Return pRoMiSeUtil.FormatDateTimeForDisplay(dateValue, formatString, cultureString)
+        End Function
+
+        Public Function IsTimeBetween(ByVal checkTime As Date, ByVal startTime As Date, ByVal endTime As Date) As Boolean
+            Return pRoMiSeUtil.IsTimeBetween(checkTime, startTime, endTime)
+        End Function
+
+        Public Function HasFieldInDataTable(ByVal dt As DataTable, ByVal fieldName As String) As Boolean
+            Return pRoMiSeUtil.HasFieldInDataTable(dt, fieldName)
+        End Function
+
+        Public Function ExtractTextFromMagneticFormat(ByVal inputText As String, ByVal magneticReaderProperty As Object,
+                                                      ByRef errorText As String) As String
+            Throw New NotImplementedException()
+        End Function
+
+        Public Function GetReceiptHeader(ByVal documentTypeHeader As String, ByVal resetReceiptType As Integer,
+                                         ByVal receiptYear As Integer, ByVal receiptMonth As Integer,
+                                         ByVal receiptID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+
+    End Module
+
+End Namespace
