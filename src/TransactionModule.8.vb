@@ -297,7 +297,7 @@ Partial Module TransactionModule
 
             'Add Set HistoryOfPrintingBillDetail For Showing Many Print Bill in Price inventory
             If FrontUtil.clsUtilData.POSMainSystemCompany = POSTypeClass.MainSystemForCompany.TORREVIK Then
-                TorreVik_SetHistoryOfPrintBillDetailForReceiptWhenEndDay(clsVariable, FrontUtil.clsUtilData.POSCurrentDate)
+                MyKitchen_SetHistoryOfPrintBillDetailForReceiptWhenEndDay(clsVariable, FrontUtil.clsUtilData.POSCurrentDate)
             End If
 
             '20240628 Comanche Part
@@ -361,7 +361,7 @@ Partial Module TransactionModule
 
         'Add Set HistoryOfPrintingBillDetail For Showing Many Print Bill in Price inventory
         If FrontUtil.clsUtilData.POSMainSystemCompany = POSTypeClass.MainSystemForCompany.TORREVIK Then
-            TorreVik_SetHistoryOfPrintBillDetailForReceiptWhenEndDay(clsVariable, FrontUtil.clsUtilData.POSCurrentDate)
+            MyKitchen_SetHistoryOfPrintBillDetailForReceiptWhenEndDay(clsVariable, FrontUtil.clsUtilData.POSCurrentDate)
         End If
 
     End Sub
@@ -420,7 +420,7 @@ Partial Module TransactionModule
 
         'Add Set HistoryOfPrintingBillDetail For Showing Many Print Bill in Price inventory
         If FrontUtil.clsUtilData.POSMainSystemCompany = POSTypeClass.MainSystemForCompany.TORREVIK Then
-            TorreVik_SetHistoryOfPrintBillDetailForReceiptWhenEndDay(clsVariable, closeSessionDate)
+            MyKitchen_SetHistoryOfPrintBillDetailForReceiptWhenEndDay(clsVariable, closeSessionDate)
         End If
 
         If backupProperty = True Then

@@ -1,8 +1,196 @@
+' Stand-in for the maker's POSCAsianFeature library (the GARLARIA counter-service invoices and member
+' privileges: their web services, their tables, and the data classes the forms fill), rebuilt from its
+' callers in src/.
+' The web-service calls of POSCACFeature are PLAIN STAND-INS: nothing is sent or fetched; each appends one
+' line to the stand-in log (StandInLog, stubs/POSPrintReceiptModule.vb), returns True and leaves its ByRef
+' results as the caller gave them. The GARLARIA_* data classes are real. CACSQL (the project's own SQL on
+' the counter-service and privilege tables) and the JSON test parser are not written yet and throw
+' NotImplementedException.
+
 Namespace POSCAsianFeature
+
+    ''' <summary>One counter-service invoice, as fetched from the counter-service web service.</summary>
     Public Class GARLARIA_InvoiceDetail
+        Public InvoiceID As Integer
+        Public InvoiceProductLevelID As Integer
+        Public InvoiceNo As String = ""
+        Public CustomerName As String = ""
+        Public BusinessPlace As String = ""
+        Public TaxID As String = ""
+        Public ContactEMail As String = ""
+        Public ContactTelephone As String = ""
+        Public InvoiceDate As Date
+        Public NetPrice As Decimal
+        Public InvoiceOrderList As New List(Of GARLARIA_InvoiceOrderDetail)
     End Class
+
+    ''' <summary>One line of a counter-service invoice.</summary>
+    Public Class GARLARIA_InvoiceOrderDetail
+        Public OrderID As Integer
+        Public ServiceType As String = ""
+        Public PaymentDetail As String = ""
+        Public Amount As Decimal
+        Public PricePerUnit As Decimal
+        Public SubTotal As Decimal
+        Public Discount As Decimal
+        Public TotalPrice As Decimal
+        Public IsPrintInReceipt As Boolean
+    End Class
+
+    ''' <summary>A GARLARIA member and the privileges the member holds.</summary>
     Public Class GARLARIA_MemberAndPrivilegeInfo
+        Public MemberID As Integer
+        Public MemberCode As String = ""
+        Public MemberName As String = ""
+        Public Telephone As String = ""
+        Public ExpireDate As Date
+        Public PrivilegeList As New List(Of GARLARIA_MemberPrivilegeData)
     End Class
+
+    ''' <summary>One privilege of a member, with its current balance.</summary>
+    Public Class GARLARIA_MemberPrivilegeData
+        Public PrivilegeRequestID As String = ""
+        Public PrivilegeID As String = ""
+        Public PrivilegeName As String = ""
+        Public ExpireDate As Date
+        Public PrivilegeCurrentAmount As Integer
+    End Class
+
+    ''' <summary>One privilege use, sold as an order of a transaction.</summary>
     Public Class GARLARIA_PrivilegeOrderDetail
+        Public TransactionID As Integer
+        Public ComputerID As Integer
+        Public OrderID As Integer
+        Public SessionID As Integer
+        Public SessionComputerID As Integer
+        Public MemberID As Integer
+        Public MemberCode As String = ""
+        Public PrivilegeRequestID As String = ""
+        Public PrivilegeID As String = ""
+        Public PrivilegeName As String = ""
+        Public ReferenceNo As String = ""
+        Public UseAmount As Integer
+        Public RemainAmount As Integer
+        Public ExpireDate As Date
+
+        Public Shared Function NewGARLARIAPrivilegeOrder(ByVal memberID As Integer, ByVal memberCode As String, ByVal privilegeRequestID As String,
+                                                         ByVal privilegeID As String, ByVal privilegeName As String, ByVal useAmount As Integer,
+                                                         ByVal remainAmount As Integer, ByVal expireDate As Date) As GARLARIA_PrivilegeOrderDetail
+            Dim newOrder As New GARLARIA_PrivilegeOrderDetail
+            newOrder.MemberID = memberID
+            newOrder.MemberCode = memberCode
+            newOrder.PrivilegeRequestID = privilegeRequestID
+            newOrder.PrivilegeID = privilegeID
+            newOrder.PrivilegeName = privilegeName
+            newOrder.UseAmount = useAmount
+            newOrder.RemainAmount = remainAmount
+            newOrder.ExpireDate = expireDate
+            Return newOrder
+        End Function
     End Class
+
+    ''' <summary>The counter-service and member-privilege web services.</summary>
+    Public Class POSCACFeature
+
+        ''' <summary>Stand-in: fetches nothing; returns True with invoiceDetail and errorText as the caller gave them.</summary>
+        Public Shared Function GetCounterServiceInvoiceDetailFromWebService(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                                            ByVal invoiceNo As String, ByRef invoiceDetail As GARLARIA_InvoiceDetail,
+                                                                            ByRef errorText As String) As Boolean
+            StandInLog.Write("POSCACFeature.GetCounterServiceInvoiceDetailFromWebService", "InvoiceNo=" & invoiceNo)
+            Return True
+        End Function
+
+        ''' <summary>Stand-in: sends nothing; returns True with resultText as the caller gave it.</summary>
+        Public Shared Function SendCounterServiceInvoiceDetailToWebService(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                                           ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal receiptNo As String,
+                                                                           ByVal paymentDetailList As List(Of POSTypeClass.PaymentDetail_Data),
+                                                                           ByRef resultText As String) As Boolean
+            StandInLog.Write("POSCACFeature.SendCounterServiceInvoiceDetailToWebService", StandInLog.Fields(transDetail, "TransactionID", "ComputerID"),
+                             "ReceiptNo=" & receiptNo, "Payments=" & If(paymentDetailList Is Nothing, 0, paymentDetailList.Count))
+            Return True
+        End Function
+
+        ''' <summary>Fills invoiceDetail from the invoice and invoice-order JSON texts of the test boxes.</summary>
+        Public Shared Sub SendCounterServiceTextToJSon(ByVal invoiceJsonText As String, ByVal invoiceOrderJsonText As String, ByRef invoiceDetail As GARLARIA_InvoiceDetail)
+            Throw New NotImplementedException()
+        End Sub
+
+        ''' <summary>Stand-in: sends nothing; returns True with errorText as the caller gave it.</summary>
+        Public Shared Function SendUseMemberPrivilege(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                      ByVal usePrivilegeList As List(Of GARLARIA_PrivilegeOrderDetail), ByRef errorText As String) As Boolean
+            StandInLog.Write("POSCACFeature.SendUseMemberPrivilege", "Privileges=" & If(usePrivilegeList Is Nothing, 0, usePrivilegeList.Count))
+            Return True
+        End Function
+
+        ''' <summary>Stand-in: searches nothing; returns True with memberInfo and errorText as the caller gave them.</summary>
+        Public Shared Function SearchGARLARIAMemberInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                        ByRef memberInfo As GARLARIA_MemberAndPrivilegeInfo, ByRef errorText As String) As Boolean
+            StandInLog.Write("POSCACFeature.SearchGARLARIAMemberInfo")
+            Return True
+        End Function
+
+        ''' <summary>Stand-in: fetches nothing; returns True with memberInfo and errorText as the caller gave them.</summary>
+        Public Shared Function GetGARLARIAMemberInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberCode As String,
+                                                     ByRef memberInfo As GARLARIA_MemberAndPrivilegeInfo, ByRef errorText As String) As Boolean
+            StandInLog.Write("POSCACFeature.GetGARLARIAMemberInfo", "MemberCode=" & memberCode)
+            Return True
+        End Function
+
+    End Class
+
+    ''' <summary>SQL on the counter-service invoice and member-privilege tables.</summary>
+    Public Class CACSQL
+
+        ''' <summary>The POS products mapped to counter-service invoices (ProductID, ProductCode, ProductName, ProductName1, VATType ...).</summary>
+        Public Shared Function GetMappingInvoiceProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection) As DataTable
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function GetNewCounterServiceID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                      ByVal sqlTrans As MySqlTransaction, ByVal invoiceProductLevelID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub AddCounterServiceInvoiceDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal sqlTrans As MySqlTransaction,
+                                                         ByVal invoiceID As Integer, ByVal invoiceProductLevelID As Integer,
+                                                         ByVal transactionID As Integer, ByVal computerID As Integer,
+                                                         ByVal sessionID As Integer, ByVal sessionComputerID As Integer, ByVal saleDate As String,
+                                                         ByVal invoiceNo As String, ByVal customerName As String, ByVal businessPlace As String,
+                                                         ByVal taxID As String, ByVal contactEMail As String, ByVal contactTelephone As String,
+                                                         ByVal invoiceDate As String, ByVal netPrice As Decimal, ByVal paidStaffID As Integer,
+                                                         ByVal invoicePayDate As String)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub AddCounterServiceInvoiceOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal sqlTrans As MySqlTransaction,
+                                                              ByVal invoiceOrderTableInfo As DataTable, ByVal invoiceID As Integer,
+                                                              ByVal invoiceProductLevelID As Integer, ByVal orderID As Integer,
+                                                              ByVal serviceType As String, ByVal paymentDetail As String, ByVal amount As Decimal,
+                                                              ByVal pricePerUnit As Decimal, ByVal subTotal As Decimal, ByVal discount As Decimal,
+                                                              ByVal totalPrice As Decimal, ByVal isPrintInReceipt As Boolean)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub DeleteCounterServiceInvoiceDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                            ByVal invoiceID As Integer, ByVal invoiceProductLevelID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub AddMemberPrivilegeUseDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal sqlTrans As MySqlTransaction,
+                                                      ByVal transactionID As Integer, ByVal computerID As Integer, ByVal orderID As Integer,
+                                                      ByVal sessionID As Integer, ByVal sessionComputerID As Integer, ByVal memberID As Integer,
+                                                      ByVal memberCode As String, ByVal privilegeRequestID As String, ByVal privilegeID As String,
+                                                      ByVal privilegeName As String, ByVal saleDate As String, ByVal shopID As Integer,
+                                                      ByVal referenceNo As String, ByVal useAmount As Integer, ByVal remainAmount As Integer,
+                                                      ByVal expireDate As String, ByVal staffID As Integer, ByVal insertDateTime As String)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub DeleteMemberPrivilegeUseDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                         ByVal transactionID As Integer, ByVal computerID As Integer, ByVal orderID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+    End Class
+
 End Namespace

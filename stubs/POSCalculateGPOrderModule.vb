@@ -1,0 +1,25 @@
+' Stand-in for the maker's POSCalculateGPOrderModule library (sale and gross-profit figures of each order
+' line), rebuilt from its callers in src/.
+' This is the project's own computation, not a device or another system: it is not written yet and throws
+' NotImplementedException.
+
+Namespace POSCalculateGPOrderModule
+
+    Public Class POSCalculateGPOrder
+
+        Public Shared Function CalculateOrderDetailForGP(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                         ByVal transactionID As Integer, ByVal computerID As Integer, ByVal saleDate As Date,
+                                                         ByVal shopID As Integer, ByVal shopVAT As Decimal, ByVal serviceCharge As Decimal,
+                                                         ByVal serviceChargeType As Integer, ByVal isFrontTable As Boolean,
+                                                         ByRef resultText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Function CheckAndReCalculateForMissingGP(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                               ByVal saleDate As Date, ByVal shopID As Integer, ByRef resultText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+End Namespace
