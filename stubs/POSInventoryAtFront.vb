@@ -1,0 +1,41 @@
+' Stand-in for the maker's POSInventoryAtFront library: stock documents made at the front end
+' (daily/weekly stock counts at end of day, average cost for stock-only payments, count of
+' unapproved stock counts), rebuilt from its callers in src/. Only the members src/ calls are
+' declared.
+Namespace POSInventoryAtFront
+
+    Public Class POSInventoryAtFront
+
+        Private ReadOnly _dbUtil As POSMySQL.POSControl.CDBUtil
+        Private ReadOnly _conn As MySqlConnection
+
+        Public Sub New(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection)
+            _dbUtil = dbUtil
+            _conn = conn
+        End Sub
+
+        Public Function AutoDailyWeeklyStockCountMaterial(ByVal stockDate As Date, ByVal inventoryID As Integer, ByRef resultText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Function AutoCreateDailyWeeklyStockCountForMajor(ByVal stockDate As Date, ByVal shopID As Integer, ByRef resultText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        ''' <summary>documentNoList and stockInventoryIDList are comma-separated lists.</summary>
+        Public Function SetAvgCostIntoDocDetailForStockOnlyPayment(ByVal documentNoList As String, ByVal saleDate As Date,
+                                                                   ByVal stockInventoryIDList As String, ByRef resultText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Function GetNumberAlertNotApproveStockCountDocument() As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+    ''' <summary>Imported by src/POSTransactionSQL.9.vb; nothing of it is called.</summary>
+    Public Class clsInventoryAtFront
+    End Class
+
+End Namespace

@@ -1,0 +1,53 @@
+' Stand-in for the maker's POSRedeemPoint library: member reward points (total, redeem dialog,
+' points on activation, offline member for reward) and prepaid cards, rebuilt from its callers
+' in src/. Only the members src/ calls are declared.
+Namespace POSRedeemPoint
+
+    Public Class POSRewardAndRedeemPoint
+
+        Public Shared Function MemberTotalRewardPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As Decimal
+            Throw New NotImplementedException()
+        End Function
+
+        ''' <summary>Redeem dialog; memberID 0 opens it with no member.</summary>
+        Public Shared Sub RedeemPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Sub Prepaid_ManagePrepaidInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Function Prepaid_CheckCanPayTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                              ByVal transDetail As POSTypeClass.Data_TransactionDetail) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub SetOffLineMemberForCalculateRewardPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                                  ByVal transactionID As Integer, ByVal computerID As Integer,
+                                                                  ByVal memberCode As String, ByVal shopID As Integer, ByVal staffID As Integer,
+                                                                  ByVal updateComputerID As Integer, ByVal reasonText As String)
+            Throw New NotImplementedException()
+        End Sub
+
+        Public Shared Function InsertRewardPointWhenActivateMembner(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                                    ByVal shopID As Integer, ByVal memberID As Integer, ByVal updateStaffID As Integer,
+                                                                    ByVal updateDateTime As String, ByVal computerID As Integer,
+                                                                    ByVal rewardPoint As Decimal, ByRef returnRewardPoint As Decimal,
+                                                                    ByRef resultText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+
+        Public Shared Sub VoidHoldPaymentByRedeemWhenEndDay(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
+                                                            ByVal sessionDate As Date, ByVal shopID As Integer, ByVal staffID As Integer,
+                                                            ByVal computerID As Integer)
+            Throw New NotImplementedException()
+        End Sub
+
+    End Class
+
+    ''' <summary>Imported by src/ManageTransactionForWebServiceModule.vb; nothing of it is called.</summary>
+    Public Class POSRedeemPoint
+    End Class
+
+End Namespace
