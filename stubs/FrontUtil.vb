@@ -78,6 +78,8 @@ Namespace FrontUtil
         Public Shared POSFunction As ProgramFunction
         Public Shared POSFrontProgramFor As ProgramFor
         Public Shared POSMainSystemCompany As POSTypeClass.MainSystemForCompany
+        ''' <summary>Main-system company type of the Chinese head-office system: no MainSystemForCompany member carries it.</summary>
+        Public Const POSMainSystemCompanyType_Chinese As Integer = 100
 
         '==== Property rows and tables (filled from the database) ==============================
 
@@ -109,6 +111,8 @@ Namespace FrontUtil
         Public Shared POS2ReceiptAccountType As POSTypeClass.ReceiptAccountType
         Public Shared POSCloneTransactionType As POSTypeClass.CloneTransactionType
         Public Shared POSCreateReferenceNoForTransaction As Integer
+        ''' <summary>0 prints receipts in full; above 0 only what is flagged for the small receipt.</summary>
+        Public Shared POSPrintFunction As Integer
         Public Shared POSBuffet_AddOrderAfterPaidTransaction As Integer
         Public Shared POSBuffet_SaveNoCustomerByBuffetProductType As Integer
         Public Shared POSExportMemberTextFileWhenFinishPayment As Integer

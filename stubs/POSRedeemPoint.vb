@@ -5,6 +5,10 @@ Namespace POSRedeemPoint
 
     Public Class POSRewardAndRedeemPoint
 
+        Public Shared Function SetTransactionIDForDiscountFromRedeem(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+
         Public Shared Function MemberTotalRewardPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As Decimal
             Throw New NotImplementedException()
         End Function

@@ -96,6 +96,13 @@ Namespace POSSessionModule
     ''' End-of-day session settings, read from the SessionEndDayPropertyData program property text
     ''' (TransactionModule.CheckCanEndDay).
     ''' </summary>
+    ''' <summary>Program property keys of the session module.</summary>
+    Public Class POSProgramPropertyEnum
+        Public Enum SmallmartProgramKeyEnum
+            SessionEndDayPropertyData
+        End Enum
+    End Class
+
     Public Class SessionEndDayProperty_Data
 
         ''' <summary>Which stock count must exist before the day may end. 0 is left for "no

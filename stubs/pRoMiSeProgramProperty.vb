@@ -7,6 +7,11 @@ Namespace pRoMiSeProgramProperty
 
     Public Class ProgramPropertyFunction
 
+        ''' <summary>Program property IDs read by name.</summary>
+        Public Enum ProgramPropertyType
+            AllowToCollectCreditCardDataWhenPayOrder
+        End Enum
+
         ''' <summary>Program property numbers named by their callers.</summary>
         Public Enum PROGRAM_PROPERTY_ID
             minimumStockOption

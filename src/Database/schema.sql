@@ -1,0 +1,1366 @@
+-- Schema for the POSMainManageTransaction SQL in src/*.vb (MariaDB 10.11): every table and column it reads or writes.
+
+CREATE TABLE IF NOT EXISTS `ComputerAccess` (
+  `ProductLevelID` INT NULL DEFAULT 0,
+  `StockToInvID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ComputerName` (
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `ComputerName` VARCHAR(100) NULL,
+  `POSFunction` INT NULL DEFAULT 0,
+  `CashierComputerIDForiOrder` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Delivery_DispatcherTaskLinkFront` (
+  `TaskID` VARCHAR(50) NOT NULL DEFAULT '',
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `DeliveryDate` DATE NULL,
+  `DispatchID` INT NULL DEFAULT 0,
+  `InsertDateTime` DATETIME NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TaskID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Delivery_TransferInTransactionFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `FromShopID` INT NULL DEFAULT 0,
+  `TransferOutName` VARCHAR(100) NULL,
+  `TransferOutTelephone` VARCHAR(100) NULL,
+  `TransferOutMobile` VARCHAR(100) NULL,
+  `TransferOutNote` TEXT NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Delivery_TransferOutTransactionFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `SendTime` DATETIME NULL,
+  `SendToStatus` INT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `ToShopID` INT NULL DEFAULT 0,
+  `TransferOutMobile` VARCHAR(100) NULL,
+  `TransferOutName` VARCHAR(100) NULL,
+  `TransferOutNote` TEXT NULL,
+  `TransferOutTelephone` VARCHAR(100) NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "DeliveryTransactionNumberTemp" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `DeliveryTransactionNumberTemp1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `TransactionName` VARCHAR(100) NULL,
+  `QueueName` VARCHAR(20) NULL,
+  `MemberID` INT NOT NULL,
+  `SaleDate` DATE NULL,
+  `TotalAmount` DECIMAL(18,4),
+  `SalePrice` DECIMAL(18,4),
+  `ReceiptTotalAmount` DECIMAL(18,4),
+  `ReceiptPayPrice` DECIMAL(18,4),
+  `ServiceCharge` DECIMAL(18,4),
+  `ServiceChargeVAT` DECIMAL(18,4),
+  `OtherIncome` DECIMAL(18,4),
+  `OtherIncomeVAT` DECIMAL(18,4),
+  `TransactionExcludeVAT` DECIMAL(18,4),
+  `TransactionStatusID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DeliveryTransactionNumberTemp2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `TransactionName` VARCHAR(100) NULL,
+  `QueueName` VARCHAR(20) NULL,
+  `MemberID` INT NOT NULL,
+  `SaleDate` DATE NULL,
+  `TotalAmount` DECIMAL(18,4),
+  `SalePrice` DECIMAL(18,4),
+  `ReceiptTotalAmount` DECIMAL(18,4),
+  `ReceiptPayPrice` DECIMAL(18,4),
+  `ServiceCharge` DECIMAL(18,4),
+  `ServiceChargeVAT` DECIMAL(18,4),
+  `OtherIncome` DECIMAL(18,4),
+  `OtherIncomeVAT` DECIMAL(18,4),
+  `TransactionExcludeVAT` DECIMAL(18,4),
+  `TransactionStatusID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "DeliveryTransactionTemp" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `DeliveryTransactionTemp1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `TransactionName` VARCHAR(100) NULL,
+  `QueueName` VARCHAR(20) NULL,
+  `MemberID` INT NOT NULL,
+  `SaleDate` DATE NULL,
+  `TotalAmount` DECIMAL(18,4),
+  `SalePrice` DECIMAL(18,4),
+  `ReceiptTotalAmount` DECIMAL(18,4),
+  `ReceiptPayPrice` DECIMAL(18,4),
+  `ServiceCharge` DECIMAL(18,4),
+  `ServiceChargeVAT` DECIMAL(18,4),
+  `OtherIncome` DECIMAL(18,4),
+  `OtherIncomeVAT` DECIMAL(18,4),
+  `TransactionExcludeVAT` DECIMAL(18,4),
+  `TransactionStatusID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DeliveryTransactionTemp2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `TransactionName` VARCHAR(100) NULL,
+  `QueueName` VARCHAR(20) NULL,
+  `MemberID` INT NOT NULL,
+  `SaleDate` DATE NULL,
+  `TotalAmount` DECIMAL(18,4),
+  `SalePrice` DECIMAL(18,4),
+  `ReceiptTotalAmount` DECIMAL(18,4),
+  `ReceiptPayPrice` DECIMAL(18,4),
+  `ServiceCharge` DECIMAL(18,4),
+  `ServiceChargeVAT` DECIMAL(18,4),
+  `OtherIncome` DECIMAL(18,4),
+  `OtherIncomeVAT` DECIMAL(18,4),
+  `TransactionExcludeVAT` DECIMAL(18,4),
+  `TransactionStatusID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DepositOrderCommentDetailLink` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `Amount` DECIMAL(18,4) NULL DEFAULT 0,
+  `CommentForOrderID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0,
+  `ProductCode` VARCHAR(100) NULL,
+  `ProductID` INT NULL DEFAULT 0,
+  `ProductSetType` INT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DepositOrderDetail` (
+  `DepositOrderID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `Amount` DECIMAL(18,4) NULL DEFAULT 0,
+  `HasServiceCharge` TINYINT NULL DEFAULT 0,
+  `OtherProductName` VARCHAR(100) NULL,
+  `Price` DECIMAL(18,4) NULL DEFAULT 0,
+  `ProductID` INT NULL DEFAULT 0,
+  `ProductSetType` INT NULL DEFAULT 0,
+  `PromotionNPriceID` INT NULL DEFAULT 0,
+  `PromotionPriceID` INT NULL DEFAULT 0,
+  `SalePrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalRetailPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `VATType` INT NULL DEFAULT 0,
+  `VoidStaffID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`DepositOrderID`, `TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DepositOrderProductLinkDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `AmountInFlexiblePerUnit` DECIMAL(18,4) NULL DEFAULT 0,
+  `CommissionPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `CommissionPriceVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0,
+  `OrderLinkID` INT NULL DEFAULT 0,
+  `PGroupID` INT NULL DEFAULT 0,
+  `ProductID` INT NULL DEFAULT 0,
+  `SetGroupNo` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DepositOrderPromotionDiscountDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `DiscountNo` INT NULL DEFAULT 0,
+  `DiscountPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `TypeID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DepositPayByvoucher` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `AuthorizeReason` TEXT NULL,
+  `AuthorizeStaffID` INT NULL DEFAULT 0,
+  `CouponVoucherNo` VARCHAR(50) NULL,
+  `IsSale` TINYINT NULL DEFAULT 0,
+  `OriginalAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PriceGroupID` INT NULL DEFAULT 0,
+  `ReferenceNo` VARCHAR(50) NULL,
+  `TypeID` INT NULL DEFAULT 0,
+  `UsedAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `VoucherID` INT NULL DEFAULT 0,
+  `VoucherTypeID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DepositSkipTransaction` (
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `SkipNumber` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- DepositTransaction: no ReceiptYear/ReceiptMonth/ReceiptID/CloseComputerID/DocType/SaleMode: only the docType-61 barcode lookup reads them, and they would make SearchListOfDepositByDate's ORDER BY ReceiptYear ambiguous with ddt.*.
+CREATE TABLE IF NOT EXISTS `DepositTransaction` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CanDiscountWhenPickup` TINYINT NULL DEFAULT 0,
+  `DepositDate` DATE NULL,
+  `DepositPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `DepositStatus` INT NULL DEFAULT 0,
+  `DepositToComputerID` INT NULL DEFAULT 0,
+  `DepositToTransactionID` INT NULL DEFAULT 0,
+  `InsertDate` DATETIME NULL,
+  `InsertStaffID` INT NULL DEFAULT 0,
+  `MemberID` INT NULL DEFAULT 0,
+  `OtherIncome` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherIncomeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `PickupDate` DATE NULL,
+  `PickupTime` DATETIME NULL,
+  `ReferenceNo` VARCHAR(50) NULL,
+  `SalePrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceCharge` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceChargePercent` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceChargeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `TransactionExcludeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `TransactionName` VARCHAR(100) NULL,
+  `TransactionNote` TEXT NULL,
+  `UpdateDate` DATETIME NULL,
+  `UpdateStaffID` INT NULL DEFAULT 0,
+  `VATPercent` DECIMAL(18,4) NULL DEFAULT 0,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Document` (
+  `DocumentID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `DocumentDate` DATE NULL,
+  `DocumentStatus` INT NULL DEFAULT 0,
+  `DocumentTypeID` INT NULL DEFAULT 0,
+  `ProductLevelID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`DocumentID`, `ShopID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `DocumentType` (
+  `DocumentTypeID` INT NOT NULL DEFAULT 0,
+  `LangID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `DocumentTypeHeader` VARCHAR(20) NULL,
+  PRIMARY KEY (`DocumentTypeID`, `LangID`, `ShopID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `EPrintReceiptTransactionDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `ReceiptNumber` VARCHAR(50) NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `EVoucher_PurchaseVoucherDetailFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `EVoucher_UseInfoFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `HistoryOfChangeDetailSubmitOrder` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `ChangeDateTime` DATETIME NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- HistoryOfMoveOrderDetail: only locked in src; rows come from POSDBSQLFront InsertMoveOrderHistory, columns follow its arguments.
+CREATE TABLE IF NOT EXISTS `HistoryOfMoveOrderDetail` (
+  `FromTransactionID` INT NULL DEFAULT 0,
+  `FromComputerID` INT NULL DEFAULT 0,
+  `FromOrderDetailID` INT NULL DEFAULT 0,
+  `FromTableID` INT NULL DEFAULT 0,
+  `ProductID` INT NULL DEFAULT 0,
+  `OtherFoodName` VARCHAR(100) NULL,
+  `FromAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `Price` DECIMAL(18,4) NULL DEFAULT 0,
+  `ToTransactionID` INT NULL DEFAULT 0,
+  `ToComputerID` INT NULL DEFAULT 0,
+  `ToOrderDetailID` INT NULL DEFAULT 0,
+  `ToTableID` INT NULL DEFAULT 0,
+  `ToAmountBeforeMove` DECIMAL(18,4) NULL DEFAULT 0,
+  `MoveAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `MoveStaffID` INT NULL DEFAULT 0,
+  `MoveComputerID` INT NULL DEFAULT 0,
+  `SubmitOrderDateTime` DATETIME NULL,
+  `MoveDateTime` DATETIME NULL,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `MoveReason` TEXT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `HistoryOfPrintBillDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `FrontFunctionID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `HistoryTableNoForOrder` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `HistoryTrack` INT NULL DEFAULT 0,
+  `TableNo` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- InventoryView: read with Select * (InventoryID, InventoryName); a plain table here.
+CREATE TABLE IF NOT EXISTS `InventoryView` (
+  `InventoryID` INT NOT NULL DEFAULT 0,
+  `InventoryName` VARCHAR(100) NULL,
+  PRIMARY KEY (`InventoryID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetail` (
+  `KDSDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetailFront` (
+  `KDSDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `KDSTransactionDetail` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CancelDateTime` DATETIME NULL,
+  `CancelStaffID` INT NULL DEFAULT 0,
+  `FinishDateTime` DATETIME NULL,
+  `FinishStaffID` INT NULL DEFAULT 0,
+  `KDSStatus` INT NULL DEFAULT 0,
+  `PickupDateTime` DATETIME NULL,
+  `PickupStaffID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `StartDateTime` DATETIME NULL,
+  `StartStaffID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `KDSTransactionDetailFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CancelDateTime` DATETIME NULL,
+  `CancelStaffID` INT NULL DEFAULT 0,
+  `FinishDateTime` DATETIME NULL,
+  `FinishStaffID` INT NULL DEFAULT 0,
+  `KDSStatus` INT NULL DEFAULT 0,
+  `PickupDateTime` DATETIME NULL,
+  `PickupStaffID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `StartDateTime` DATETIME NULL,
+  `StartStaffID` INT NULL DEFAULT 0,
+  `TransactionName` VARCHAR(100) NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Log_SyncTranFront` (
+  `LogID` VARCHAR(50) NOT NULL DEFAULT '',
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `InsertDate` DATETIME NULL,
+  `LogNote` TEXT NULL,
+  `LogSyncType` INT NULL DEFAULT 0,
+  `SyncStatus` INT NULL DEFAULT 0,
+  `TranKey` VARCHAR(50) NULL,
+  PRIMARY KEY (`LogID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `MaxRecordOrderTransactionID` (
+  `MaxRecordID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MaxTransactionNo: only locked (LOCK TABLE) in src; columns are a minimal placeholder.
+CREATE TABLE IF NOT EXISTS `MaxTransactionNo` (
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `MaxTransactionID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Members` (
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `MemberCode` VARCHAR(100) NULL,
+  `MemberFirstName` VARCHAR(100) NULL,
+  `MemberLastName` VARCHAR(100) NULL,
+  PRIMARY KEY (`MemberID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "MoveOrderCommentLink" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `MoveOrderCommentLink1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `CommentForOrderID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewCommentForOrderID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `MoveOrderCommentLink2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `CommentForOrderID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewCommentForOrderID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "MoveOrderLink" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `MoveOrderLink1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `OrderLinkID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewOrderLinkID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `MoveOrderLink2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `OrderLinkID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewOrderLinkID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "MoveReturnProductLink" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `MoveReturnProductLink1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `ReturnFromOrderDetailID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewReturnFromOrderDetailID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `MoveReturnProductLink2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `ReturnFromOrderDetailID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewReturnFromOrderDetailID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "MoveTransactionOrderCommentLink" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `MoveTransactionOrderCommentLink1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `CommentForOrderID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewCommentForOrderID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `MoveTransactionOrderCommentLink2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `CommentForOrderID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewCommentForOrderID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Per-terminal table, name built at run time as "MoveTransactionOrderLink" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
+CREATE TABLE IF NOT EXISTS `MoveTransactionOrderLink1` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `OrderLinkID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewOrderLinkID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `MoveTransactionOrderLink2` (
+  `TransactionID` INT NOT NULL,
+  `ComputerID` INT NOT NULL,
+  `OrderDetailID` INT NOT NULL,
+  `OrderLinkID` INT NOT NULL,
+  `NewTransactionID` INT NOT NULL,
+  `NewComputerID` INT NOT NULL,
+  `NewOrderDetailID` INT NOT NULL,
+  `NewOrderLinkID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderBookRecordFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderBookNo` VARCHAR(50) NULL,
+  `OrderDetailID` INT NULL DEFAULT 0,
+  `OrderNumber` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderCommentLinkFront` (
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CommentForOrderID` INT NOT NULL DEFAULT 0,
+  `Amount` DECIMAL(18,4) NULL DEFAULT 0,
+  `ProductCode` VARCHAR(100) NULL,
+  `ProductID` INT NULL DEFAULT 0,
+  `ProductSetType` INT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`, `CommentForOrderID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderDetailFront` (
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `Amount` DECIMAL(18,4) NULL DEFAULT 0,
+  `Comment` TEXT NULL,
+  `DiscountAllow` TINYINT NULL DEFAULT 0,
+  `DurationTime` INT NULL DEFAULT 0,
+  `HasServiceCharge` TINYINT NULL DEFAULT 0,
+  `LastComputerID` INT NULL DEFAULT 0,
+  `LastTransactionID` INT NULL DEFAULT 0,
+  `MinimumPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `NoPrintBill` INT NULL DEFAULT 0,
+  `OrderComputerID` INT NULL DEFAULT 0,
+  `OrderStaffID` INT NULL DEFAULT 0,
+  `OrderStatusID` INT NULL DEFAULT 0,
+  `OrderTableID` INT NULL DEFAULT 0,
+  `OtherFoodName` VARCHAR(100) NULL,
+  `OtherProductGroupID` INT NULL DEFAULT 0,
+  `Price` DECIMAL(18,4) NULL DEFAULT 0,
+  `PrinterID` VARCHAR(100) NULL,
+  `PrintGroup` INT NULL DEFAULT 0,
+  `PrintStatus` INT NULL DEFAULT 0,
+  `ProductID` INT NULL DEFAULT 0,
+  `ProductSetType` INT NULL DEFAULT 0,
+  `PromotionNPriceID` INT NULL DEFAULT 0,
+  `PromotionPriceID` INT NULL DEFAULT 0,
+  `RetailPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `SaleMode` INT NULL DEFAULT 0,
+  `SubmitOrderDateTime` DATETIME NULL,
+  `SubRoomID` INT NULL DEFAULT 0,
+  `VATType` INT NULL DEFAULT 0,
+  `VoidStaffID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderDetailOrderAPIFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderDetailPriceCalculateTemp` (
+  `OrderID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CalculatePrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `CouponDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `EachProductOtherDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `FoodAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `FoodRetailPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `FoodTotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `MemberDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherPercentDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PricePromotionDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `StaffDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `VoucherDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  PRIMARY KEY (`OrderID`, `TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderDetailPriceOtherDiscountTemp` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderDiscountDetailFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderPrepaidTopupInfoFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderPrintNoRecordFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetailFront` (
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `OrderLinkID` INT NOT NULL DEFAULT 0,
+  `AmountInFlexiblePerUnit` DECIMAL(18,4) NULL DEFAULT 0,
+  `CommissionPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `CommissionPriceVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `PGroupID` INT NULL DEFAULT 0,
+  `ProductID` INT NULL DEFAULT 0,
+  `SetGroupNo` INT NULL DEFAULT 0,
+  PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`, `OrderLinkID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderPromotionDiscountDetailFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderReturnProductLinkTemp` (
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `ReturnFromOrderDetailID` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`, `ReturnFromOrderDetailID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderStaffDetailFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `DurationTime` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderTransaction: same columns as OrderTransactionFront (read through the same Select * code).
+CREATE TABLE IF NOT EXISTS `OrderTransaction` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `AlreadyExportToHQ` TINYINT NULL DEFAULT 0,
+  `BeginTime` DATETIME NULL,
+  `CalculateProductFromMainPrice` TINYINT NULL DEFAULT 0,
+  `CallForCheckBill` INT NULL DEFAULT 0,
+  `CloseComputerID` INT NULL DEFAULT 0,
+  `CloseTime` DATETIME NULL,
+  `CommStaffID` INT NULL DEFAULT 0,
+  `CurrentAccessComputer` INT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `DocType` INT NULL DEFAULT 0,
+  `EndTime` DATETIME NULL,
+  `FromDepositComputerID` INT NULL DEFAULT 0,
+  `FromDepositTransactionID` INT NULL DEFAULT 0,
+  `HasOrder` TINYINT NULL DEFAULT 0,
+  `IsFromOtherTransaction` TINYINT NULL DEFAULT 0,
+  `IsSplitTransaction` TINYINT NULL DEFAULT 0,
+  `MemberDiscountID` INT NULL DEFAULT 0,
+  `MemberPriceGroupID` INT NULL DEFAULT 0,
+  `NoCustomer` INT NULL DEFAULT 0,
+  `NoCustomerWhenOpen` INT NULL DEFAULT 0,
+  `NoPrintBillDetail` INT NULL DEFAULT 0,
+  `OpenStaffID` INT NULL DEFAULT 0,
+  `OpenTime` DATETIME NULL,
+  `OtherAmountDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherIncome` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherIncomeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherPercentDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PaidTime` DATETIME NULL,
+  `PrintBeginTime` INT NULL DEFAULT 0,
+  `PrintWarningTime` DATETIME NULL,
+  `QueueName` VARCHAR(20) NULL,
+  `ReceiptID` INT NULL DEFAULT 0,
+  `ReceiptMonth` INT NULL DEFAULT 0,
+  `ReceiptPayPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `ReceiptTotalAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `ReceiptYear` INT NULL DEFAULT 0,
+  `ReferenceNo` VARCHAR(50) NULL,
+  `ReserveStaffID` INT NULL DEFAULT 0,
+  `ReserveTime` DATETIME NULL,
+  `SaleDate` DATE NULL,
+  `SaleMode` INT NULL DEFAULT 0,
+  `ServiceCharge` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceChargeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `StaffDiscountID` INT NULL DEFAULT 0,
+  `StaffPriceGroupID` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `TransactionAdditionalType` INT NULL DEFAULT 0,
+  `TransactionExcludeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `TransactionName` VARCHAR(100) NULL,
+  `TransactionNote` TEXT NULL,
+  `TransactionStatusID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  `VoidReason` TEXT NULL,
+  `VoidStaffID` INT NULL DEFAULT 0,
+  `VoidTime` DATETIME NULL,
+  `PaidStaffID` INT NULL DEFAULT 0,
+  `BillDetailReferenceNo` INT NULL DEFAULT 0,
+  `SessionID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderTransactionCreditCardDetailTemp` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderTransactionDeliveryDetail: same columns as OrderTransactionDeliveryDetailFront (UNION of od.*).
+CREATE TABLE IF NOT EXISTS `OrderTransactionDeliveryDetail` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CompleteTime` DATETIME NULL,
+  `DeliveryProvince` INT NULL DEFAULT 0,
+  `DispatchID` INT NULL DEFAULT 0,
+  `DispatchTime` DATETIME NULL,
+  `MemberID` INT NULL DEFAULT 0,
+  `OrderDateTime` DATETIME NULL,
+  `SourceID` INT NULL DEFAULT 0,
+  `ToCustomerTime` DATETIME NULL,
+  `TotalTaskForDispatcher` INT NULL DEFAULT 0,
+  `DeliveryCustomerID` INT NULL DEFAULT 0,
+  `DeliveryAddressName` VARCHAR(100) NULL,
+  `DeliveryAddressArea` VARCHAR(100) NULL,
+  `DeliveryDistrict` VARCHAR(100) NULL,
+  `DeliveryStatus` INT NULL DEFAULT 0,
+  `QuoteTime` INT NULL DEFAULT 0,
+  `DeliveryAddress1` VARCHAR(100) NULL,
+  `DeliveryAddress2` VARCHAR(100) NULL,
+  `DeliveryCity` VARCHAR(100) NULL,
+  `DeliveryMobile` VARCHAR(100) NULL,
+  `DeliveryNote` TEXT NULL,
+  `DeliveryTelephone` VARCHAR(100) NULL,
+  `DeliveryZipCode` VARCHAR(100) NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderTransactionDeliveryDetailFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CompleteTime` DATETIME NULL,
+  `DeliveryProvince` INT NULL DEFAULT 0,
+  `DispatchID` INT NULL DEFAULT 0,
+  `DispatchTime` DATETIME NULL,
+  `MemberID` INT NULL DEFAULT 0,
+  `OrderDateTime` DATETIME NULL,
+  `SourceID` INT NULL DEFAULT 0,
+  `ToCustomerTime` DATETIME NULL,
+  `TotalTaskForDispatcher` INT NULL DEFAULT 0,
+  `DeliveryCustomerID` INT NULL DEFAULT 0,
+  `DeliveryAddressName` VARCHAR(100) NULL,
+  `DeliveryAddressArea` VARCHAR(100) NULL,
+  `DeliveryDistrict` VARCHAR(100) NULL,
+  `DeliveryStatus` INT NULL DEFAULT 0,
+  `QuoteTime` INT NULL DEFAULT 0,
+  `DeliveryAddress1` VARCHAR(100) NULL,
+  `DeliveryAddress2` VARCHAR(100) NULL,
+  `DeliveryCity` VARCHAR(100) NULL,
+  `DeliveryMobile` VARCHAR(100) NULL,
+  `DeliveryNote` TEXT NULL,
+  `DeliveryTelephone` VARCHAR(100) NULL,
+  `DeliveryZipCode` VARCHAR(100) NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderTransactionFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `AlreadyExportToHQ` TINYINT NULL DEFAULT 0,
+  `BeginTime` DATETIME NULL,
+  `CalculateProductFromMainPrice` TINYINT NULL DEFAULT 0,
+  `CallForCheckBill` INT NULL DEFAULT 0,
+  `CloseComputerID` INT NULL DEFAULT 0,
+  `CloseTime` DATETIME NULL,
+  `CommStaffID` INT NULL DEFAULT 0,
+  `CurrentAccessComputer` INT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `DocType` INT NULL DEFAULT 0,
+  `EndTime` DATETIME NULL,
+  `FromDepositComputerID` INT NULL DEFAULT 0,
+  `FromDepositTransactionID` INT NULL DEFAULT 0,
+  `HasOrder` TINYINT NULL DEFAULT 0,
+  `IsFromOtherTransaction` TINYINT NULL DEFAULT 0,
+  `IsSplitTransaction` TINYINT NULL DEFAULT 0,
+  `MemberDiscountID` INT NULL DEFAULT 0,
+  `MemberPriceGroupID` INT NULL DEFAULT 0,
+  `NoCustomer` INT NULL DEFAULT 0,
+  `NoCustomerWhenOpen` INT NULL DEFAULT 0,
+  `NoPrintBillDetail` INT NULL DEFAULT 0,
+  `OpenStaffID` INT NULL DEFAULT 0,
+  `OpenTime` DATETIME NULL,
+  `OtherAmountDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherIncome` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherIncomeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherPercentDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PaidTime` DATETIME NULL,
+  `PrintBeginTime` INT NULL DEFAULT 0,
+  `PrintWarningTime` DATETIME NULL,
+  `QueueName` VARCHAR(20) NULL,
+  `ReceiptID` INT NULL DEFAULT 0,
+  `ReceiptMonth` INT NULL DEFAULT 0,
+  `ReceiptPayPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `ReceiptTotalAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `ReceiptYear` INT NULL DEFAULT 0,
+  `ReferenceNo` VARCHAR(50) NULL,
+  `ReserveStaffID` INT NULL DEFAULT 0,
+  `ReserveTime` DATETIME NULL,
+  `SaleDate` DATE NULL,
+  `SaleMode` INT NULL DEFAULT 0,
+  `ServiceCharge` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceChargeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `StaffDiscountID` INT NULL DEFAULT 0,
+  `StaffPriceGroupID` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `TransactionAdditionalType` INT NULL DEFAULT 0,
+  `TransactionExcludeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `TransactionName` VARCHAR(100) NULL,
+  `TransactionNote` TEXT NULL,
+  `TransactionStatusID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  `VoidReason` TEXT NULL,
+  `VoidStaffID` INT NULL DEFAULT 0,
+  `VoidTime` DATETIME NULL,
+  `PaidStaffID` INT NULL DEFAULT 0,
+  `BillDetailReferenceNo` INT NULL DEFAULT 0,
+  `SessionID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderTransactionOrderAPI: same columns as OrderTransactionOrderAPIFront.
+CREATE TABLE IF NOT EXISTS `OrderTransactionOrderAPI` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `AcknowledgeStaffID` INT NULL DEFAULT 0,
+  `AcknowledgeTime` DATETIME NULL,
+  `APISaleType` INT NULL DEFAULT 0,
+  `FinishStaffID` INT NULL DEFAULT 0,
+  `FinishTime` DATETIME NULL,
+  `InsertDate` DATETIME NULL,
+  `OrderAPIStatus` INT NULL DEFAULT 0,
+  `PickupTime` DATETIME NULL,
+  `UpdateBy` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `SaleMode` INT NULL DEFAULT 0,
+  `CustomerName` VARCHAR(100) NULL,
+  `CustomerTelephone` VARCHAR(100) NULL,
+  `CustomerMobile` VARCHAR(100) NULL,
+  `CustomerEMail` VARCHAR(100) NULL,
+  `Remark` TEXT NULL,
+  `CancelDateTime` DATETIME NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderTransactionOrderAPIFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `AcknowledgeStaffID` INT NULL DEFAULT 0,
+  `AcknowledgeTime` DATETIME NULL,
+  `APISaleType` INT NULL DEFAULT 0,
+  `FinishStaffID` INT NULL DEFAULT 0,
+  `FinishTime` DATETIME NULL,
+  `InsertDate` DATETIME NULL,
+  `OrderAPIStatus` INT NULL DEFAULT 0,
+  `PickupTime` DATETIME NULL,
+  `UpdateBy` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `SaleMode` INT NULL DEFAULT 0,
+  `CustomerName` VARCHAR(100) NULL,
+  `CustomerTelephone` VARCHAR(100) NULL,
+  `CustomerMobile` VARCHAR(100) NULL,
+  `CustomerEMail` VARCHAR(100) NULL,
+  `Remark` TEXT NULL,
+  `CancelDateTime` DATETIME NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `OrderUnSelectComponent` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PayByVoucherFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `AuthorizeReason` TEXT NULL,
+  `AuthorizeStaffID` INT NULL DEFAULT 0,
+  `CouponVoucherNo` VARCHAR(50) NULL,
+  `IsSale` TINYINT NULL DEFAULT 0,
+  `OriginalAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PriceGroupID` INT NULL DEFAULT 0,
+  `ReferenceNo` VARCHAR(50) NULL,
+  `TypeID` INT NULL DEFAULT 0,
+  `UsedAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `VoucherComputerID` INT NULL DEFAULT 0,
+  `VoucherID` INT NULL DEFAULT 0,
+  `VoucherTypeID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PayDetailFromTabletLink` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CashierComputerID` INT NULL DEFAULT 0,
+  `TabletComputerID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PayDetailFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PickTransactionDetail` (
+  `AlreadySyncData` TINYINT NULL DEFAULT 0,
+  `ProductLevelID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PrintJobOrderDetail` (
+  `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PrintJobOrderDetailFront` (
+  `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PrintJobOrderLineDetail` (
+  `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PrintJobOrderLineDetailFront` (
+  `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PrintJobOrderPrintNo` (
+  `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ProductBuffetSetting` (
+  `ProductBuffetID` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductBuffetID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ProductDept` (
+  `ProductDeptID` INT NOT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `ProductDeptCode` VARCHAR(100) NULL,
+  `ProductDeptName` VARCHAR(100) NULL,
+  `ProductGroupID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductDeptID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ProductEVoucherSetting` (
+  `ProductID` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ProductFixCommentData` (
+  `ProductCode` VARCHAR(100) NOT NULL DEFAULT '',
+  `CommentCode` VARCHAR(100) NOT NULL DEFAULT '',
+  PRIMARY KEY (`ProductCode`, `CommentCode`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ProductPrice` (
+  `FromDate` DATE NULL,
+  `MainPrice` TINYINT NULL DEFAULT 0,
+  `PriceRemark` VARCHAR(255) NULL,
+  `ProductID` INT NULL DEFAULT 0,
+  `ProductPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `SaleMode` INT NULL DEFAULT 0,
+  `ToDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Products` (
+  `ProductID` INT NOT NULL DEFAULT 0,
+  `CommRate` DECIMAL(18,4) NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `PrinterID` VARCHAR(100) NULL,
+  `ProductActivate` TINYINT NULL DEFAULT 0,
+  `ProductCode` VARCHAR(100) NULL,
+  `ProductDeptID` INT NULL DEFAULT 0,
+  `ProductExpireDateTime` DATETIME NULL,
+  `ProductName` VARCHAR(100) NULL,
+  `ProductSet` INT NULL DEFAULT 0,
+  `ProductOrdering` INT NULL DEFAULT 0,
+  `RequireAddAmountForProduct` TINYINT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Provinces` (
+  `ProvinceID` INT NOT NULL DEFAULT 0,
+  `LangID` INT NOT NULL DEFAULT 0,
+  `ProvinceName` VARCHAR(100) NULL,
+  PRIMARY KEY (`ProvinceID`, `LangID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `QuestionDefineDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OptionID` INT NULL DEFAULT 0,
+  `QDDID` INT NULL DEFAULT 0,
+  `QDVValue` DECIMAL(18,4) NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `QueueCustomer` (
+  `QueueID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `CheckInDateTime` DATETIME NULL,
+  `CustomerMobile` VARCHAR(100) NULL,
+  `CustomerName` VARCHAR(100) NULL,
+  `InsertDateTime` DATETIME NULL,
+  `MemberID` INT NULL DEFAULT 0,
+  `NoOfCustomer` INT NULL DEFAULT 0,
+  `QueueDate` DATE NULL,
+  `QueueFromComputerID` INT NULL DEFAULT 0,
+  `QueueGroupID` INT NULL DEFAULT 0,
+  `QueueIndex` INT NULL DEFAULT 0,
+  `QueueNote` TEXT NULL,
+  `QueueStatusID` INT NULL DEFAULT 0,
+  `UpdateDateTime` DATETIME NULL,
+  PRIMARY KEY (`QueueID`, `ShopID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `QueueCustomerFront` (
+  `QueueID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `CheckInDateTime` DATETIME NULL,
+  `CustomerMobile` VARCHAR(100) NULL,
+  `CustomerName` VARCHAR(100) NULL,
+  `InsertDateTime` DATETIME NULL,
+  `MemberID` INT NULL DEFAULT 0,
+  `NoOfCustomer` INT NULL DEFAULT 0,
+  `QueueDate` DATE NULL,
+  `QueueFromComputerID` INT NULL DEFAULT 0,
+  `QueueGroupID` INT NULL DEFAULT 0,
+  `QueueIndex` INT NULL DEFAULT 0,
+  `QueueNote` TEXT NULL,
+  `QueueStatusID` INT NULL DEFAULT 0,
+  `UpdateDateTime` DATETIME NULL,
+  PRIMARY KEY (`QueueID`, `ShopID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `QueueTransactionConfigSaleMode` (
+  `ConfigID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `SaleMode` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`ConfigID`, `ProductLevelID`, `SaleMode`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `QueueTransactionConfigSetting` (
+  `ConfigID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `EndDate` DATE NULL,
+  `StartDate` DATE NULL,
+  `StartQueueNumber` INT NULL DEFAULT 0,
+  `MaxQueueNumber` INT NULL DEFAULT 0,
+  `ResetType` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ConfigID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `RecordOrderDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `Amount` DECIMAL(18,4) NULL DEFAULT 0,
+  `CouponDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `HasServiceCharge` TINYINT NULL DEFAULT 0,
+  `MemberDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `NPriceDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0,
+  `OrderStatusID` INT NULL DEFAULT 0,
+  `OtherDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherProductName` VARCHAR(100) NULL,
+  `PriceDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PriceNPromoID` INT NULL DEFAULT 0,
+  `PricePerUnit` DECIMAL(18,4) NULL DEFAULT 0,
+  `PricePromoID` INT NULL DEFAULT 0,
+  `ProductID` INT NULL DEFAULT 0,
+  `ProductSetType` INT NULL DEFAULT 0,
+  `RecordID` INT NULL DEFAULT 0,
+  `SalePrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `StaffDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalRetailPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `VATType` INT NULL DEFAULT 0,
+  `VoucherDiscount` DECIMAL(18,4) NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `RecordOrderTransaction` (
+  `RecordID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CurrentNoPrintBillDetail` INT NULL DEFAULT 0,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `IsCalculateServiceCharge` TINYINT NULL DEFAULT 0,
+  `OtherAmountDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `ReceiptNumber` VARCHAR(50) NULL,
+  `RecordComputerID` INT NULL DEFAULT 0,
+  `RecordDateTime` DATETIME NULL,
+  `RecordStaffID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `ServiceCharge` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceChargePercent` DECIMAL(18,4) NULL DEFAULT 0,
+  `ServiceChargeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `TotalPayAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalProductAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `TransactionExcludeVAT` DECIMAL(18,4) NULL DEFAULT 0,
+  `VATPercent` DECIMAL(18,4) NULL DEFAULT 0,
+  PRIMARY KEY (`RecordID`, `TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `RecordPromotionDetail` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `DiscountID` INT NULL DEFAULT 0,
+  `DiscountTypeID` INT NULL DEFAULT 0,
+  `LinkID` INT NULL DEFAULT 0,
+  `OtherAmountDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `OtherPercentDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PriceGroupID` INT NULL DEFAULT 0,
+  `RecordID` INT NULL DEFAULT 0,
+  `TotalDiscount` DECIMAL(18,4) NULL DEFAULT 0,
+  `VoucherID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ReserveDetail` (
+  `ReserveID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `CancelDate` DATETIME NULL,
+  `CancelNote` TEXT NULL,
+  `CancelStaffID` INT NULL DEFAULT 0,
+  `InsertDate` DATETIME NULL,
+  `InsertStaffID` INT NULL DEFAULT 0,
+  `NoOfCustomer` INT NULL DEFAULT 0,
+  `ReferenceID` INT NULL DEFAULT 0,
+  `ReferenceMonth` INT NULL DEFAULT 0,
+  `ReferenceYear` INT NULL DEFAULT 0,
+  `ReserveDate` DATE NULL,
+  `ReserveFirstName` VARCHAR(100) NULL,
+  `ReserveLastName` VARCHAR(100) NULL,
+  `ReserveMemberID` INT NULL DEFAULT 0,
+  `ReserveNote` TEXT NULL,
+  `ReserveStatusID` INT NULL DEFAULT 0,
+  `ReserveTelephone` VARCHAR(100) NULL,
+  `ReserveTime` DATETIME NULL,
+  `ReserveType` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `TimeTableID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  `UpdateStaffID` INT NULL DEFAULT 0,
+  `PreOrderTotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `PreOrderDeposit` DECIMAL(18,4) NULL DEFAULT 0,
+  PRIMARY KEY (`ReserveID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- ReserveDetailHistory: filled with the column list of ReserveDetail, so same columns.
+CREATE TABLE IF NOT EXISTS `ReserveDetailHistory` (
+  `ReserveID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `CancelDate` DATETIME NULL,
+  `CancelNote` TEXT NULL,
+  `CancelStaffID` INT NULL DEFAULT 0,
+  `InsertDate` DATETIME NULL,
+  `InsertStaffID` INT NULL DEFAULT 0,
+  `NoOfCustomer` INT NULL DEFAULT 0,
+  `ReferenceID` INT NULL DEFAULT 0,
+  `ReferenceMonth` INT NULL DEFAULT 0,
+  `ReferenceYear` INT NULL DEFAULT 0,
+  `ReserveDate` DATE NULL,
+  `ReserveFirstName` VARCHAR(100) NULL,
+  `ReserveLastName` VARCHAR(100) NULL,
+  `ReserveMemberID` INT NULL DEFAULT 0,
+  `ReserveNote` TEXT NULL,
+  `ReserveStatusID` INT NULL DEFAULT 0,
+  `ReserveTelephone` VARCHAR(100) NULL,
+  `ReserveTime` DATETIME NULL,
+  `ReserveType` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `TimeTableID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  `UpdateStaffID` INT NULL DEFAULT 0,
+  `PreOrderTotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `PreOrderDeposit` DECIMAL(18,4) NULL DEFAULT 0,
+  PRIMARY KEY (`ReserveID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ReserveLink` (
+  `ReserveID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ReserveID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ReserveLinkHistory` (
+  `ReserveID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ReserveID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ReserveRoundTimeTable` (
+  `TimeTableID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `EndTime` DATETIME NULL,
+  `StartTime` DATETIME NULL,
+  `TimeTableName` VARCHAR(100) NULL,
+  PRIMARY KEY (`TimeTableID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Session` (
+  `SessionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `CloseSessionDateTime` DATETIME NULL,
+  `CloseStaffID` INT NULL DEFAULT 0,
+  `ProductLevelID` INT NULL DEFAULT 0,
+  `SessionDate` DATE NULL,
+  `SessionUpdateDate` DATETIME NULL,
+  PRIMARY KEY (`SessionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `SessionEndDayDetail` (
+  `SessionDate` DATE NOT NULL,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `EndDayComputerID` INT NULL DEFAULT 0,
+  `EndDayDateTime` DATETIME NULL,
+  `EndDayStaffID` INT NULL DEFAULT 0,
+  `IsEndDay` TINYINT NULL DEFAULT 0,
+  PRIMARY KEY (`SessionDate`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `SlotOrderDetailFront` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `TransactionStatus` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- SplitOrderTransaction: same columns as SplitOrderTransactionFront.
+CREATE TABLE IF NOT EXISTS `SplitOrderTransaction` (
+  `SplitTransactionID` INT NOT NULL DEFAULT 0,
+  `SplitComputerID` INT NOT NULL DEFAULT 0,
+  `OriginalComputerID` INT NULL DEFAULT 0,
+  `OriginalTransactionID` INT NULL DEFAULT 0,
+  `SplitFromComputerID` INT NULL DEFAULT 0,
+  `SplitNo` INT NULL DEFAULT 0,
+  `SplitStaffID` INT NULL DEFAULT 0,
+  `SplitTime` DATETIME NULL,
+  `SplitTransactionStatusID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`SplitTransactionID`, `SplitComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `SplitOrderTransactionFront` (
+  `SplitTransactionID` INT NOT NULL DEFAULT 0,
+  `SplitComputerID` INT NOT NULL DEFAULT 0,
+  `OriginalComputerID` INT NULL DEFAULT 0,
+  `OriginalTransactionID` INT NULL DEFAULT 0,
+  `SplitFromComputerID` INT NULL DEFAULT 0,
+  `SplitNo` INT NULL DEFAULT 0,
+  `SplitStaffID` INT NULL DEFAULT 0,
+  `SplitTime` DATETIME NULL,
+  `SplitTransactionStatusID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`SplitTransactionID`, `SplitComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `StaffLogInOutTime` (
+  `ComputerID` INT NULL DEFAULT 0,
+  `LogInTime` DATETIME NULL,
+  `LogOutTime` DATETIME NULL,
+  `ProgramTypeID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `StaffID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Staffs` (
+  `StaffID` INT NOT NULL DEFAULT 0,
+  `StaffCode` VARCHAR(100) NULL,
+  `StaffFirstName` VARCHAR(100) NULL,
+  `StaffLastName` VARCHAR(100) NULL,
+  PRIMARY KEY (`StaffID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `StaffWorkingSession` (
+  `EndTime` DATETIME NULL,
+  `ProductLevelID` INT NULL DEFAULT 0,
+  `SessionDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `TableBarCodeForOrderMapping` (
+  `TableBarCodeID` INT NOT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `MaximumNoOfOrderInProcess` INT NULL DEFAULT 0,
+  `TableBarCode` VARCHAR(50) NULL,
+  `TableID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TableBarCodeID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `TableBarCodeForOrderProperty` (
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `MaximumNoOfOrderInProcess` INT NULL DEFAULT 0,
+  `MaximumNoOfOrderType` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `TableNo` (
+  `TableID` INT NOT NULL DEFAULT 0,
+  `CurrentAccessComputer` INT NULL DEFAULT 0,
+  `CurrentTransName` VARCHAR(100) NULL,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `IsDummy` TINYINT NULL DEFAULT 0,
+  `ParentTableID` INT NULL DEFAULT 0,
+  `Status` INT NULL DEFAULT 0,
+  `TableName` VARCHAR(100) NULL,
+  `TableNumber` INT NULL DEFAULT 0,
+  `ZoneID` INT NULL DEFAULT 0,
+  `Capacity` INT NULL DEFAULT 0,
+  PRIMARY KEY (`TableID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `TableNoForOrder` (
+  `InputID` INT NOT NULL AUTO_INCREMENT,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `HistoryTrack` INT NULL DEFAULT 0,
+  `TableNo` INT NULL DEFAULT 0,
+  PRIMARY KEY (`InputID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `TableZone` (
+  `ZoneID` INT NOT NULL DEFAULT 0,
+  `Deleted` TINYINT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `ZoneName` VARCHAR(100) NULL,
+  `ZoneProperty` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ZoneID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ValueDesign_LogInfo` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
