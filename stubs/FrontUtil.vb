@@ -237,21 +237,39 @@ Namespace FrontUtil
         End Sub
 
         Public Shared Sub SetAllPropertyBySaleMode(ByVal saleMode As Integer)
-            Throw New NotImplementedException()
+            ' The service charge rate follows the sale mode of the bill when the shop sets one for it.
+            For Each row As DataRow In POSShopSaleModeProperty.Select("SaleMode = " & saleMode)
+                If Not IsDBNull(row("ServiceChargePercent")) Then POSServiceCharge = CDec(row("ServiceChargePercent"))
+            Next
         End Sub
 
         Public Shared Function SetCustomerDetailData(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
-                                                     ByVal transactionRow As DataRow) As Object
-            Throw New NotImplementedException()
+                                                     ByVal transactionRow As DataRow) As POSTypeClass.Data_CustomerDetail
+            ' The bill's member (MemberDiscountID) with the name kept in Members.
+            Dim customer As New POSTypeClass.Data_CustomerDetail()
+            If IsDBNull(transactionRow("MemberDiscountID")) Then Return customer
+            customer.iMemberID = CInt(transactionRow("MemberDiscountID"))
+            If customer.iMemberID = 0 Then Return customer
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select MemberCode, MemberFirstName, MemberLastName From Members Where MemberID = @p0", customer.iMemberID)
+            If dt.Rows.Count = 0 Then Return customer
+            customer.szMemberCode = dt.Rows(0)("MemberCode").ToString()
+            customer.szCustomerFirstName = dt.Rows(0)("MemberFirstName").ToString()
+            customer.szCustomerLastName = dt.Rows(0)("MemberLastName").ToString()
+            customer.szCustomerFullName = (customer.szCustomerFirstName & " " & customer.szCustomerLastName).Trim()
+            Return customer
         End Function
 
         Public Shared Sub SetPOSComputerPropertyAndPaymentAvailable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                                     ByVal computerID As Integer, ByVal staffID As Integer)
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select * From ComputerName Where ComputerID = @p0", computerID)
+            POSComputerProperty = If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
         End Sub
 
         Public Shared Sub SetPOSMainProperty(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection)
-            Throw New NotImplementedException()
+            ' One head-office property row; the default main property is the same row.
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select * From MainProperty")
+            POSMainProperty = If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
+            POSDefaultMainProperty = POSMainProperty
         End Sub
 
         Public Shared Sub SetProductNameBaseOnCurrentLanguageID(ByVal langIDFor As CurrentLangIDFor, ByVal productTable As DataTable)
@@ -260,11 +278,25 @@ Namespace FrontUtil
 
         Public Shared Sub SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                            ByVal shopID As Integer, ByVal computerID As Integer)
-            Throw New NotImplementedException()
+            ' The shop is a ProductLevel row; its sale modes are the SaleModeProperty rows of the shop.
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select * From ProductLevel Where ProductLevelID = @p0", shopID)
+            POSShopProperty = If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
+            POSShopSaleModeProperty = StubSql.Query(objCnn, "Select * From SaleModeProperty Where ShopID = @p0 Order By SaleMode", shopID)
+            If POSShopProperty Is Nothing Then Return
+            POSShopOpenTime = Date.Today.Add(CType(POSShopProperty("OpenHour"), TimeSpan))
+            POSShopCloseTime = Date.Today.Add(CType(POSShopProperty("CloseHour"), TimeSpan))
+            POSShopVAT = CDec(POSShopProperty("VATPercent"))
+            POSServiceCharge = CDec(POSShopProperty("ServiceChargePercent"))
         End Sub
 
         Public Shared Sub SetStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer)
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select StaffID, StaffCode, StaffFirstName, StaffLastName From Staffs Where StaffID = @p0", staffID)
+            POSStaffData = New POSTypeClass.Data_StaffDetail()
+            If dt.Rows.Count = 0 Then Return
+            POSStaffData.iStaffID = CInt(dt.Rows(0)("StaffID"))
+            POSStaffData.szStaffCode = dt.Rows(0)("StaffCode").ToString()
+            POSStaffData.szStaffFirstName = dt.Rows(0)("StaffFirstName").ToString()
+            POSStaffData.szStaffLastName = dt.Rows(0)("StaffLastName").ToString()
         End Sub
 
     End Class

@@ -13,7 +13,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetServerCurrentDateTime(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection) As DateTime
-            Throw New NotImplementedException()
+            Return CDate(StubSql.Query(objCnn, "Select Now() As ServerTime").Rows(0)("ServerTime"))
         End Function
 
         Public Shared Function GetTableInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String) As DataTable
@@ -21,7 +21,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertErrorDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal errorText As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into ErrorDetail(ErrorDateTime, ComputerID, ErrorText) Values(Now(), @p0, @p1)", _
+                                   FrontUtil.clsUtilData.POSComputerID, errorText)
         End Function
 
         Public Shared Function IsEndDaySession(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal sessionDate As Date) As Boolean
@@ -41,7 +42,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UnLockAllTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection) As Integer
-            Throw New NotImplementedException()
+            Return dbUtil.sqlExecute("Unlock Tables", objCnn)
         End Function
 
     End Class
@@ -57,7 +58,11 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function AddNewTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal transactionName As String, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal shopID As Integer, ByVal memberID As Integer, ByVal memberPriceGroupID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into OrderTransactionFront(TransactionID, ComputerID, OpenStaffID, TransactionName, SaleMode, " & _
+                                   "NoCustomer, NoCustomerWhenOpen, SaleDate, OpenTime, ShopID, MemberDiscountID, MemberPriceGroupID, TransactionStatusID, CurrentAccessComputer) " & _
+                                   "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p1)", _
+                                   transID, transComID, staffID, transactionName, saleMode, noOfCustomer, saleDate.Date, StubSql.FromSqlLiteral(openTime), _
+                                   shopID, memberID, memberPriceGroupID, CInt(POSTypeClass.TransactionStatus.Open))
         End Function
 
         Public Shared Function CopyTransactionToNewTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal newTransID As Integer, ByVal newTransComID As Integer, ByVal staffID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal shopID As Integer, ByVal memberID As Integer, ByVal transactionName As String, ByVal noOfCustomer As Integer, ByVal transactionStatus As Integer, ByVal copyOrderDetail As Boolean, ByVal copyPayDetail As Boolean) As Integer
@@ -93,7 +98,15 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCurrentTransactionIDComputerID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal transactionStatusList As String, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Dim statusIDs As New List(Of Object)
+            For Each statusText As String In transactionStatusList.Split(","c)
+                statusIDs.Add(CInt(statusText.Trim()))
+            Next
+            Dim inList As String = String.Join(", ", Enumerable.Range(2, statusIDs.Count).Select(Function(i) "@p" & i))
+            statusIDs.InsertRange(0, New Object() {tableID, shopID})
+            Return StubSql.Query(objCnn, "Select ot.TransactionID, ot.ComputerID From TableNoForOrder t, OrderTransactionFront ot " & _
+                                 "Where t.TransactionID = ot.TransactionID AND t.ComputerID = ot.ComputerID AND t.TableNo = @p0 AND ot.ShopID = @p1 " & _
+                                 "AND ot.TransactionStatusID In (" & inList & ") Order By t.InputID DESC", statusIDs.ToArray())
         End Function
 
         Public Shared Function GetCurrentTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
@@ -117,7 +130,15 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetNewTransactionID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal computerID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The counter row of this computer is under the caller's table lock (MaxTransactionNo).
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select MaxTransactionID From MaxTransactionNo Where ComputerID = @p0", computerID)
+            If dt.Rows.Count = 0 Then
+                StubSql.Execute(objCnn, "Insert Into MaxTransactionNo(ComputerID, MaxTransactionID) Values(@p0, 1)", computerID)
+                Return 1
+            End If
+            Dim newID As Integer = CInt(dt.Rows(0)("MaxTransactionID")) + 1
+            StubSql.Execute(objCnn, "Update MaxTransactionNo Set MaxTransactionID = @p1 Where ComputerID = @p0", computerID, newID)
+            Return newID
         End Function
 
         Public Shared Sub GetOrderForReturn(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal posComputerID As Integer, ByVal isFrontTable As Boolean, ByVal langID As Integer, ByRef dtOrderForReturn As DataTable)

@@ -188,7 +188,34 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Sub RefreshTransactionOrderAndDiscountDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            ' Reloads the bill's order rows and totals them; void and cancelled rows are listed but not counted.
+            transDetail.OrderList = New List(Of POSTypeClass.Data_OrderDetail)()
+            transDetail.TransactionSummary = New POSTypeClass.Data_TransactionSummary()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select od.OrderDetailID, od.ProductID, od.OrderStatusID, od.ProductSetType, od.Amount, od.Price, " & _
+                                                "od.RetailPrice, od.Comment, p.ProductCode, p.ProductName From OrderDetailFront od " & _
+                                                "Left Join Products p On p.ProductID = od.ProductID " & _
+                                                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 Order By od.OrderDetailID", _
+                                                transDetail.TransactionID, transDetail.ComputerID)
+            For Each row As DataRow In dt.Rows
+                Dim order As New POSTypeClass.Data_OrderDetail()
+                order.iOrderID = CInt(row("OrderDetailID"))
+                order.iProductID = CInt(row("ProductID"))
+                order.szProductCode = row("ProductCode").ToString()
+                order.szProductName = row("ProductName").ToString()
+                order.iOrderStatus = CInt(row("OrderStatusID"))
+                order.iProductSetType = CInt(row("ProductSetType"))
+                order.fAmount = CDec(row("Amount"))
+                order.fPricePerUnit = CDec(row("Price"))
+                order.fRetailPricePerUnit = CDec(row("RetailPrice"))
+                order.fTotalPrice = order.fAmount * order.fPricePerUnit
+                order.szOrderComment = row("Comment").ToString()
+                transDetail.OrderList.Add(order)
+                If order.iOrderStatus <> POSTypeClass.OrderStatus.Void And order.iOrderStatus <> POSTypeClass.OrderStatus.Cancel Then
+                    transDetail.TransactionSummary.fTotalProductAmount += order.fAmount
+                    transDetail.TransactionSummary.fSubTotalPrice += order.fTotalPrice
+                End If
+            Next
+            transDetail.TransactionSummary.fGrandTotalPrice = transDetail.TransactionSummary.fSubTotalPrice
         End Sub
 
         Public Function RefreshDepositTransactionOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal splitNo As Integer,

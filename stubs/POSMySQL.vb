@@ -97,3 +97,39 @@ Namespace POSMySQL.POSControl
     End Enum
 
 End Namespace
+
+' Parameterised SQL for the stand-ins' own statements: values go in as @p0, @p1, ... in order.
+Friend Module StubSql
+
+    Friend Function Query(ByVal objCnn As MySqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
+        Dim dt As New DataTable()
+        Using cmd As MySqlCommand = NewCommand(objCnn, sql, values)
+            Using da As New MySqlDataAdapter(cmd)
+                da.Fill(dt)
+            End Using
+        End Using
+        Return dt
+    End Function
+
+    Friend Function Execute(ByVal objCnn As MySqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+        Using cmd As MySqlCommand = NewCommand(objCnn, sql, values)
+            Return cmd.ExecuteNonQuery()
+        End Using
+    End Function
+
+    ''' <summary>A date-time the callers formatted as a quoted SQL literal, back as a value.</summary>
+    Friend Function FromSqlLiteral(ByVal literal As String) As Object
+        Dim text As String = literal.Trim().Trim("'"c)
+        If text = "" OrElse text.ToUpperInvariant() = "NULL" Then Return DBNull.Value
+        Return text
+    End Function
+
+    Private Function NewCommand(ByVal objCnn As MySqlConnection, ByVal sql As String, ByVal values() As Object) As MySqlCommand
+        Dim cmd As New MySqlCommand(sql, objCnn)
+        For i As Integer = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+        Next
+        Return cmd
+    End Function
+
+End Module

@@ -10,6 +10,12 @@ CREATE TABLE IF NOT EXISTS `ComputerName` (
   `ComputerName` VARCHAR(100) NULL,
   `POSFunction` INT NULL DEFAULT 0,
   `CashierComputerIDForiOrder` INT NULL DEFAULT 0,
+  `PrintToKitchen` INT NULL DEFAULT 0,
+  `PrintMoveOrderOption` INT NULL DEFAULT 0,
+  `PrintBillDetail` INT NULL DEFAULT 0,
+  `RePrintBillOption` INT NULL DEFAULT 0,
+  `PrintReceiptHasCopy` INT NULL DEFAULT 0,
+  `CloseYesterdaySession` INT NULL DEFAULT 0,
   PRIMARY KEY (`ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -254,6 +260,15 @@ CREATE TABLE IF NOT EXISTS `DocumentType` (
   PRIMARY KEY (`DocumentTypeID`, `LangID`, `ShopID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- ErrorDetail: the error log that POSUtilSQL.InsertErrorDetail writes.
+CREATE TABLE IF NOT EXISTS `ErrorDetail` (
+  `ErrorID` INT NOT NULL AUTO_INCREMENT,
+  `ErrorDateTime` DATETIME NULL,
+  `ComputerID` INT NULL DEFAULT 0,
+  `ErrorText` TEXT NULL,
+  PRIMARY KEY (`ErrorID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `EPrintReceiptTransactionDetail` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
@@ -393,6 +408,12 @@ CREATE TABLE IF NOT EXISTS `Members` (
   `MemberFirstName` VARCHAR(100) NULL,
   `MemberLastName` VARCHAR(100) NULL,
   PRIMARY KEY (`MemberID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MainProperty: the head-office property row the front state reads (FrontUtil.clsUtilData.POSMainProperty).
+CREATE TABLE IF NOT EXISTS `MainProperty` (
+  `AutoCloseTransactionAfterPaid` INT NULL DEFAULT 0,
+  `FrontSystemType` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- Per-terminal table, name built at run time as "MoveOrderCommentLink" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
@@ -953,6 +974,44 @@ CREATE TABLE IF NOT EXISTS `PrintJobOrderPrintNo` (
   `SaleDate` DATE NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- ProductLevel: one row per shop, its properties as the front state reads them (clsUtilData.POSShopProperty).
+CREATE TABLE IF NOT EXISTS `ProductLevel` (
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `ProductLevelName` VARCHAR(100) NULL,
+  `OpenHour` TIME NOT NULL DEFAULT '00:00:00',
+  `CloseHour` TIME NOT NULL DEFAULT '23:59:00',
+  `VATPercent` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `ServiceChargePercent` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `HasBuffetFeature` INT NULL DEFAULT 0,
+  `HasCheckerSystem` INT NULL DEFAULT 0,
+  `HasReserveFeature` INT NULL DEFAULT 0,
+  `HasSplitTransactionFeature` INT NULL DEFAULT 0,
+  `HasBankAccountFeature` INT NULL DEFAULT 0,
+  `LockEditOrderAfterPrintBillDetail` INT NULL DEFAULT 0,
+  `AllowMoveOrderAfterPrintBillDetail` INT NULL DEFAULT 0,
+  `AllowEditPrintedOrder` INT NULL DEFAULT 0,
+  `RequiredNoteMoveTableAndOrder` INT NULL DEFAULT 0,
+  `RequiredNoteForVoidTransaction` INT NULL DEFAULT 0,
+  `RequiredNoteForReprintTransaction` INT NULL DEFAULT 0,
+  `RequiredNoteForPrintBillDetail` INT NULL DEFAULT 0,
+  `PrintBillDetailBeforeCheckBill` INT NULL DEFAULT 0,
+  `FastFoodAddCustomerDetailForNewTransaction` INT NULL DEFAULT 0,
+  `FastFoodType` INT NULL DEFAULT 0,
+  `StartHourForCheckingCloseSession` INT NULL DEFAULT 0,
+  `EndHourForCheckingCloseSession` INT NULL DEFAULT 0,
+  `ReleaseReserveTime` INT NULL DEFAULT 0,
+  `BuffetTime` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- ProgramProperty: the program property list (clsUtilData.POSProgramPropertyList).
+CREATE TABLE IF NOT EXISTS `ProgramProperty` (
+  `PropertyID` INT NOT NULL,
+  `PropertyValue` INT NULL DEFAULT 0,
+  `PropertyTextValue` VARCHAR(255) NULL,
+  PRIMARY KEY (`PropertyID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `ProductBuffetSetting` (
   `ProductBuffetID` INT NOT NULL DEFAULT 0,
   PRIMARY KEY (`ProductBuffetID`)
@@ -1231,6 +1290,17 @@ CREATE TABLE IF NOT EXISTS `ReserveRoundTimeTable` (
   `StartTime` DATETIME NULL,
   `TimeTableName` VARCHAR(100) NULL,
   PRIMARY KEY (`TimeTableID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- SaleModeProperty: the sale modes of each shop (clsUtilData.POSShopSaleModeProperty).
+CREATE TABLE IF NOT EXISTS `SaleModeProperty` (
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `SaleMode` INT NOT NULL DEFAULT 0,
+  `SaleModeName` VARCHAR(100) NULL,
+  `PrefixQueue` VARCHAR(20) NULL,
+  `AutoCloseTransactionAfterPaid` INT NULL DEFAULT 0,
+  `ServiceChargePercent` DECIMAL(18,4) NULL,
+  PRIMARY KEY (`ShopID`, `SaleMode`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `Session` (

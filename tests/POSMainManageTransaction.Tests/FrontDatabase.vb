@@ -1,0 +1,85 @@
+Imports System.Runtime.CompilerServices
+Imports FrontUtil
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: InternalsVisibleTo("POSMainManageTransaction.Tests")>
+
+''' <summary>
+''' The tests' database: a connection to the MariaDB of POS_CONNECTION_STRING (default 127.0.0.1:3307), emptied
+''' before each test, with one shop, computer, staff and zone, and the front-end state loaded from those rows.
+''' </summary>
+Public Class FrontDatabase
+    Implements IDisposable
+
+    Public Const ShopID As Integer = 1
+    Public Const ComputerID As Integer = 1
+    Public Const StaffID As Integer = 1
+    Public ReadOnly Conn As MySqlConnection
+    Public ReadOnly DbUtil As POSMySQL.POSControl.CDBUtil
+
+    Public Sub New()
+        Dim connectionString As String = Environment.GetEnvironmentVariable("POS_CONNECTION_STRING")
+        If String.IsNullOrEmpty(connectionString) Then
+            connectionString = "Server=127.0.0.1;Port=3307;Database=posfront;Uid=root;Pwd=;SslMode=None;AllowUserVariables=True;CharSet=utf8mb4"
+        End If
+        Conn = New MySqlConnection(connectionString)
+        Conn.Open()
+        DbUtil = New POSMySQL.POSControl.CDBUtil(connectionString)
+        For Each row As DataRow In Query("Select table_name From information_schema.tables Where table_schema = Database()").Rows
+            Execute("Delete From `" & row(0).ToString() & "`")
+        Next
+        Execute("Insert Into ProductLevel(ProductLevelID, ProductLevelName) Values(@p0, 'Shop')", ShopID)
+        Execute("Insert Into SaleModeProperty(ShopID, SaleMode, SaleModeName) Values(@p0, 1, 'Eat in')", ShopID)
+        Execute("Insert Into MainProperty(AutoCloseTransactionAfterPaid) Values(0)")
+        Execute("Insert Into ComputerName(ComputerID, ComputerName) Values(@p0, 'POS 1'), (@p1, 'POS 2')", ComputerID, ComputerID + 1)
+        Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffLastName) Values(@p0, 'S1', 'Somchai', 'Jaidee')", StaffID)
+        Execute("Insert Into TableZone(ZoneID, ShopID, ZoneName, ZoneProperty) Values(1, @p0, 'Hall', 0)", ShopID)
+        LoadFrontState()
+    End Sub
+
+    ''' <summary>What the front-end program sets at start and log in, from the rows above.</summary>
+    Public Sub LoadFrontState()
+        clsUtilData.POSShopID = ShopID
+        clsUtilData.POSComputerID = ComputerID
+        clsUtilData.POSCurrentDate = CDate(Query("Select CurDate()").Rows(0)(0))
+        clsUtilData.POSProgramPropertyList = Query("Select PropertyID, PropertyValue, PropertyTextValue From ProgramProperty")
+        clsUtilData.SetPOSMainProperty(DbUtil, Conn)
+        clsUtilData.SetShopPropertyAndOperateTimeVAT(DbUtil, Conn, ShopID, ComputerID)
+        clsUtilData.SetPOSComputerPropertyAndPaymentAvailable(DbUtil, Conn, ComputerID, StaffID)
+        clsUtilData.SetStaffDetail(DbUtil, Conn, StaffID)
+    End Sub
+
+    Public Function NewManager() As Global.POSMainManageTransaction.POSMainManageTransaction
+        Return New Global.POSMainManageTransaction.POSMainManageTransaction(DbUtil, Conn)
+    End Function
+
+    Public Sub AddTable(ByVal tableID As Integer, Optional ByVal deleted As Integer = 0)
+        Execute("Insert Into TableNo(TableID, TableName, ZoneID, Capacity, Deleted) Values(@p0, @p1, 1, 4, @p2)", tableID, "T" & tableID, deleted)
+    End Sub
+
+    Public Function Query(ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
+        Using cmd As MySqlCommand = Command(sql, values), da As New MySqlDataAdapter(cmd)
+            Dim dt As New DataTable()
+            da.Fill(dt)
+            Return dt
+        End Using
+    End Function
+
+    Public Sub Execute(ByVal sql As String, ByVal ParamArray values() As Object)
+        Using cmd As MySqlCommand = Command(sql, values)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function Command(ByVal sql As String, ByVal values() As Object) As MySqlCommand
+        Dim cmd As New MySqlCommand(sql, Conn)
+        For i As Integer = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+        Return cmd
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Conn.Dispose()
+    End Sub
+End Class
