@@ -20,8 +20,7 @@ if ! mysqladmin --socket="$data/sock" -uroot ping >/dev/null 2>&1; then
     mkdir -p "$data"
     mysql_install_db --user=root --datadir="$data" --auth-root-authentication-method=normal >/dev/null
   fi
-  mysqld --user=root --datadir="$data" --socket="$data/sock" --port="$port" --bind-address=127.0.0.1 \
-    --skip-log-bin >"$data/mysqld.log" 2>&1 &
+  mysqld --user=root --datadir="$data" --socket="$data/sock" --port="$port" --bind-address=127.0.0.1 >"$data/mysqld.log" 2>&1 &
   started_db=1
   for _ in $(seq 60); do mysqladmin --socket="$data/sock" -uroot ping >/dev/null 2>&1 && break; sleep 1; done
 fi
@@ -34,5 +33,5 @@ if [ -z "${DISPLAY:-}" ]; then
 fi
 
 export POS_CONNECTION_STRING=${POS_CONNECTION_STRING:-"Server=127.0.0.1;Port=$port;Database=$db;Uid=root;Pwd=;SslMode=None;AllowUserVariables=True;CharSet=utf8mb4"}
-export MONO_IOMAP=all
+export MONO_IOMAP=all POS_DB_SOCKET="$data/sock" POS_DB_NAME="$db"
 "$@"
