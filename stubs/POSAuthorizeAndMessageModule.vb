@@ -3,8 +3,8 @@
 ' callers in src/.
 ' MessageDialog and ConfirmDialog are real small WinForms dialogs (frmPOSMessage below), so a test
 ' can find the open dialog in Application.OpenForms and press its buttons. The permission, staff
-' authorization and reason members read staff permissions and reasons from the database; they are
-' still unwritten here and throw NotImplementedException.
+' authorization and reason members read staff permissions (Staffs.StaffRoleID, StaffPermission,
+' PermissionItem) and reasons from the database; those still unwritten throw NotImplementedException.
 Namespace POSAuthorizeAndMessageModule
 
     Public NotInheritable Class POSFrontAuthorizeAndMessage
@@ -56,7 +56,13 @@ Namespace POSAuthorizeAndMessageModule
                                                       ByVal staffID As Integer, ByVal permissionName As String,
                                                       ByVal noPermissionTitle As String, ByVal noPermissionMessage As String,
                                                       ByVal showMessage As Boolean) As Boolean
-            Throw New NotImplementedException()
+            ' A staff holds a permission through the role set on the staff (Staffs.StaffRoleID).
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select sp.PermissionItemID From Staffs s, StaffPermission sp, PermissionItem p " & _
+                                                "Where s.StaffID = @p0 AND sp.StaffRoleID = s.StaffRoleID AND sp.PermissionItemID = p.PermissionItemID " & _
+                                                "AND p.PermissionName = @p1", staffID, permissionName)
+            If dt.Rows.Count > 0 Then Return True
+            If showMessage Then MessageDialog(noPermissionMessage, noPermissionTitle, MessageBoxIcon.Exclamation)
+            Return False
         End Function
 
         ''' <summary>
@@ -69,7 +75,31 @@ Namespace POSAuthorizeAndMessageModule
                                                          ByVal noPermissionTitle As String, ByVal noPermissionMessage As String,
                                                          ByVal alwaysAskAuthorize As Boolean, ByVal allowEnterReason As Boolean,
                                                          ByVal requireReason As Boolean, ByVal reasonTypeID As Integer) As POSTypeClass.Data_POSAuthorize
-            Throw New NotImplementedException()
+            Dim result As New POSTypeClass.Data_POSAuthorize()
+            If allowEnterReason Then
+                ' The reason prompt (reasons of reasonTypeID) is not written yet.
+                Throw New NotImplementedException()
+            End If
+            If alwaysAskAuthorize = False AndAlso StaffHasThisPermission(dbUtil, objCnn, staffID, permissionName, noPermissionTitle, noPermissionMessage, False) Then
+                result.AuthorizeStaffID = staffID
+                Return result
+            End If
+            ' Another staff with the permission authorizes with staff code and password.
+            result.AuthorizeStaffID = -1
+            Using dlg As New frmPOSAuthorize(noPermissionTitle, noPermissionMessage)
+                If dlg.ShowDialog() <> DialogResult.OK Then Return result
+                Dim dt As DataTable = StubSql.Query(objCnn, "Select StaffID From Staffs Where StaffCode = @p0 AND StaffPassword = @p1", _
+                                                    dlg.txtStaffCode.Text, dlg.txtPassword.Text)
+                If dt.Rows.Count = 0 Then
+                    MessageDialog("Staff code or password is wrong.", noPermissionTitle, MessageBoxIcon.Exclamation)
+                    Return result
+                End If
+                Dim authorizeStaffID As Integer = CInt(dt.Rows(0)("StaffID"))
+                If StaffHasThisPermission(dbUtil, objCnn, authorizeStaffID, permissionName, noPermissionTitle, noPermissionMessage, True) Then
+                    result.AuthorizeStaffID = authorizeStaffID
+                End If
+            End Using
+            Return result
         End Function
 
         ''' <summary>
@@ -113,6 +143,48 @@ Namespace POSAuthorizeAndMessageModule
         End Function
 
 #End Region
+
+    End Class
+
+    ''' <summary>
+    ''' The staff authorization dialog of StaffAutorizeThisFunction: staff code (txtStaffCode),
+    ''' password (txtPassword), btnOK and btnCancel; lblMessage says what is asked for.
+    ''' </summary>
+    Friend Class frmPOSAuthorize
+        Inherits Form
+
+        Friend WithEvents lblMessage As Label
+        Friend WithEvents txtStaffCode As TextBox
+        Friend WithEvents txtPassword As TextBox
+        Friend WithEvents btnOK As Button
+        Friend WithEvents btnCancel As Button
+
+        Public Sub New(ByVal titleText As String, ByVal messageText As String)
+            Me.Text = titleText
+            Me.Name = "frmPOSAuthorize"
+            Me.FormBorderStyle = FormBorderStyle.FixedDialog
+            Me.MaximizeBox = False
+            Me.MinimizeBox = False
+            Me.ShowInTaskbar = False
+            Me.StartPosition = FormStartPosition.CenterScreen
+            Me.ClientSize = New Size(420, 220)
+            Me.Font = New Font("Tahoma", 11.25!, FontStyle.Regular, GraphicsUnit.Point)
+
+            lblMessage = New Label() With {.Name = "lblMessage", .Text = messageText, .Location = New Point(16, 12), .Size = New Size(388, 50)}
+            Me.Controls.Add(lblMessage)
+            Me.Controls.Add(New Label() With {.Text = "Staff code", .Location = New Point(16, 72), .Size = New Size(120, 26)})
+            txtStaffCode = New TextBox() With {.Name = "txtStaffCode", .Location = New Point(140, 70), .Size = New Size(264, 26)}
+            Me.Controls.Add(txtStaffCode)
+            Me.Controls.Add(New Label() With {.Text = "Password", .Location = New Point(16, 110), .Size = New Size(120, 26)})
+            txtPassword = New TextBox() With {.Name = "txtPassword", .Location = New Point(140, 108), .Size = New Size(264, 26), .UseSystemPasswordChar = True}
+            Me.Controls.Add(txtPassword)
+            btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(110, 160), .Size = New Size(90, 36)}
+            btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(220, 160), .Size = New Size(90, 36)}
+            Me.Controls.Add(btnOK)
+            Me.Controls.Add(btnCancel)
+            Me.AcceptButton = btnOK
+            Me.CancelButton = btnCancel
+        End Sub
 
     End Class
 

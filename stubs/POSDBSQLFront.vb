@@ -153,8 +153,16 @@ Namespace POSDBSQLFront
             Throw New NotImplementedException()
         End Function
 
+        ''' <summary>
+        ''' The tables the transaction now sits on: its TableNoForOrder rows of the latest history track
+        ''' (a move or combine adds a new track), with the table's name and dummy flag.
+        ''' </summary>
         Public Shared Function GetTableNoForTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select tfo.TransactionID, tfo.ComputerID, tfo.TableNo As TableID, tfo.HistoryTrack, t.TableName, t.IsDummy " & _
+                                 "From TableNoForOrder tfo Join TableNo t On t.TableID = tfo.TableNo " & _
+                                 "Where tfo.TransactionID = @p0 AND tfo.ComputerID = @p1 AND tfo.HistoryTrack = " & _
+                                 "(Select Max(h.HistoryTrack) From TableNoForOrder h Where h.TransactionID = @p0 AND h.ComputerID = @p1) " & _
+                                 "Order By tfo.InputID", transID, transComID)
         End Function
 
         Public Shared Function GetTransactionName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As String
@@ -313,8 +321,10 @@ Namespace POSDBSQLFront
             Throw New NotImplementedException()
         End Function
 
+        ''' <summary>Records that a front function (frontFunctionID) was used on a table by a staff at a computer.</summary>
         Public Shared Function InsertFeatureOnComputerHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal tableID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal actionDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into FeatureOnComputerHistory(ShopID, TableID, StaffID, ComputerID, ActionDateTime, FrontFunctionID, ReasonText) " & _
+                                   "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6)", shopID, tableID, staffID, computerID, actionDateTime, frontFunctionID, reasonText)
         End Function
 
         Public Shared Function InsertMoveOrderHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveOrderDetailField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal productID As Integer, ByVal otherFoodName As String, ByVal fromAmount As Decimal, ByVal price As Decimal, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal alreadyProcessAmount As Decimal, ByVal moveAmount As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal submitOrderDateTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer

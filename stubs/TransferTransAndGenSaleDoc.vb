@@ -14,7 +14,38 @@ Namespace TransferTransAndGenSaleDoc
                                                                        ByVal isFromBackOffice As Boolean, ByVal staffID As Integer,
                                                                        ByVal transferComputerID As Integer, ByVal useLockTableFunction As Boolean,
                                                                        ByVal updateDateTime As String) As Boolean
-            Throw New NotImplementedException()
+            ' False when the front tables hold no such transaction.
+            If StubSql.Query(conn, "Select TransactionID From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                             transactionID, computerID).Rows.Count = 0 Then Return False
+            ' Each front table (name ending in "Front") whose real table is in the database gives the
+            ' transaction's rows to it, in the columns both have; a repeated transfer replaces them.
+            Dim pairs As DataTable = StubSql.Query(conn, "Select f.TABLE_NAME As FrontTable, r.TABLE_NAME As RealTable " & _
+                "From information_schema.TABLES f Join information_schema.TABLES r On r.TABLE_SCHEMA = f.TABLE_SCHEMA " & _
+                "AND r.TABLE_NAME = Left(f.TABLE_NAME, Char_Length(f.TABLE_NAME) - 5) " & _
+                "Where f.TABLE_SCHEMA = Database() AND f.TABLE_NAME Like '%Front'")
+            Dim sqlTrans As MySqlTransaction = conn.BeginTransaction()
+            Try
+                For Each pair As DataRow In pairs.Rows
+                    Dim columns As New List(Of String)
+                    For Each col As DataRow In StubSql.Query(conn, "Select f.COLUMN_NAME From information_schema.COLUMNS f Join information_schema.COLUMNS r " & _
+                            "On r.TABLE_SCHEMA = f.TABLE_SCHEMA AND r.TABLE_NAME = @p1 AND r.COLUMN_NAME = f.COLUMN_NAME " & _
+                            "Where f.TABLE_SCHEMA = Database() AND f.TABLE_NAME = @p0 Order By f.ORDINAL_POSITION", pair("FrontTable"), pair("RealTable")).Rows
+                        columns.Add("`" & col(0).ToString() & "`")
+                    Next
+                    If Not (columns.Contains("`TransactionID`") AndAlso columns.Contains("`ComputerID`")) Then Continue For
+                    Dim columnList As String = String.Join(", ", columns)
+                    StubSql.Execute(conn, "Delete From `" & pair("RealTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+                    StubSql.Execute(conn, "Insert Into `" & pair("RealTable").ToString() & "`(" & columnList & ") Select " & columnList & _
+                                    " From `" & pair("FrontTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+                Next
+                StubSql.Execute(conn, "Update OrderTransaction Set UpdateDate = @p2 Where TransactionID = @p0 AND ComputerID = @p1", _
+                                transactionID, computerID, StubSql.FromSqlLiteral(updateDateTime))
+                sqlTrans.Commit()
+            Catch
+                sqlTrans.Rollback()
+                Throw
+            End Try
+            Return True
         End Function
 
         Public Shared Sub TransferNormalTranactionToDepositTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,

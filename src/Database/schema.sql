@@ -286,6 +286,16 @@ CREATE TABLE IF NOT EXISTS `EVoucher_UseInfoFront` (
   `ComputerID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE IF NOT EXISTS `FeatureOnComputerHistory` (
+  `ShopID` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `ActionDateTime` DATETIME NULL,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `ReasonText` TEXT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `HistoryOfChangeDetailSubmitOrder` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
@@ -587,6 +597,9 @@ CREATE TABLE IF NOT EXISTS `OrderDetailFront` (
   `VoidStaffID` INT NULL DEFAULT 0,
   PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderDetail: the real table the order rows of a closed transaction are transferred to; the columns of OrderDetailFront.
+CREATE TABLE IF NOT EXISTS `OrderDetail` LIKE `OrderDetailFront`;
 
 CREATE TABLE IF NOT EXISTS `OrderDetailOrderAPIFront` (
   `TransactionID` INT NULL DEFAULT 0,
@@ -946,6 +959,12 @@ CREATE TABLE IF NOT EXISTS `PayDetailFromTabletLink` (
 CREATE TABLE IF NOT EXISTS `PayDetailFront` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `PermissionItem` (
+  `PermissionItemID` INT NOT NULL DEFAULT 0,
+  `PermissionName` VARCHAR(100) NULL,
+  PRIMARY KEY (`PermissionItemID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `PickTransactionDetail` (
@@ -1366,11 +1385,19 @@ CREATE TABLE IF NOT EXISTS `StaffLogInOutTime` (
   `StaffID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE IF NOT EXISTS `StaffPermission` (
+  `StaffRoleID` INT NOT NULL DEFAULT 0,
+  `PermissionItemID` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`StaffRoleID`, `PermissionItemID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Staffs` (
   `StaffID` INT NOT NULL DEFAULT 0,
   `StaffCode` VARCHAR(100) NULL,
   `StaffFirstName` VARCHAR(100) NULL,
   `StaffLastName` VARCHAR(100) NULL,
+  `StaffPassword` VARCHAR(100) NULL,
+  `StaffRoleID` INT NULL DEFAULT 0,
   PRIMARY KEY (`StaffID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
