@@ -67,6 +67,24 @@ Public Class TableAccessTests
     End Sub
 
     <Fact>
+    Public Sub LeaveTableAfterAccess_ServesClosedTheTableOfAPaidBillAndTransfersIt()
+        Dim transID As Integer = OpenTable(2)
+        db.Execute("Update OrderTransactionFront Set TransactionStatusID = 2 Where TransactionID = @p0", transID)
+        Dim paid As Data_TransactionDetail = Detail(2)
+        paid.IsPaymentComplete = True
+        ' The host's link to the export library (no export system set).
+        FrontUtil.clsUtilData.POSExportToOtherSystem = New POSExportDataToOtherSystem.POSExportDataToOtherSystem(db.DbUtil, db.Conn)
+
+        Assert.True(manager.LeaveTableAfterAccess(paid, resultText), resultText)
+
+        Dim table As DataRow = db.Query("Select Status, CurrentAccessComputer From TableNo Where TableID = 2").Rows(0)
+        Assert.Equal(3, CInt(table("Status")))
+        Assert.Equal(0, CInt(table("CurrentAccessComputer")))
+        Assert.Equal(1, db.Query("Select * From TableNoForOrder Where TableNo = 2 AND HistoryTrack = 99").Rows.Count)
+        Assert.Equal(2, CInt(db.Query("Select TransactionStatusID From OrderTransaction Where TransactionID = @p0", transID).Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub ReleaseCurrentAccessTable_ClearsTheHoldOfAnotherComputer()
         OpenTable(2)
         db.Execute("Update TableNo Set CurrentAccessComputer = 2 Where TableID = 2")
@@ -282,6 +300,7 @@ Public Class TableAccessTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        FrontUtil.clsUtilData.POSExportToOtherSystem = Nothing
         db.Dispose()
     End Sub
 End Class
