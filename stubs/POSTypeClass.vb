@@ -26,13 +26,13 @@ Namespace POSTypeClass
         emptytable_or_available = 0
         TABLE_NOT_BE_USED = 0
         Status_Inactive = 0
-        ' DB status 1: in use
+        ' DB status 1: in use (GetTableStatus: with orders, no bill printed)
         OCCUPIED = 1
         InUse = 1
         OrderSent = 1
         AssignTable = 1
         orderonhold_table = 1
-        TABLE_READY_TO_USE_BUT_NO_TRANSACTION_SHOW = 1
+        TABLE_READY_TO_USE = 1
         Status_NoOrder = 1
         ' DB status 2: reserved
         RESERVED = 2
@@ -49,15 +49,15 @@ Namespace POSTypeClass
         InProcess = 3
         TABLE_DIRTY = 3
         Status_CheckBill = 3
-        ' In-use sub states (no DB value of their own)
-        TABLE_READY_TO_USE = 4
-        NoPrintBillDetail = 4
-        OpenBill = 4
+        ' In-use sub states (no DB value of their own): bill printed, no order yet, waiting for check bill
         TABLE_BUSY = 5
         PrintBillDetail = 5
         PayFirst = 5
         Unpaid_table = 5
         emptyorder_table = 6
+        TABLE_READY_TO_USE_BUT_NO_TRANSACTION_SHOW = 6
+        NoPrintBillDetail = 6
+        OpenBill = 6
         waitfor_pos_checkbill = 7
     End Enum
 

@@ -144,6 +144,7 @@ Public Class TableAccessTests
     <Fact>
     Public Sub CloseTable_RefusesATableNotPaidYet()
         OpenTable(2)
+        db.Execute("Update OrderTransactionFront Set HasOrder = 1")
 
         Assert.False(manager.CloseTable(2, resultText))
 
