@@ -372,7 +372,7 @@ Partial Public Class POSMainManageTransaction
     End Function
 
     Public Function AddOtherProduct(ByVal addSaleMode As Integer, ByVal currentSplitNo As Integer, ByVal addSeatID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-        AddOtherProduct(addSaleMode, currentSplitNo, addSeatID, 0, transDetail, resultText)
+        Return AddOtherProduct(addSaleMode, currentSplitNo, addSeatID, 0, transDetail, resultText)
     End Function
     Public Function AddOtherProduct(ByVal addSaleMode As Integer, ByVal currentSplitNo As Integer, ByVal addSeatID As Integer, ByVal addOrderGroupID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
         If TransactionModule.CanUseThisFunction(clsVariable, transDetail, ManageOrderOperation.AddOtherProduct, clsUtilData.POSStaffData.iStaffID, resultText) = False Then Return False

@@ -26,7 +26,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsEndDaySession(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal sessionDate As Date) As Boolean
-            Throw New NotImplementedException()
+            ' True once the shop's day of sessionDate has been ended (SessionEndDayDetail.IsEndDay = 1).
+            Return StubSql.Query(objCnn, "Select IsEndDay From SessionEndDayDetail Where SessionDate = @p0 AND ProductLevelID = @p1 AND IsEndDay = 1", _
+                                 sessionDate.Date, shopID).Rows.Count > 0
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dtField As DataTable, ByVal fieldName As String) As Boolean
@@ -358,11 +360,16 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetProductDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' The product row of a product that is not deleted.
+            Return StubSql.Query(objCnn, "Select * From Products Where ProductID = @p0 AND Deleted = 0", productID)
         End Function
 
         Public Shared Function GetProductDetailByCode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal productCode As String, ByVal saleMode As Integer, ByVal saleDate As Date) As DataTable
-            Throw New NotImplementedException()
+            ' The product row of a code that is not deleted, with its price for the sale mode on the sale date
+            ' (NULL when it has none). Products carry no shop column, so shopID selects nothing here.
+            Return StubSql.Query(objCnn, "Select p.*, pp.ProductPrice From Products p Left Outer Join ProductPrice pp " & _
+                                 "On pp.ProductID = p.ProductID AND pp.SaleMode = @p1 AND pp.FromDate <= @p2 AND pp.ToDate >= @p2 AND pp.MainPrice = 1 " & _
+                                 "Where p.ProductCode = @p0 AND p.Deleted = 0", productCode, saleMode, saleDate.Date)
         End Function
 
         Public Shared Function SearchProductByCodeAndName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal searchCode As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal searchFlag As Boolean, ByVal searchMode As Integer, ByVal searchFilter As String, ByVal searchText As String, ByVal searchByPartial As Boolean) As DataTable

@@ -35,13 +35,122 @@ Namespace POSManageOrderModule
                                              ByVal printerID As String, ByVal isOutOfStock As Integer,
                                              ByVal productExpire As POSTypeClass.ProductEnableExpireForAdd_Data, ByVal isCheckProduct As Boolean,
                                              ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Adds one not yet submitted order row (status 2) of the product at its main price for the sale mode on
+            ' the sale date. splitNo names the split bill, which is transDetail itself, so it is not stored again.
+            resultText = ""
+            If isCheckProduct = True AndAlso isOutOfStock <> 0 Then
+                resultText = "สินค้า " & productName & " หมด"
+                Return False
+            End If
+            Dim dtPrice As DataTable = StubSql.Query(_conn, "Select ProductPrice From ProductPrice Where ProductID = @p0 AND SaleMode = @p1 AND MainPrice = 1 " & _
+                                                     "AND FromDate <= @p2 AND ToDate >= @p2", productID, saleMode, FrontUtil.clsUtilData.POSCurrentDate.Date)
+            If dtPrice.Rows.Count = 0 OrElse IsDBNull(dtPrice.Rows(0)("ProductPrice")) Then
+                resultText = "ไม่พบราคาของสินค้า " & productName
+                Return False
+            End If
+            Dim price As Decimal = CDec(dtPrice.Rows(0)("ProductPrice"))
+            InsertNewOrder(productID, productSet, DBNull.Value, saleMode, amount, price, vatType, durationTime, hasServiceCharge, printerID, seatID, orderGroupNo, transDetail)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            Return True
         End Function
 
         Public Function AddOtherProductInTransaction(ByVal splitNo As Integer, ByVal seatID As Integer, ByVal orderGroupNo As Integer, ByVal saleMode As Integer,
                                                      ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' An item not in the product list: the staff enter its name, price and amount in frmAddOtherProduct. It is
+            ' stored with ProductID 0 and the name in OtherFoodName. Cancelling adds nothing and returns False.
+            resultText = ""
+            Using dlg As New frmAddOtherProduct()
+                If dlg.ShowDialog() <> DialogResult.OK Then Return False
+                InsertNewOrder(0, 0, dlg.OtherProductName, saleMode, dlg.Amount, dlg.Price, 0, 0, 0, "", seatID, orderGroupNo, transDetail)
+            End Using
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            Return True
         End Function
+
+        ''' <summary>Writes one new order row (status 2, not yet submitted) and marks the transaction as having orders.</summary>
+        Private Sub InsertNewOrder(ByVal productID As Integer, ByVal productSet As Integer, ByVal otherFoodName As Object, ByVal saleMode As Integer,
+                                   ByVal amount As Decimal, ByVal price As Decimal, ByVal vatType As Integer, ByVal durationTime As Integer,
+                                   ByVal hasServiceCharge As Integer, ByVal printerID As String, ByVal seatID As Integer, ByVal orderGroupNo As Integer,
+                                   ByRef transDetail As POSTypeClass.Data_TransactionDetail)
+            Dim newID As Integer = CInt(StubSql.Query(_conn, "Select IfNull(Max(OrderDetailID), 0) + 1 From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                      transDetail.TransactionID, transDetail.ComputerID).Rows(0)(0))
+            StubSql.Execute(_conn, "Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, ProductSetType, OrderStatusID, SaleMode, " & _
+                            "Amount, Price, RetailPrice, Comment, OtherFoodName, VATType, DurationTime, HasServiceCharge, PrinterID, SeatID, OrderGroupNo, " & _
+                            "OrderStaffID, OrderComputerID, OrderTableID) Values(@p0, @p1, @p2, @p3, @p4, 2, @p5, @p6, @p7, @p7, '', @p8, @p9, @p10, @p11, @p12, " & _
+                            "@p13, @p14, @p15, @p16, @p17)", newID, transDetail.TransactionID, transDetail.ComputerID, productID, productSet, saleMode, _
+                            amount, price, otherFoodName, vatType, durationTime, hasServiceCharge, printerID, seatID, orderGroupNo, _
+                            FrontUtil.clsUtilData.POSStaffData.iStaffID, FrontUtil.clsUtilData.POSComputerID, transDetail.TableID)
+            StubSql.Execute(_conn, "Update OrderTransactionFront Set HasOrder = 1 Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID)
+            transDetail.HasOrder = True
+        End Sub
+
+        ''' <summary>
+        ''' The dialog of AddOtherProductInTransaction: txtProductName, txtPrice, txtAmount, btnOK, btnCancel. OK closes it
+        ''' only with a name, a price of 0 or more and an amount above 0; lblError says what is missing.
+        ''' </summary>
+        Friend Class frmAddOtherProduct
+            Inherits Form
+
+            Friend txtProductName As New TextBox()
+            Friend txtPrice As New TextBox()
+            Friend txtAmount As New TextBox()
+            Friend lblError As New Label()
+            Friend WithEvents btnOK As New Button()
+            Friend btnCancel As New Button()
+            Public OtherProductName As String = ""
+            Public Price As Decimal
+            Public Amount As Decimal
+
+            Public Sub New()
+                Me.Name = "frmAddOtherProduct"
+                Me.Text = "เพิ่มสินค้าอื่นๆ"
+                Me.FormBorderStyle = FormBorderStyle.FixedDialog
+                Me.StartPosition = FormStartPosition.CenterScreen
+                Me.ShowInTaskbar = False
+                Me.ClientSize = New Size(380, 220)
+                AddRow("ชื่อสินค้า", "txtProductName", txtProductName, 16)
+                AddRow("ราคา", "txtPrice", txtPrice, 56)
+                AddRow("จำนวน", "txtAmount", txtAmount, 96)
+                txtAmount.Text = "1"
+                lblError.Name = "lblError"
+                lblError.Location = New Point(16, 132)
+                lblError.Size = New Size(348, 24)
+                lblError.ForeColor = Color.Red
+                Me.Controls.Add(lblError)
+                btnOK.Name = "btnOK" : btnOK.Text = "OK" : btnOK.Location = New Point(90, 168) : btnOK.Size = New Size(90, 36)
+                btnCancel.Name = "btnCancel" : btnCancel.Text = "Cancel" : btnCancel.Location = New Point(200, 168) : btnCancel.Size = New Size(90, 36)
+                btnCancel.DialogResult = DialogResult.Cancel
+                Me.Controls.Add(btnOK)
+                Me.Controls.Add(btnCancel)
+                Me.AcceptButton = btnOK
+                Me.CancelButton = btnCancel
+            End Sub
+
+            Private Sub AddRow(ByVal caption As String, ByVal boxName As String, ByVal box As TextBox, ByVal top As Integer)
+                Dim lbl As New Label()
+                lbl.Text = caption
+                lbl.Location = New Point(16, top + 3)
+                lbl.Size = New Size(100, 24)
+                box.Name = boxName
+                box.Location = New Point(120, top)
+                box.Size = New Size(240, 24)
+                Me.Controls.Add(lbl)
+                Me.Controls.Add(box)
+            End Sub
+
+            Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
+                If txtProductName.Text.Trim() = "" Then
+                    lblError.Text = "กรุณาใส่ชื่อสินค้า"
+                ElseIf Not Decimal.TryParse(txtPrice.Text, Price) OrElse Price < 0 Then
+                    lblError.Text = "ราคาไม่ถูกต้อง"
+                ElseIf Not Decimal.TryParse(txtAmount.Text, Amount) OrElse Amount <= 0 Then
+                    lblError.Text = "จำนวนไม่ถูกต้อง"
+                Else
+                    OtherProductName = txtProductName.Text.Trim()
+                    Me.DialogResult = DialogResult.OK
+                End If
+            End Sub
+        End Class
 
         Public Function GARLARIA_AddInvoiceOrder(ByVal productID As Integer, ByVal productCode As String, ByVal productName As String,
                                                  ByVal productName1 As String, ByVal vatType As Integer, ByVal amount As Decimal,
@@ -82,16 +191,181 @@ Namespace POSManageOrderModule
 #Region "Edit and delete order"
 
         Public Function EditOrderDetail(ByVal editOrderID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The order's detail (its VAT type) is edited in frmEditOrderDetail; cancelling changes nothing and returns False.
+            resultText = ""
+            Dim order As DataRow = GetEditableOrder(editOrderID, transDetail, resultText)
+            If order Is Nothing Then Return False
+            Using dlg As New frmEditOrderDetail(OrderName(order), CInt(order("VATType")))
+                If dlg.ShowDialog() <> DialogResult.OK Then Return False
+                StubSql.Execute(_conn, "Update OrderDetailFront Set VATType = @p0 Where TransactionID = @p1 AND ComputerID = @p2 AND OrderDetailID = @p3", _
+                                CInt(dlg.nudVATType.Value), transDetail.TransactionID, transDetail.ComputerID, editOrderID)
+            End Using
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            Return True
         End Function
 
         Public Function EditOrderAmount(ByVal editOrderID As Integer, ByVal editAmount As Decimal, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Sets the amount of an order of this transaction; the amount must be above 0 (taking an order off is a delete).
+            resultText = ""
+            If GetEditableOrder(editOrderID, transDetail, resultText) Is Nothing Then Return False
+            If editAmount <= 0 Then
+                resultText = "จำนวนสินค้าต้องมากกว่า 0"
+                Return False
+            End If
+            StubSql.Execute(_conn, "Update OrderDetailFront Set Amount = @p0 Where TransactionID = @p1 AND ComputerID = @p2 AND OrderDetailID = @p3", _
+                            editAmount, transDetail.TransactionID, transDetail.ComputerID, editOrderID)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            Return True
         End Function
 
         Public Function EditAmountOrDetailOfFlexibleProduct(ByVal editOrderID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' A flexible set (ProductSetType 6 or 7) is edited in frmEditFlexibleProduct: the set's amount and each chosen
+            ' item's amount per set (OrderProductSetLinkDetailFront.AmountInFlexiblePerUnit, OrderLinkID = the set's order).
+            ' Each item's order amount becomes set amount x amount per set. Cancelling changes nothing and returns False.
+            resultText = ""
+            Dim order As DataRow = GetEditableOrder(editOrderID, transDetail, resultText)
+            If order Is Nothing Then Return False
+            If CInt(order("ProductSetType")) <> 6 AndAlso CInt(order("ProductSetType")) <> 7 Then
+                resultText = "รายการที่เลือกไม่ใช่สินค้าแบบ Flexible"
+                Return False
+            End If
+            Dim dtItem As DataTable = StubSql.Query(_conn, "Select l.OrderDetailID, l.AmountInFlexiblePerUnit, IfNull(p.ProductName, od.OtherFoodName) As ProductName " & _
+                                                    "From OrderProductSetLinkDetailFront l Join OrderDetailFront od On od.TransactionID = l.TransactionID " & _
+                                                    "AND od.ComputerID = l.ComputerID AND od.OrderDetailID = l.OrderDetailID Left Join Products p On p.ProductID = od.ProductID " & _
+                                                    "Where l.TransactionID = @p0 AND l.ComputerID = @p1 AND l.OrderLinkID = @p2 Order By l.OrderDetailID", _
+                                                    transDetail.TransactionID, transDetail.ComputerID, editOrderID)
+            Using dlg As New frmEditFlexibleProduct(OrderName(order), CDec(order("Amount")), dtItem)
+                If dlg.ShowDialog() <> DialogResult.OK Then Return False
+                StubSql.Execute(_conn, "Update OrderDetailFront Set Amount = @p0 Where TransactionID = @p1 AND ComputerID = @p2 AND OrderDetailID = @p3", _
+                                dlg.SetAmount, transDetail.TransactionID, transDetail.ComputerID, editOrderID)
+                For Each item As DataRow In dtItem.Rows
+                    Dim itemID As Integer = CInt(item("OrderDetailID"))
+                    Dim perUnit As Decimal = dlg.AmountPerSet(itemID)
+                    StubSql.Execute(_conn, "Update OrderProductSetLinkDetailFront Set AmountInFlexiblePerUnit = @p0 Where TransactionID = @p1 AND ComputerID = @p2 " & _
+                                    "AND OrderLinkID = @p3 AND OrderDetailID = @p4", perUnit, transDetail.TransactionID, transDetail.ComputerID, editOrderID, itemID)
+                    StubSql.Execute(_conn, "Update OrderDetailFront Set Amount = @p0 Where TransactionID = @p1 AND ComputerID = @p2 AND OrderDetailID = @p3", _
+                                    dlg.SetAmount * perUnit, transDetail.TransactionID, transDetail.ComputerID, itemID)
+                Next
+            End Using
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            Return True
         End Function
+
+        ''' <summary>The order row of this transaction that may be edited (not void or cancelled); Nothing with resultText otherwise.</summary>
+        Private Function GetEditableOrder(ByVal orderID As Integer, ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As DataRow
+            Dim dt As DataTable = StubSql.Query(_conn, "Select od.*, p.ProductName From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID " & _
+                                                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID = @p2 AND od.OrderStatusID Not In (@p3, @p4)", _
+                                                transDetail.TransactionID, transDetail.ComputerID, orderID,
+                                                CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+            If dt.Rows.Count = 0 Then
+                resultText = "ไม่พบรายการที่ต้องการแก้ไข"
+                Return Nothing
+            End If
+            Return dt.Rows(0)
+        End Function
+
+        Private Shared Function OrderName(ByVal order As DataRow) As String
+            If IsDBNull(order("ProductName")) Then Return order("OtherFoodName").ToString()
+            Return order("ProductName").ToString()
+        End Function
+
+        ''' <summary>The dialog of EditOrderDetail: lblProductName, nudVATType, btnOK, btnCancel.</summary>
+        Friend Class frmEditOrderDetail
+            Inherits Form
+
+            Friend nudVATType As New NumericUpDown()
+            Friend btnOK As New Button()
+            Friend btnCancel As New Button()
+
+            Public Sub New(ByVal productName As String, ByVal vatType As Integer)
+                Me.Name = "frmEditOrderDetail"
+                Me.Text = "แก้ไขรายการ"
+                Me.FormBorderStyle = FormBorderStyle.FixedDialog
+                Me.StartPosition = FormStartPosition.CenterScreen
+                Me.ShowInTaskbar = False
+                Me.ClientSize = New Size(340, 150)
+                Dim lblProductName As New Label()
+                lblProductName.Name = "lblProductName" : lblProductName.Text = productName
+                lblProductName.Location = New Point(16, 16) : lblProductName.Size = New Size(308, 24)
+                Dim lblVAT As New Label()
+                lblVAT.Text = "ประเภท VAT" : lblVAT.Location = New Point(16, 56) : lblVAT.Size = New Size(110, 24)
+                nudVATType.Name = "nudVATType" : nudVATType.Location = New Point(130, 54) : nudVATType.Size = New Size(80, 24)
+                nudVATType.Minimum = 0 : nudVATType.Maximum = 99 : nudVATType.Value = vatType
+                btnOK.Name = "btnOK" : btnOK.Text = "OK" : btnOK.DialogResult = DialogResult.OK
+                btnOK.Location = New Point(70, 100) : btnOK.Size = New Size(90, 36)
+                btnCancel.Name = "btnCancel" : btnCancel.Text = "Cancel" : btnCancel.DialogResult = DialogResult.Cancel
+                btnCancel.Location = New Point(180, 100) : btnCancel.Size = New Size(90, 36)
+                Me.Controls.AddRange(New Control() {lblProductName, lblVAT, nudVATType, btnOK, btnCancel})
+                Me.AcceptButton = btnOK
+                Me.CancelButton = btnCancel
+            End Sub
+        End Class
+
+        ''' <summary>
+        ''' The dialog of EditAmountOrDetailOfFlexibleProduct: txtSetAmount, one txtItem{OrderDetailID} per chosen item
+        ''' (its amount per set), lblError, btnOK, btnCancel. OK closes it only with amounts above 0.
+        ''' </summary>
+        Friend Class frmEditFlexibleProduct
+            Inherits Form
+
+            Friend txtSetAmount As New TextBox()
+            Friend lblError As New Label()
+            Friend WithEvents btnOK As New Button()
+            Friend btnCancel As New Button()
+            Private ReadOnly _itemBoxes As New Dictionary(Of Integer, TextBox)
+            Public SetAmount As Decimal
+            Public ReadOnly AmountPerSet As New Dictionary(Of Integer, Decimal)
+
+            Public Sub New(ByVal productName As String, ByVal setAmount As Decimal, ByVal dtItem As DataTable)
+                Me.Name = "frmEditFlexibleProduct"
+                Me.Text = productName
+                Me.FormBorderStyle = FormBorderStyle.FixedDialog
+                Me.StartPosition = FormStartPosition.CenterScreen
+                Me.ShowInTaskbar = False
+                Dim top As Integer = 16
+                AddBox("จำนวนชุด", "txtSetAmount", txtSetAmount, setAmount, top)
+                For Each item As DataRow In dtItem.Rows
+                    top += 36
+                    Dim box As New TextBox()
+                    AddBox(item("ProductName").ToString(), "txtItem" & CInt(item("OrderDetailID")), box, CDec(item("AmountInFlexiblePerUnit")), top)
+                    _itemBoxes.Add(CInt(item("OrderDetailID")), box)
+                Next
+                lblError.Name = "lblError" : lblError.ForeColor = Color.Red
+                lblError.Location = New Point(16, top + 36) : lblError.Size = New Size(348, 24)
+                btnOK.Name = "btnOK" : btnOK.Text = "OK" : btnOK.Location = New Point(90, top + 68) : btnOK.Size = New Size(90, 36)
+                btnCancel.Name = "btnCancel" : btnCancel.Text = "Cancel" : btnCancel.DialogResult = DialogResult.Cancel
+                btnCancel.Location = New Point(200, top + 68) : btnCancel.Size = New Size(90, 36)
+                Me.Controls.AddRange(New Control() {lblError, btnOK, btnCancel})
+                Me.ClientSize = New Size(380, top + 120)
+                Me.AcceptButton = btnOK
+                Me.CancelButton = btnCancel
+            End Sub
+
+            Private Sub AddBox(ByVal caption As String, ByVal boxName As String, ByVal box As TextBox, ByVal value As Decimal, ByVal top As Integer)
+                Dim lbl As New Label()
+                lbl.Text = caption : lbl.Location = New Point(16, top + 3) : lbl.Size = New Size(200, 24)
+                box.Name = boxName : box.Text = value.ToString("0.####") : box.Location = New Point(220, top) : box.Size = New Size(140, 24)
+                Me.Controls.Add(lbl)
+                Me.Controls.Add(box)
+            End Sub
+
+            Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
+                If Not Decimal.TryParse(txtSetAmount.Text, SetAmount) OrElse SetAmount <= 0 Then
+                    lblError.Text = "จำนวนชุดไม่ถูกต้อง"
+                    Return
+                End If
+                AmountPerSet.Clear()
+                For Each pair As KeyValuePair(Of Integer, TextBox) In _itemBoxes
+                    Dim perSet As Decimal
+                    If Not Decimal.TryParse(pair.Value.Text, perSet) OrElse perSet <= 0 Then
+                        lblError.Text = "จำนวนไม่ถูกต้อง"
+                        Return
+                    End If
+                    AmountPerSet.Add(pair.Key, perSet)
+                Next
+                Me.DialogResult = DialogResult.OK
+            End Sub
+        End Class
 
         Public Function GetFlexibleAddProductType(ByVal productID As Integer) As FlexibleAddProductType
             Throw New NotImplementedException()
