@@ -273,7 +273,15 @@ Namespace FrontUtil
         End Sub
 
         Public Shared Sub SetProductNameBaseOnCurrentLanguageID(ByVal langIDFor As CurrentLangIDFor, ByVal productTable As DataTable)
-            Throw New NotImplementedException()
+            ' Products keep the main-language name in ProductName and the alternate-language name in
+            ' ProductName1 (the name pair the add-product callers pass). When the program runs in a
+            ' language other than the main one (POSLangID above 1), a row with an alternate name
+            ' shows it; a table without ProductName1 keeps its names.
+            If productTable Is Nothing OrElse Not productTable.Columns.Contains("ProductName1") Then Return
+            If POSLanguageFunction.POSLangID <= 1 Then Return
+            For Each row As DataRow In productTable.Rows
+                If Not IsDBNull(row("ProductName1")) AndAlso CStr(row("ProductName1")).Trim() <> "" Then row("ProductName") = row("ProductName1")
+            Next
         End Sub
 
         Public Shared Sub SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,

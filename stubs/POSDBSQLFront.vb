@@ -26,7 +26,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsEndDaySession(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal sessionDate As Date) As Boolean
-            Throw New NotImplementedException()
+            ' The shop's day is closed when its end-day row for that session date is marked IsEndDay.
+            Return StubSql.Query(objCnn, "Select IsEndDay From SessionEndDayDetail Where SessionDate = @p0 AND ProductLevelID = @p1 AND IsEndDay = 1", _
+                                 sessionDate.Date, shopID).Rows.Count > 0
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dtField As DataTable, ByVal fieldName As String) As Boolean

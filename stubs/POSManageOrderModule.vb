@@ -158,24 +158,105 @@ Namespace POSManageOrderModule
 
 #Region "Comments"
 
+        ' A comment is an order line of its own (the comment product, ProductSetType 14 or 15 for an
+        ' order, 16 for the bill) tied by OrderCommentLinkFront to the line it is for
+        ' (CommentForOrderID; 0 for a comment on the whole bill). The free text of a line is its
+        ' OrderDetailFront.Comment.
+
+        ''' <summary>
+        ''' Adds each comment of the list as a new comment line of the order and, when commentText is
+        ''' given, sets it as the order's note; then reloads the bill. A comment without an amount
+        ''' takes the amount of the order it is for.
+        ''' </summary>
         Public Function AddCommentToOrder(ByVal orderDetail As POSTypeClass.Data_OrderDetail, ByVal addCommentList As List(Of POSTypeClass.Data_CommentForOrder),
                                           ByVal commentText As String, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Dim orderRow As DataTable = StubSql.Query(_conn, "Select Amount, SaleMode, OrderTableID, PrinterID From OrderDetailFront " & _
+                                                      "Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                      transDetail.TransactionID, transDetail.ComputerID, orderDetail.iOrderID)
+            If orderRow.Rows.Count = 0 Then
+                resultText = FrontUtil.POSLanguageFunction.GetLanguageText(1, 1, "ไม่พบรายการที่ต้องการเพิ่ม comment")
+                Return False
+            End If
+            Dim owner As DataRow = orderRow.Rows(0)
+            If addCommentList IsNot Nothing Then
+                For Each comment As POSTypeClass.Data_CommentForOrder In addCommentList
+                    InsertCommentLine(transDetail, orderDetail.iOrderID, comment, If(comment.fAddAmount <> 0, comment.fAddAmount, CDec(owner("Amount"))), _
+                                      owner("SaleMode"), owner("OrderTableID"), owner("PrinterID"))
+                Next
+            End If
+            If Not String.IsNullOrEmpty(commentText) Then
+                StubSql.Execute(_conn, "Update OrderDetailFront Set Comment = @p3 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                transDetail.TransactionID, transDetail.ComputerID, orderDetail.iOrderID, commentText)
+            End If
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>Adds each comment of the list as a comment line of the whole bill, then reloads the bill.</summary>
         Public Function AddTransactionComment(ByVal addCommentList As List(Of POSTypeClass.Data_CommentForOrder),
                                               ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            If addCommentList IsNot Nothing Then
+                For Each comment As POSTypeClass.Data_CommentForOrder In addCommentList
+                    InsertCommentLine(transDetail, 0, comment, If(comment.fAddAmount <> 0, comment.fAddAmount, 1D), transDetail.SaleMode, transDetail.TableID, DBNull.Value)
+                Next
+            End If
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>The comments (not void or cancelled) on the order.</summary>
         Public Function GetCurrentCommentOrderList(ByVal orderID As Integer, ByVal transDetail As POSTypeClass.Data_TransactionDetail,
                                                    ByRef orderCommentList As List(Of POSTypeClass.Data_CommentForOrder), ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            orderCommentList = ListCommentLines(transDetail, orderID)
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>The comments (not void or cancelled) on the whole bill.</summary>
         Public Function GetCurrentCommentTransactionList(ByVal transDetail As POSTypeClass.Data_TransactionDetail,
                                                          ByRef transactionCommentList As List(Of POSTypeClass.Data_CommentForOrder), ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            transactionCommentList = ListCommentLines(transDetail, 0)
+            resultText = ""
+            Return True
+        End Function
+
+        ''' <summary>Writes one comment line (next OrderDetailID of the bill) and its link to the order it is for.</summary>
+        Private Sub InsertCommentLine(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal forOrderID As Integer,
+                                      ByVal comment As POSTypeClass.Data_CommentForOrder, ByVal amount As Decimal,
+                                      ByVal saleMode As Object, ByVal tableID As Object, ByVal printerID As Object)
+            Dim newOrderID As Integer = CInt(StubSql.Query(_conn, "Select Coalesce(Max(OrderDetailID), 0) + 1 From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                           transDetail.TransactionID, transDetail.ComputerID).Rows(0)(0))
+            ' A new comment is not yet sent (status 2) unless the caller gives its status.
+            Dim orderStatus As Integer = If(comment.iOrderStatus <> 0, comment.iOrderStatus, 2)
+            StubSql.Execute(_conn, "Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, ProductSetType, Amount, Price, RetailPrice, " & _
+                            "OrderStatusID, SaleMode, OrderTableID, PrinterID, OrderStaffID, OrderComputerID) " & _
+                            "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p6, @p7, @p8, @p9, @p10, @p11, @p12)", _
+                            newOrderID, transDetail.TransactionID, transDetail.ComputerID, comment.iProductID, comment.iProductSetType, amount, comment.fCommentPrice, _
+                            orderStatus, saleMode, tableID, printerID, FrontUtil.clsUtilData.POSStaffData.iStaffID, FrontUtil.clsUtilData.POSComputerID)
+            StubSql.Execute(_conn, "Insert Into OrderCommentLinkFront(OrderDetailID, TransactionID, ComputerID, CommentForOrderID, Amount, ProductCode, ProductID, ProductSetType, ShopID) " & _
+                            "Values(@p0, @p1, @p2, @p3, @p4, (Select ProductCode From Products Where ProductID = @p7), @p7, @p5, @p6)", _
+                            newOrderID, transDetail.TransactionID, transDetail.ComputerID, forOrderID, amount, comment.iProductSetType, _
+                            FrontUtil.clsUtilData.POSShopID, comment.iProductID)
+        End Sub
+
+        Private Function ListCommentLines(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal forOrderID As Integer) As List(Of POSTypeClass.Data_CommentForOrder)
+            Dim result As New List(Of POSTypeClass.Data_CommentForOrder)
+            Dim dt As DataTable = StubSql.Query(_conn, "Select od.ProductID, Coalesce(p.ProductName, od.OtherFoodName, '') As ProductName, od.Amount, od.Price, " & _
+                                                "od.ProductSetType, od.OrderStatusID, Coalesce(p.RequireAddAmountForProduct, 0) As RequireAddAmountForProduct " & _
+                                                "From OrderCommentLinkFront oc Join OrderDetailFront od On od.TransactionID = oc.TransactionID AND od.ComputerID = oc.ComputerID " & _
+                                                "AND od.OrderDetailID = oc.OrderDetailID Left Join Products p On p.ProductID = od.ProductID " & _
+                                                "Where oc.TransactionID = @p0 AND oc.ComputerID = @p1 AND oc.CommentForOrderID = @p2 AND od.OrderStatusID Not In (@p3, @p4) " & _
+                                                "Order By od.OrderDetailID", transDetail.TransactionID, transDetail.ComputerID, forOrderID, _
+                                                CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+            For Each row As DataRow In dt.Rows
+                ' The comment type is not kept with the line, so it is left 0.
+                result.Add(POSTypeClass.Data_CommentForOrder.NewCommentForOrderProduct(CInt(row("ProductID")), row("ProductName").ToString(), CDec(row("Amount")), _
+                                                                                      CDec(row("Price")), CInt(row("ProductSetType")), 0, CInt(row("OrderStatusID")), _
+                                                                                      CInt(row("RequireAddAmountForProduct"))))
+            Next
+            Return result
         End Function
 
 #End Region
@@ -354,13 +435,48 @@ Namespace POSManageOrderModule
 
 #Region "Submit, print and kitchen"
 
+        ''' <summary>
+        ''' Sends the bill's lines not yet sent (OrderStatusID 2 and 7, the unsubmitted statuses the
+        ''' table list counts) to the kitchen: they become status 1 with the server time as
+        ''' SubmitOrderDateTime, and, when printOrder is True, go to the kitchen printers (plain
+        ''' stand-in: one log line). A bill with nothing to send is left as it is. Then reloads the bill.
+        ''' </summary>
         Public Function SubmitAndPrintProduct(ByVal printOrder As Boolean, ByVal staffData As POSTypeClass.Data_StaffDetail, ByVal isFromFinalize As Boolean,
                                               ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select OrderDetailID, PrinterID From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 " & _
+                                                "AND OrderStatusID In (2, 7) Order By OrderDetailID", transDetail.TransactionID, transDetail.ComputerID)
+            If dt.Rows.Count > 0 Then
+                Dim submitTime As Date = POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(_dbUtil, _conn)
+                Dim ids As New List(Of String)
+                For Each row As DataRow In dt.Rows
+                    StubSql.Execute(_conn, "Update OrderDetailFront Set OrderStatusID = @p3, SubmitOrderDateTime = @p4 " & _
+                                    "Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                    transDetail.TransactionID, transDetail.ComputerID, row("OrderDetailID"), CInt(POSTypeClass.OrderStatus.SendToKitchen), submitTime)
+                    ids.Add(row("OrderDetailID").ToString())
+                Next
+                If printOrder Then
+                    StandInLog.Write("POSManageOrderModule.SubmitAndPrintProduct (kitchen print)", "TransactionID=" & transDetail.TransactionID, _
+                                     "ComputerID=" & transDetail.ComputerID, "OrderDetailIDs=" & String.Join(",", ids), _
+                                     "StaffID=" & If(staffData Is Nothing, 0, staffData.iStaffID))
+                End If
+            End If
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>Prints the bill's sent lines (status 1) to the kitchen again: plain stand-in, one log line.</summary>
         Public Sub ReprintOrder(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal reasonText As String, ByVal authorizeStaffID As Integer)
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select OrderDetailID From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 " & _
+                                                "AND OrderStatusID = @p2 Order By OrderDetailID", transDetail.TransactionID, transDetail.ComputerID, _
+                                                CInt(POSTypeClass.OrderStatus.SendToKitchen))
+            Dim ids As New List(Of String)
+            For Each row As DataRow In dt.Rows
+                ids.Add(row("OrderDetailID").ToString())
+            Next
+            StandInLog.Write("POSManageOrderModule.ReprintOrder (kitchen print)", "TransactionID=" & transDetail.TransactionID, _
+                             "ComputerID=" & transDetail.ComputerID, "OrderDetailIDs=" & String.Join(",", ids), _
+                             "AuthorizeStaffID=" & authorizeStaffID, "Reason=" & reasonText)
         End Sub
 
         Public Sub PrintChangeOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal fromTableID As Integer, ByVal toTableID As Integer,

@@ -86,6 +86,8 @@ Namespace POSTypeClass
     ' lines), 3 void and 4 cancelled (not movable; cancelling all orders sets 4), 5 bill printed
     ' (locked with 1 after printing), 6 counts as an order with 1, 2 and 5. KDS statuses reuse
     ' Active / Void / Pickup / Cancel (see Data_KDSTransactionDetail.DataKitchenDisplayTransactionStatus).
+    ' AuthorizePermission and CancelFromKitchen are the two statuses whose lines always accept a
+    ' comment (AddCommentToOrder); the web-service path accepts statuses 2 and 6 there, so they are 6 and 2.
     Public Enum OrderStatus
         Active = 1
         SendToKitchen = 1
@@ -93,7 +95,7 @@ Namespace POSTypeClass
         Cancel = 4
         CreatePrintBill = 5
         AuthorizePermission = 6
-        CancelFromKitchen = 7
+        CancelFromKitchen = 2
         Pickup = 8
     End Enum
 

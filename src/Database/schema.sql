@@ -16,6 +16,7 @@ CREATE TABLE IF NOT EXISTS `ComputerName` (
   `RePrintBillOption` INT NULL DEFAULT 0,
   `PrintReceiptHasCopy` INT NULL DEFAULT 0,
   `CloseYesterdaySession` INT NULL DEFAULT 0,
+  `RePrintOrderOption` INT NULL DEFAULT 0,
   PRIMARY KEY (`ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
