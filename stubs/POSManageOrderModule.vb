@@ -127,8 +127,51 @@ Namespace POSManageOrderModule
             Throw New NotImplementedException()
         End Function
 
+        ''' <summary>
+        ''' Lets the staff choose a sent line of the bill and the amount to give back (frmReturnProduct),
+        ''' then writes the return as a new line of the same product with the negative amount, linked
+        ''' to the line it returns (OrderReturnProductLinkTemp) and not yet sent, so the next submit
+        ''' tells the kitchen; then reloads the bill. Only sent lines (status 1 or 5) of ordinary
+        ''' products, less what was returned of them already, can be returned.
+        ''' </summary>
         Public Function ReturnProduct(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal authorizeStaffID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select od.OrderDetailID, Coalesce(p.ProductName, od.OtherFoodName, '') As ProductName, " & _
+                                                "od.Amount + Coalesce((Select Sum(r.Amount) From OrderReturnProductLinkTemp rl Join OrderDetailFront r " & _
+                                                "On r.TransactionID = rl.TransactionID AND r.ComputerID = rl.ComputerID AND r.OrderDetailID = rl.OrderDetailID " & _
+                                                "Where rl.TransactionID = od.TransactionID AND rl.ComputerID = od.ComputerID AND rl.ReturnFromOrderDetailID = od.OrderDetailID " & _
+                                                "AND r.OrderStatusID Not In (3, 4)), 0) As ReturnableAmount " & _
+                                                "From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID " & _
+                                                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID In (1, 5) AND od.Amount > 0 " & _
+                                                "AND od.ProductSetType Not In (14, 15, 16) Order By od.OrderDetailID", transDetail.TransactionID, transDetail.ComputerID)
+            For i As Integer = dt.Rows.Count - 1 To 0 Step -1
+                If CDec(dt.Rows(i)("ReturnableAmount")) <= 0 Then dt.Rows.RemoveAt(i)
+            Next
+            If dt.Rows.Count = 0 Then
+                resultText = "There is no sent product to return."
+                Return False
+            End If
+            Dim returnOrderID As Integer
+            Dim returnAmount As Decimal
+            Using dlg As New frmReturnProduct(dt)
+                If dlg.ShowDialog() <> DialogResult.OK OrElse dlg.ReturnAmount <= 0 Then
+                    resultText = ""
+                    Return False
+                End If
+                returnOrderID = dlg.SelectedOrderID
+                returnAmount = dlg.ReturnAmount
+            End Using
+            Dim newOrderID As Integer = CInt(StubSql.Query(_conn, "Select Coalesce(Max(OrderDetailID), 0) + 1 From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                           transDetail.TransactionID, transDetail.ComputerID).Rows(0)(0))
+            StubSql.Execute(_conn, "Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, OtherFoodName, ProductSetType, Amount, Price, RetailPrice, " & _
+                            "OrderStatusID, SaleMode, OrderTableID, PrinterID, VATType, HasServiceCharge, OrderStaffID, OrderComputerID) " & _
+                            "Select @p0, TransactionID, ComputerID, ProductID, OtherFoodName, ProductSetType, -@p3, Price, RetailPrice, 2, SaleMode, OrderTableID, PrinterID, " & _
+                            "VATType, HasServiceCharge, @p4, @p5 From OrderDetailFront Where TransactionID = @p1 AND ComputerID = @p2 AND OrderDetailID = @p6", _
+                            newOrderID, transDetail.TransactionID, transDetail.ComputerID, returnAmount, authorizeStaffID, FrontUtil.clsUtilData.POSComputerID, returnOrderID)
+            StubSql.Execute(_conn, "Insert Into OrderReturnProductLinkTemp(OrderDetailID, TransactionID, ComputerID, ReturnFromOrderDetailID) Values(@p0, @p1, @p2, @p3)", _
+                            newOrderID, transDetail.TransactionID, transDetail.ComputerID, returnOrderID)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function ChangeOrderSaleModeInTransaction(ByVal changeOrderID() As Integer, ByVal changeToSaleMode As Integer,
@@ -535,6 +578,58 @@ Namespace POSManageOrderModule
         End Function
 
 #End Region
+
+    End Class
+
+    ''' <summary>
+    ''' The return dialog of ReturnProduct: the returnable lines (lstOrder), the amount to return
+    ''' (nudAmount, up to what is left of the chosen line), btnOK and btnCancel.
+    ''' </summary>
+    Friend Class frmReturnProduct
+        Inherits Form
+
+        Friend WithEvents lstOrder As ListBox
+        Friend WithEvents nudAmount As NumericUpDown
+        Friend WithEvents btnOK As Button
+        Friend WithEvents btnCancel As Button
+        Private ReadOnly _orders As DataTable
+
+        Public Sub New(ByVal returnableOrders As DataTable)
+            _orders = returnableOrders
+            Me.Name = "frmReturnProduct"
+            Me.Text = "Return product"
+            Me.FormBorderStyle = FormBorderStyle.FixedDialog
+            Me.StartPosition = FormStartPosition.CenterScreen
+            Me.ShowInTaskbar = False
+            Me.ClientSize = New Size(420, 300)
+            lstOrder = New ListBox() With {.Name = "lstOrder", .Location = New Point(12, 12), .Size = New Size(396, 200)}
+            For Each row As DataRow In _orders.Rows
+                lstOrder.Items.Add(row("ProductName").ToString() & " x " & CDec(row("ReturnableAmount")).ToString("0.##"))
+            Next
+            nudAmount = New NumericUpDown() With {.Name = "nudAmount", .Location = New Point(12, 222), .Size = New Size(120, 24), .DecimalPlaces = 2, .Minimum = 0, .Maximum = 0}
+            btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(222, 256), .Size = New Size(90, 32)}
+            btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(318, 256), .Size = New Size(90, 32)}
+            Me.Controls.AddRange(New Control() {lstOrder, nudAmount, btnOK, btnCancel})
+            Me.AcceptButton = btnOK
+            Me.CancelButton = btnCancel
+        End Sub
+
+        Private Sub lstOrder_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstOrder.SelectedIndexChanged
+            nudAmount.Maximum = If(lstOrder.SelectedIndex < 0, 0D, CDec(_orders.Rows(lstOrder.SelectedIndex)("ReturnableAmount")))
+            nudAmount.Value = nudAmount.Maximum
+        End Sub
+
+        Public ReadOnly Property SelectedOrderID As Integer
+            Get
+                Return If(lstOrder.SelectedIndex < 0, 0, CInt(_orders.Rows(lstOrder.SelectedIndex)("OrderDetailID")))
+            End Get
+        End Property
+
+        Public ReadOnly Property ReturnAmount As Decimal
+            Get
+                Return If(lstOrder.SelectedIndex < 0, 0D, nudAmount.Value)
+            End Get
+        End Property
 
     End Class
 

@@ -311,6 +311,42 @@ Public Class CommentAndKitchenTests
         Assert.Contains(LogLines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("OrderDetailIDs=1,") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
     End Sub
 
+    <Fact>
+    Public Sub ReturnProduct_WritesTheReturnedAmountAsANegativeLine()
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        AddOrder(detail, 1, 1, 3, 50, CInt(OrderStatus.SendToKitchen))
+        detail = Refresh(manager, 5)
+        Dim resultText As String = ""
+
+        Assert.True(AnsweringDialog("frmReturnProduct", Sub(f)
+                                                            Control(Of ListBox)(f, "lstOrder").SelectedIndex = 0
+                                                            Control(Of NumericUpDown)(f, "nudAmount").Value = 1
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub, Function() manager.ReturnProduct(detail, resultText)), resultText)
+
+        Dim line As DataRow = db.Query("Select * From OrderDetailFront Where TransactionID = @p0 AND OrderDetailID = 2", detail.TransactionID).Rows(0)
+        Assert.Equal(1, CInt(line("ProductID")))
+        Assert.Equal(-1D, CDec(line("Amount")))
+        Assert.Equal(FrontDatabase.StaffID, CInt(line("OrderStaffID")))
+        Assert.Equal(1, db.Query("Select * From OrderReturnProductLinkTemp Where TransactionID = @p0 AND OrderDetailID = 2 AND ReturnFromOrderDetailID = 1", detail.TransactionID).Rows.Count)
+        Assert.Equal(100D, detail.TransactionSummary.fSubTotalPrice)
+    End Sub
+
+    <Fact>
+    Public Sub ReturnProduct_RefusesABillWithNothingSent()
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        AddOrder(detail, 1, 1, 3, 50, 2)
+        detail = Refresh(manager, 5)
+        Dim resultText As String = ""
+
+        Assert.False(manager.ReturnProduct(detail, resultText))
+
+        Assert.Equal("There is no sent product to return.", resultText)
+        Assert.Equal(1, db.Query("Select * From OrderDetailFront").Rows.Count)
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     Private Sub AddProduct(ByVal productID As Integer, ByVal code As String, ByVal name As String, ByVal deptID As Integer, ByVal productSet As Integer, ByVal commRate As Integer)
@@ -352,12 +388,17 @@ Public Class CommentAndKitchenTests
 
     ''' <summary>Runs the call while a timer presses the named button of the confirm dialog it opens.</summary>
     Private Shared Function AnsweringConfirm(ByVal buttonName As String, ByVal callWithDialog As Func(Of Boolean)) As Boolean
+        Return AnsweringDialog("frmPOSConfirm", Sub(f) Control(Of Button)(f, buttonName).PerformClick(), callWithDialog)
+    End Function
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
                                        For Each f As Form In Application.OpenForms
-                                           If f.Name = "frmPOSConfirm" Then
+                                           If f.Name = formName Then
                                                timer.Stop()
-                                               CType(f.Controls.Find(buttonName, True)(0), Button).PerformClick()
+                                               answer(f)
                                                Exit For
                                            End If
                                        Next
@@ -365,6 +406,10 @@ Public Class CommentAndKitchenTests
             timer.Start()
             Return callWithDialog()
         End Using
+    End Function
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Private Function LogLines() As String()
