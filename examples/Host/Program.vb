@@ -1,6 +1,3 @@
-Imports FrontUtil
-Imports POSTypeClass
-
 ''' <summary>
 ''' The front-end program's part, and no more: open the database of App.config, load the front-end state from
 ''' it, create the transaction library and open a transaction on an empty table, then read it back.

@@ -1,8 +1,3 @@
-Imports System.IO
-Imports System.Windows.Forms
-Imports FrontUtil
-Imports POSTypeClass
-
 ''' <summary>Comments on orders and bills, sending orders to the kitchen and reprinting them, through the public class.</summary>
 Public Class CommentAndKitchenTests
     Implements IDisposable

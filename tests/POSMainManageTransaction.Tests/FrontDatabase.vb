@@ -1,8 +1,4 @@
-Imports System.Runtime.CompilerServices
-Imports FrontUtil
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-<Assembly: InternalsVisibleTo("POSMainManageTransaction.Tests")>
 
 ''' <summary>
 ''' The tests' database: a connection to the MariaDB of POS_CONNECTION_STRING (default 127.0.0.1:3307), emptied

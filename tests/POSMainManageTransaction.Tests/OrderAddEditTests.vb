@@ -1,6 +1,3 @@
-Imports System.Windows.Forms
-Imports POSTypeClass
-
 ''' <summary>Adding and editing orders on an open table through the public class.</summary>
 Public Class OrderAddEditTests
     Implements IDisposable

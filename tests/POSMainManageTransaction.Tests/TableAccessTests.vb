@@ -1,7 +1,3 @@
-Imports System.Linq
-Imports System.Windows.Forms
-Imports POSTypeClass
-
 ''' <summary>Accessing, leaving, listing, reading and closing tables through the public class.</summary>
 Public Class TableAccessTests
     Implements IDisposable

@@ -1,5 +1,3 @@
-Imports POSTypeClass
-
 ''' <summary>Table service through the public class, as the front-end program calls it.</summary>
 Public Class TableServiceTests
     Implements IDisposable
