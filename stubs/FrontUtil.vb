@@ -209,7 +209,11 @@ Namespace FrontUtil
 
         Public Shared Function GetTableNoForPrintReceipt(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                          ByVal transDetail As POSTypeClass.Data_TransactionDetail) As String
-            Throw New NotImplementedException()
+            ' The names of the bill's tables (several when combined), in the order they were added.
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select t.TableName From TableNoForOrder tf Inner Join TableNo t On t.TableID = tf.TableNo " & _
+                                                "Where tf.TransactionID = @p0 AND tf.ComputerID = @p1 Order By tf.InputID", _
+                                                transDetail.TransactionID, transDetail.ComputerID)
+            Return String.Join(", ", dt.Rows.Cast(Of DataRow)().Select(Function(r) r("TableName").ToString()))
         End Function
 
         Public Shared Function ListSpecificPaymentDataTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,

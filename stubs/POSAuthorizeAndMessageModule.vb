@@ -4,7 +4,8 @@
 ' MessageDialog and ConfirmDialog are real small WinForms dialogs (frmPOSMessage below), so a test
 ' can find the open dialog in Application.OpenForms and press its buttons. The permission, staff
 ' authorization and reason members read staff permissions (Staffs.StaffRoleID, StaffPermission,
-' PermissionItem) and reasons from the database; those still unwritten throw NotImplementedException.
+' PermissionItem); a reason is typed into the authorization dialog. Those still unwritten throw
+' NotImplementedException.
 Namespace POSAuthorizeAndMessageModule
 
     Public NotInheritable Class POSFrontAuthorizeAndMessage
@@ -75,27 +76,46 @@ Namespace POSAuthorizeAndMessageModule
                                                          ByVal noPermissionTitle As String, ByVal noPermissionMessage As String,
                                                          ByVal alwaysAskAuthorize As Boolean, ByVal allowEnterReason As Boolean,
                                                          ByVal requireReason As Boolean, ByVal reasonTypeID As Integer) As POSTypeClass.Data_POSAuthorize
+            Dim askStaff As Boolean = alwaysAskAuthorize OrElse _
+                Not StaffHasThisPermission(dbUtil, objCnn, staffID, permissionName, noPermissionTitle, noPermissionMessage, False)
+            Return Authorize(dbUtil, objCnn, staffID, permissionName, noPermissionTitle, noPermissionMessage, askStaff, allowEnterReason, requireReason)
+        End Function
+
+        ''' <summary>
+        ''' Authorized by staffID itself when askStaff is False and no reason is asked for; otherwise
+        ''' frmPOSAuthorize asks for another staff holding the permission (askStaff) and the reason
+        ''' (allowEnterReason). AuthorizeStaffID -1 in the result means nobody authorized.
+        ''' </summary>
+        Private Shared Function Authorize(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
+                                          ByVal staffID As Integer, ByVal permissionName As String,
+                                          ByVal titleText As String, ByVal messageText As String, ByVal askStaff As Boolean,
+                                          ByVal allowEnterReason As Boolean, ByVal requireReason As Boolean) As POSTypeClass.Data_POSAuthorize
             Dim result As New POSTypeClass.Data_POSAuthorize()
-            If allowEnterReason Then
-                ' The reason prompt (reasons of reasonTypeID) is not written yet.
-                Throw New NotImplementedException()
-            End If
-            If alwaysAskAuthorize = False AndAlso StaffHasThisPermission(dbUtil, objCnn, staffID, permissionName, noPermissionTitle, noPermissionMessage, False) Then
-                result.AuthorizeStaffID = staffID
-                Return result
-            End If
-            ' Another staff with the permission authorizes with staff code and password.
+            result.AuthorizeStaffID = staffID
+            If askStaff = False AndAlso allowEnterReason = False Then Return result
             result.AuthorizeStaffID = -1
-            Using dlg As New frmPOSAuthorize(noPermissionTitle, noPermissionMessage)
+            Using dlg As New frmPOSAuthorize(titleText, messageText, askStaff, allowEnterReason)
                 If dlg.ShowDialog() <> DialogResult.OK Then Return result
+                If requireReason AndAlso dlg.txtReason.Text.Trim() = "" Then
+                    MessageDialog("Please enter the reason.", titleText, MessageBoxIcon.Exclamation)
+                    Return result
+                End If
+                If allowEnterReason Then
+                    result.ReasonText = dlg.txtReason.Text.Trim()
+                    result.AllReasonText = result.ReasonText
+                End If
+                If askStaff = False Then
+                    result.AuthorizeStaffID = staffID
+                    Return result
+                End If
                 Dim dt As DataTable = StubSql.Query(objCnn, "Select StaffID From Staffs Where StaffCode = @p0 AND StaffPassword = @p1", _
                                                     dlg.txtStaffCode.Text, dlg.txtPassword.Text)
                 If dt.Rows.Count = 0 Then
-                    MessageDialog("Staff code or password is wrong.", noPermissionTitle, MessageBoxIcon.Exclamation)
+                    MessageDialog("Staff code or password is wrong.", titleText, MessageBoxIcon.Exclamation)
                     Return result
                 End If
                 Dim authorizeStaffID As Integer = CInt(dt.Rows(0)("StaffID"))
-                If StaffHasThisPermission(dbUtil, objCnn, authorizeStaffID, permissionName, noPermissionTitle, noPermissionMessage, True) Then
+                If StaffHasThisPermission(dbUtil, objCnn, authorizeStaffID, permissionName, titleText, messageText, True) Then
                     result.AuthorizeStaffID = authorizeStaffID
                 End If
             End Using
@@ -110,7 +130,9 @@ Namespace POSAuthorizeAndMessageModule
                                                         ByVal staffID As Integer, ByVal permissionName As String,
                                                         ByVal allowEnterReason As Boolean, ByVal requireReason As Boolean,
                                                         ByVal reasonTypeID As Integer) As POSTypeClass.Data_POSAuthorize
-            Throw New NotImplementedException()
+            ' staffID -1 (no staff given) or a staff without the permission: another staff must authorize.
+            Dim askStaff As Boolean = Not StaffHasThisPermission(dbUtil, objCnn, staffID, permissionName, "", "", False)
+            Return Authorize(dbUtil, objCnn, staffID, permissionName, permissionName, permissionName, askStaff, allowEnterReason, requireReason)
         End Function
 
         ''' <summary>
@@ -147,8 +169,9 @@ Namespace POSAuthorizeAndMessageModule
     End Class
 
     ''' <summary>
-    ''' The staff authorization dialog of StaffAutorizeThisFunction: staff code (txtStaffCode),
-    ''' password (txtPassword), btnOK and btnCancel; lblMessage says what is asked for.
+    ''' The staff authorization dialog: staff code (txtStaffCode) and password (txtPassword) when
+    ''' another staff must authorize, the reason (txtReason) when one is asked for, btnOK and
+    ''' btnCancel; lblMessage says what is asked for.
     ''' </summary>
     Friend Class frmPOSAuthorize
         Inherits Form
@@ -156,10 +179,11 @@ Namespace POSAuthorizeAndMessageModule
         Friend WithEvents lblMessage As Label
         Friend WithEvents txtStaffCode As TextBox
         Friend WithEvents txtPassword As TextBox
+        Friend WithEvents txtReason As TextBox
         Friend WithEvents btnOK As Button
         Friend WithEvents btnCancel As Button
 
-        Public Sub New(ByVal titleText As String, ByVal messageText As String)
+        Public Sub New(ByVal titleText As String, ByVal messageText As String, ByVal askStaff As Boolean, ByVal allowEnterReason As Boolean)
             Me.Text = titleText
             Me.Name = "frmPOSAuthorize"
             Me.FormBorderStyle = FormBorderStyle.FixedDialog
@@ -167,7 +191,7 @@ Namespace POSAuthorizeAndMessageModule
             Me.MinimizeBox = False
             Me.ShowInTaskbar = False
             Me.StartPosition = FormStartPosition.CenterScreen
-            Me.ClientSize = New Size(420, 220)
+            Me.ClientSize = New Size(420, 250)
             Me.Font = New Font("Tahoma", 11.25!, FontStyle.Regular, GraphicsUnit.Point)
 
             lblMessage = New Label() With {.Name = "lblMessage", .Text = messageText, .Location = New Point(16, 12), .Size = New Size(388, 50)}
@@ -178,8 +202,13 @@ Namespace POSAuthorizeAndMessageModule
             Me.Controls.Add(New Label() With {.Text = "Password", .Location = New Point(16, 110), .Size = New Size(120, 26)})
             txtPassword = New TextBox() With {.Name = "txtPassword", .Location = New Point(140, 108), .Size = New Size(264, 26), .UseSystemPasswordChar = True}
             Me.Controls.Add(txtPassword)
-            btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(110, 160), .Size = New Size(90, 36)}
-            btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(220, 160), .Size = New Size(90, 36)}
+            Me.Controls.Add(New Label() With {.Text = "Reason", .Location = New Point(16, 148), .Size = New Size(120, 26), .Visible = allowEnterReason})
+            txtReason = New TextBox() With {.Name = "txtReason", .Location = New Point(140, 146), .Size = New Size(264, 26), .Visible = allowEnterReason}
+            Me.Controls.Add(txtReason)
+            txtStaffCode.Enabled = askStaff
+            txtPassword.Enabled = askStaff
+            btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(110, 192), .Size = New Size(90, 36)}
+            btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(220, 192), .Size = New Size(90, 36)}
             Me.Controls.Add(btnOK)
             Me.Controls.Add(btnCancel)
             Me.AcceptButton = btnOK

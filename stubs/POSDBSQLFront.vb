@@ -338,7 +338,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertPrintBillHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal printDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into HistoryOfPrintBillDetail(TransactionID, ComputerID, PrintStaffID, PrintComputerID, PrintDateTime, " & _
+                                   "FrontFunctionID, PrintReason) Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6)", _
+                                   transID, transComID, staffID, computerID, printDateTime, frontFunctionID, reasonText)
         End Function
 
         Public Shared Function InsertReasonOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal reasonIDList() As Integer, ByVal frontFunctionID As Integer, ByVal reasonDateTime As Date) As Integer

@@ -381,24 +381,121 @@ Namespace POSManageOrderModule
         Public Function DeleteOrderInTransaction(ByVal deleteOrderID() As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                  ByVal authorizeStaffID As Integer, ByVal deleteReason As POSTypeClass.Data_POSAuthorize,
                                                  ByRef resultID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Orders not yet sent to the kitchen are removed with their comments; sent or billed
+            ' ones stay on the bill as void under the authorizing staff (see RemoveOrVoidOrder).
+            Dim saleDate As Date
+            Dim orders As DataTable = LoadOrdersOfBill(deleteOrderID, True, transDetail, saleDate, resultText)
+            If orders Is Nothing Then
+                resultID = 99
+                Return False
+            End If
+            For Each row As DataRow In orders.Rows
+                RemoveOrVoidOrder(row, authorizeStaffID, deleteReason)
+            Next
+            UpdateHasOrder(transDetail)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultID = 0
+            resultText = ""
+            Return True
         End Function
 
         Public Function DeleteOrderWithAmountInTransaction(ByVal deleteOrderID As Integer, ByVal deleteAmount As Decimal,
                                                            ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                            ByVal authorizeStaffID As Integer, ByVal deleteReason As POSTypeClass.Data_POSAuthorize,
                                                            ByRef resultID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Dim saleDate As Date
+            Dim orders As DataTable = LoadOrdersOfBill(New Integer() {deleteOrderID}, True, transDetail, saleDate, resultText)
+            If orders Is Nothing Then
+                resultID = 99
+                Return False
+            End If
+            Dim row As DataRow = orders.Rows(0)
+            Dim orderAmount As Decimal = CDec(row("Amount"))
+            If deleteAmount <= 0 OrElse deleteAmount > orderAmount Then
+                resultText = "The amount to delete must be more than 0 and not more than the ordered amount (" & orderAmount.ToString("0.##") & ")."
+                resultID = 99
+                Return False
+            End If
+            If deleteAmount = orderAmount Then
+                RemoveOrVoidOrder(row, authorizeStaffID, deleteReason)
+            Else
+                ' Part of the order: the row keeps the rest. Once sent to the kitchen the deleted
+                ' part stays on the bill as a new void row with the same data.
+                StubSql.Execute(_conn, "Update OrderDetailFront Set Amount = Amount - @p3 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                transDetail.TransactionID, transDetail.ComputerID, deleteOrderID, deleteAmount)
+                If CInt(row("OrderStatusID")) <> NotSubmittedOrderStatus Then
+                    Dim voidRow As DataRow = row.Table.NewRow()
+                    voidRow.ItemArray = row.ItemArray
+                    voidRow("OrderDetailID") = NewOrderDetailID(transDetail.TransactionID, transDetail.ComputerID)
+                    voidRow("Amount") = deleteAmount
+                    voidRow("OrderStatusID") = POSTypeClass.OrderStatus.Void
+                    voidRow("VoidStaffID") = authorizeStaffID
+                    InsertOrderRow(voidRow)
+                    PrintVoidOrderToKitchen(row, deleteAmount, authorizeStaffID, deleteReason)
+                End If
+            End If
+            UpdateHasOrder(transDetail)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultID = 0
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>
+        ''' Deletes every order of a bill not yet saved (with their comments). isClearTransaction
+        ''' also deletes the transaction itself and leaves its tables, which are open again when no
+        ''' other bill is on them.
+        ''' </summary>
         Public Function DeleteAllFastFoodAndRetailOrder(ByVal isClearTransaction As Boolean, ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                         ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Dim saleDate As Date
+            If LoadOrdersOfBill(New Integer() {}, False, transDetail, saleDate, resultText) Is Nothing Then Return False
+            Dim key As Object() = {transDetail.TransactionID, transDetail.ComputerID}
+            StubSql.Execute(_conn, "Delete From OrderCommentLinkFront Where TransactionID = @p0 AND ComputerID = @p1", key)
+            StubSql.Execute(_conn, "Delete From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", key)
+            If isClearTransaction Then
+                Dim tables As DataTable = StubSql.Query(_conn, "Select Distinct TableNo From TableNoForOrder Where TransactionID = @p0 AND ComputerID = @p1", key)
+                StubSql.Execute(_conn, "Delete From TableNoForOrder Where TransactionID = @p0 AND ComputerID = @p1", key)
+                StubSql.Execute(_conn, "Delete From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", key)
+                For Each row As DataRow In tables.Rows
+                    StubSql.Execute(_conn, "Update TableNo Set Status = 0, CurrentAccessComputer = 0, CurrentTransName = NULL Where TableID = @p0 " & _
+                                    "AND Not Exists(Select 1 From TableNoForOrder Where TableNo = @p0)", row("TableNo"))
+                Next
+            Else
+                UpdateHasOrder(transDetail)
+            End If
+            transDetail.OrderList = New List(Of POSTypeClass.Data_OrderDetail)()
+            transDetail.TransactionSummary = New POSTypeClass.Data_TransactionSummary()
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>
+        ''' Takes every live order off the bill under deleteStaffID, keeping the transaction (its
+        ''' callers close, transfer or pay it next): isVoidOrder voids them all; otherwise orders not
+        ''' yet sent to the kitchen are removed and the others voided. isClearTransaction also marks
+        ''' the bill as having no order. The caller's transDetail is not changed.
+        ''' </summary>
         Public Function DeleteAllFastFoodAndRetailOrder(ByVal isClearTransaction As Boolean, ByVal isVoidOrder As Boolean, ByVal deleteStaffID As Integer,
                                                         ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Dim saleDate As Date
+            If LoadOrdersOfBill(New Integer() {}, False, transDetail, saleDate, resultText) Is Nothing Then Return False
+            Dim orders As DataTable = StubSql.Query(_conn, "Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 " & _
+                                                    "AND OrderStatusID Not In (@p2, @p3) Order By OrderDetailID", transDetail.TransactionID, transDetail.ComputerID, _
+                                                    CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+            For Each row As DataRow In orders.Rows
+                If isVoidOrder AndAlso CInt(row("OrderStatusID")) = NotSubmittedOrderStatus Then
+                    StubSql.Execute(_conn, "Update OrderDetailFront Set OrderStatusID = @p3, VoidStaffID = @p4 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                    row("TransactionID"), row("ComputerID"), row("OrderDetailID"), CInt(POSTypeClass.OrderStatus.Void), deleteStaffID)
+                Else
+                    RemoveOrVoidOrder(row, deleteStaffID, New POSTypeClass.Data_POSAuthorize())
+                End If
+            Next
+            If isClearTransaction Then
+                StubSql.Execute(_conn, "Update OrderTransactionFront Set HasOrder = 0 Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID)
+            End If
+            resultText = ""
+            Return True
         End Function
 
         ''' <summary>
@@ -450,17 +547,142 @@ Namespace POSManageOrderModule
 
         Public Function ChangeOrderSaleModeInTransaction(ByVal changeOrderID() As Integer, ByVal changeToSaleMode As Integer,
                                                          ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The orders take the sale mode and, when the product has one, its price in that sale
+            ' mode on the bill's sale date (ProductPrice); otherwise they keep their price.
+            If FrontUtil.clsUtilData.POSShopSaleModeProperty.Select("SaleMode = " & changeToSaleMode).Length = 0 Then
+                resultText = "This sale mode is not found."
+                Return False
+            End If
+            Dim saleDate As Date
+            Dim orders As DataTable = LoadOrdersOfBill(changeOrderID, False, transDetail, saleDate, resultText)
+            If orders Is Nothing Then Return False
+            For Each row As DataRow In orders.Rows
+                Dim price As DataTable = StubSql.Query(_conn, "Select ProductPrice From ProductPrice Where ProductID = @p0 AND SaleMode = @p1 AND MainPrice = 1 " & _
+                                                       "AND FromDate <= @p2 AND ToDate >= @p2", row("ProductID"), changeToSaleMode, saleDate)
+                If price.Rows.Count = 0 Then
+                    StubSql.Execute(_conn, "Update OrderDetailFront Set SaleMode = @p3 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                    row("TransactionID"), row("ComputerID"), row("OrderDetailID"), changeToSaleMode)
+                Else
+                    StubSql.Execute(_conn, "Update OrderDetailFront Set SaleMode = @p3, Price = @p4, RetailPrice = @p4 " & _
+                                    "Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                    row("TransactionID"), row("ComputerID"), row("OrderDetailID"), changeToSaleMode, price.Rows(0)("ProductPrice"))
+                End If
+            Next
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function SetSeatNoToOrderDetail(ByVal seatID As Integer, ByVal forOrderID() As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                ByRef resultID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Return SetOrderColumn("SeatID", seatID, forOrderID, transDetail, resultID, resultText)
         End Function
 
         Public Function SetOrderGroupNoToOrderDetail(ByVal orderGroupNo As Integer, ByVal forOrderID() As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                      ByRef resultID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Return SetOrderColumn("OrderGroupNo", orderGroupNo, forOrderID, transDetail, resultID, resultText)
+        End Function
+
+        ''' <summary>OrderStatusID of an order not yet sent to the kitchen (1 is sent, 5 billed).</summary>
+        Private Const NotSubmittedOrderStatus As Integer = 2
+
+        ''' <summary>
+        ''' The bill's order rows with the given IDs (all of them must be on the bill and, when
+        ''' onlyLive, neither void nor cancelled), and its sale date; Nothing with resultText when the
+        ''' transaction or an order is not found.
+        ''' </summary>
+        Private Function LoadOrdersOfBill(ByVal orderIDs() As Integer, ByVal onlyLive As Boolean, ByVal transDetail As POSTypeClass.Data_TransactionDetail,
+                                          ByRef saleDate As Date, ByRef resultText As String) As DataTable
+            Dim trans As DataTable = StubSql.Query(_conn, "Select SaleDate From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                   transDetail.TransactionID, transDetail.ComputerID)
+            If trans.Rows.Count = 0 Then
+                resultText = "This transaction is not found."
+                Return Nothing
+            End If
+            saleDate = If(IsDBNull(trans.Rows(0)("SaleDate")), Date.Today, CDate(trans.Rows(0)("SaleDate")))
+            Dim orders As DataTable = StubSql.Query(_conn, "Select * From OrderDetailFront Where 1 = 0")
+            For Each orderID As Integer In orderIDs
+                Dim dt As DataTable = StubSql.Query(_conn, "Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                    transDetail.TransactionID, transDetail.ComputerID, orderID)
+                If dt.Rows.Count = 0 Then
+                    resultText = "This order is not found."
+                    Return Nothing
+                End If
+                Dim status As Integer = CInt(dt.Rows(0)("OrderStatusID"))
+                If onlyLive AndAlso (status = POSTypeClass.OrderStatus.Void OrElse status = POSTypeClass.OrderStatus.Cancel) Then
+                    resultText = "This order is already voided."
+                    Return Nothing
+                End If
+                orders.ImportRow(dt.Rows(0))
+            Next
+            Return orders
+        End Function
+
+        ''' <summary>
+        ''' An order not yet sent to the kitchen is deleted with its comments; a sent one becomes
+        ''' void under staffID and its void slip goes to the kitchen.
+        ''' </summary>
+        Private Sub RemoveOrVoidOrder(ByVal row As DataRow, ByVal staffID As Integer, ByVal reason As POSTypeClass.Data_POSAuthorize)
+            Dim key As Object() = {row("TransactionID"), row("ComputerID"), row("OrderDetailID")}
+            If CInt(row("OrderStatusID")) = NotSubmittedOrderStatus Then
+                StubSql.Execute(_conn, "Delete From OrderCommentLinkFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", key)
+                StubSql.Execute(_conn, "Delete From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", key)
+            Else
+                StubSql.Execute(_conn, "Update OrderDetailFront Set OrderStatusID = @p3, VoidStaffID = @p4 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                row("TransactionID"), row("ComputerID"), row("OrderDetailID"), CInt(POSTypeClass.OrderStatus.Void), staffID)
+                PrintVoidOrderToKitchen(row, CDec(row("Amount")), staffID, reason)
+            End If
+        End Sub
+
+        ''' <summary>Kitchen printing is a plain stand-in: one log line for the void slip.</summary>
+        Private Sub PrintVoidOrderToKitchen(ByVal row As DataRow, ByVal voidAmount As Decimal, ByVal staffID As Integer, ByVal reason As POSTypeClass.Data_POSAuthorize)
+            StandInLog.Write("POSManageOrderModule.PrintVoidOrderToKitchen", "TransactionID=" & row("TransactionID").ToString(), _
+                             "ComputerID=" & row("ComputerID").ToString(), "OrderDetailID=" & row("OrderDetailID").ToString(), _
+                             "PrinterID=" & row("PrinterID").ToString(), "Amount=" & voidAmount.ToString(), "StaffID=" & staffID, _
+                             "Reason=" & If(reason Is Nothing, "", reason.AllReasonText))
+        End Sub
+
+        ''' <summary>The next OrderDetailID of the bill.</summary>
+        Private Function NewOrderDetailID(ByVal transactionID As Integer, ByVal computerID As Integer) As Integer
+            Return CInt(StubSql.Query(_conn, "Select IfNull(Max(OrderDetailID), 0) + 1 From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                      transactionID, computerID).Rows(0)(0))
+        End Function
+
+        ''' <summary>Inserts an order row with every column of the row given.</summary>
+        Private Sub InsertOrderRow(ByVal row As DataRow)
+            Dim names As New List(Of String)
+            Dim params As New List(Of String)
+            For i As Integer = 0 To row.Table.Columns.Count - 1
+                names.Add("`" & row.Table.Columns(i).ColumnName & "`")
+                params.Add("@p" & i)
+            Next
+            StubSql.Execute(_conn, "Insert Into OrderDetailFront(" & String.Join(", ", names) & ") Values(" & String.Join(", ", params) & ")", row.ItemArray)
+        End Sub
+
+        ''' <summary>HasOrder of the bill: 1 while it has an order that is neither void nor cancelled.</summary>
+        Private Sub UpdateHasOrder(ByVal transDetail As POSTypeClass.Data_TransactionDetail)
+            StubSql.Execute(_conn, "Update OrderTransactionFront Set HasOrder = Exists(Select 1 From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 " & _
+                            "AND OrderStatusID Not In (@p2, @p3)) Where TransactionID = @p0 AND ComputerID = @p1", _
+                            transDetail.TransactionID, transDetail.ComputerID, CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+        End Sub
+
+        ''' <summary>Sets the seat (SeatID) or group (OrderGroupNo) of the bill's orders; resultID 0, or 99 when refused.</summary>
+        Private Function SetOrderColumn(ByVal columnName As String, ByVal value As Integer, ByVal forOrderID() As Integer,
+                                        ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultID As Integer, ByRef resultText As String) As Boolean
+            Dim saleDate As Date
+            Dim orders As DataTable = LoadOrdersOfBill(forOrderID, False, transDetail, saleDate, resultText)
+            If orders Is Nothing Then
+                resultID = 99
+                Return False
+            End If
+            For Each row As DataRow In orders.Rows
+                StubSql.Execute(_conn, "Update OrderDetailFront Set " & columnName & " = @p3 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                row("TransactionID"), row("ComputerID"), row("OrderDetailID"), value)
+            Next
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultID = 0
+            resultText = ""
+            Return True
         End Function
 
         Public Sub SetSeatAndOrderGroupNameInOrderDataTable(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal dtOrder As DataTable)

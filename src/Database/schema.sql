@@ -330,7 +330,11 @@ CREATE TABLE IF NOT EXISTS `HistoryOfMoveOrderDetail` (
 CREATE TABLE IF NOT EXISTS `HistoryOfPrintBillDetail` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
-  `FrontFunctionID` INT NULL DEFAULT 0
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `PrintStaffID` INT NULL DEFAULT 0,
+  `PrintComputerID` INT NULL DEFAULT 0,
+  `PrintDateTime` DATETIME NULL,
+  `PrintReason` TEXT NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `HistoryTableNoForOrder` (

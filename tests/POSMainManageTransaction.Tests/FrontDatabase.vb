@@ -49,6 +49,13 @@ Public Class FrontDatabase
         Return New Global.POSMainManageTransaction.POSMainManageTransaction(DbUtil, Conn)
     End Function
 
+    ''' <summary>Gives the test staff's role (1) the named permission.</summary>
+    Public Sub GrantPermission(ByVal permissionName As String)
+        Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(1, @p0)", permissionName)
+        Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(1, 1)")
+        Execute("Update Staffs Set StaffRoleID = 1 Where StaffID = @p0", StaffID)
+    End Sub
+
     Public Sub AddTable(ByVal tableID As Integer, Optional ByVal deleted As Integer = 0)
         Execute("Insert Into TableNo(TableID, TableName, ZoneID, Capacity, Deleted) Values(@p0, @p1, 1, 4, @p2)", tableID, "T" & tableID, deleted)
     End Sub

@@ -84,7 +84,7 @@ Public Class TableAccessTests
     Public Sub ReleaseCurrentAccessTable_ClearsTheHoldOfAnotherComputer()
         OpenTable(2)
         db.Execute("Update TableNo Set CurrentAccessComputer = 2 Where TableID = 2")
-        GrantPermission("ClearAccessTable")
+        db.GrantPermission("ClearAccessTable")
 
         manager.ReleaseCurrentAccessTable(2)
 
@@ -272,13 +272,6 @@ Public Class TableAccessTests
     Private Function AccessComputer(ByVal tableID As Integer) As Integer
         Return CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = @p0", tableID).Rows(0)(0))
     End Function
-
-    ''' <summary>Gives the test staff's role (1) the named permission.</summary>
-    Private Sub GrantPermission(ByVal permissionName As String)
-        db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(1, @p0)", permissionName)
-        db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(1, 1)")
-        db.Execute("Update Staffs Set StaffRoleID = 1 Where StaffID = @p0", FrontDatabase.StaffID)
-    End Sub
 
     ''' <summary>Presses a button of the named dialog once it is open (a timer runs in the dialog's message loop).</summary>
     Private Sub PressWhenShown(ByVal formName As String, ByVal buttonName As String, Optional ByVal readForm As Action(Of Form) = Nothing)
