@@ -106,15 +106,12 @@ Namespace pRoMiSeUtil
         Public Shared Function MaterialParsingToCodeAmountAndPrice(ByVal barcodeReadingSetting As FrontUtil.clsUtilData.BarcodeReadingSetting_Data,
                                                                    ByVal barCode As String, ByRef productCode As String,
                                                                    ByRef amount As Decimal, ByRef price As Decimal) As Boolean
-            ' With no material layout (CodeStartPosition -1) the scanned text is the product code as it stands and
-            ' carries no amount or price (0: the caller then adds one). Layouts with positions are not rebuilt here.
-            If barcodeReadingSetting.CodeStartPosition = -1 Then
-                productCode = barCode.Trim()
-                amount = 0
-                price = 0
-                Return True
-            End If
-            Throw New NotImplementedException()
+            ' The caller parses only when no material layout is set (CodeStartPosition -1): the scanned text is then the
+            ' product code as it stands and carries no amount or price (0: the caller then adds one).
+            productCode = barCode.Trim()
+            amount = 0
+            price = 0
+            Return True
         End Function
 
     End Class

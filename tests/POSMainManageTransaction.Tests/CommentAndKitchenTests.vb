@@ -307,6 +307,29 @@ Public Class CommentAndKitchenTests
     End Sub
 
     <Fact>
+    Public Sub ReprintOrder_WithOption2AStaffMustAuthorize()
+        db.GrantPermission("RePrintOrderDetail")
+        db.Execute("Update Staffs Set StaffPassword = 'pw'")
+        db.Execute("Update ComputerName Set RePrintOrderOption = 2")
+        db.LoadFrontState()
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        AddOrder(detail, 1, 1, 1, 50, CInt(OrderStatus.SendToKitchen))
+        detail = Refresh(manager, 5)
+        Dim resultText As String = "x"
+
+        Assert.False(AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Function() manager.ReprintOrder(detail, resultText)))
+        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("ReprintOrder"))
+
+        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f)
+                                                           Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
+                                                           Control(Of TextBox)(f, "txtPassword").Text = "pw"
+                                                           Control(Of Button)(f, "btnOK").PerformClick()
+                                                       End Sub, Function() manager.ReprintOrder(detail, resultText)))
+        Assert.Contains(LogLines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
+    End Sub
+
+    <Fact>
     Public Sub ReturnProduct_WritesTheReturnedAmountAsANegativeLine()
         Dim manager = db.NewManager()
         Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
