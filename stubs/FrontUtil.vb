@@ -204,7 +204,8 @@ Namespace FrontUtil
         End Sub
 
         Public Shared Function CreateSplitTableName(ByVal tableName As String, ByVal splitNo As Integer) As String
-            Throw New NotImplementedException()
+            ' Split 0 is the original bill, shown under the table's own name; split n as "T5-n".
+            Return If(splitNo = 0, tableName, tableName & "-" & splitNo)
         End Function
 
         Public Shared Function GetTableNoForPrintReceipt(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,

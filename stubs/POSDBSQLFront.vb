@@ -92,7 +92,24 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCurrentOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
-            Throw New NotImplementedException()
+            ' The bill's lines (all, or those of orderIDList "1, 2"), each with OrderID, the product's code and name (OtherFoodName
+            ' for a line without product) and OrderLinkID: the set order of a set item or the order of a comment line, else 0.
+            ' Newest last when displayOrderAtEndOfList, else newest first.
+            Dim values As New List(Of Object) From {transID, transComID}
+            Dim sql As String = "Select od.*, od.OrderDetailID As OrderID, IfNull(p.ProductCode, '') As ProductCode, Coalesce(p.ProductName, od.OtherFoodName, '') As ProductName, " & _
+                "Coalesce((Select Min(l.OrderLinkID) From OrderProductSetLinkDetailFront l Where l.TransactionID = od.TransactionID AND l.ComputerID = od.ComputerID " & _
+                "AND l.OrderDetailID = od.OrderDetailID), (Select Min(c.CommentForOrderID) From OrderCommentLinkFront c Where c.TransactionID = od.TransactionID " & _
+                "AND c.ComputerID = od.ComputerID AND c.OrderDetailID = od.OrderDetailID), 0) As OrderLinkID " & _
+                "From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID Where od.TransactionID = @p0 AND od.ComputerID = @p1"
+            If orderIDList.Trim() <> "" Then
+                Dim ids As New List(Of String)
+                For Each id As String In orderIDList.Split(","c)
+                    ids.Add("@p" & values.Count)
+                    values.Add(CInt(id.Trim()))
+                Next
+                sql &= " AND od.OrderDetailID In (" & String.Join(", ", ids) & ")"
+            End If
+            Return StubSql.Query(objCnn, sql & " Order By od.OrderDetailID" & If(displayOrderAtEndOfList, "", " DESC"), values.ToArray())
         End Function
 
         Public Shared Function GetCurrentOrderDetailFromCompleteTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
@@ -152,7 +169,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTableName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As String
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select TableName From TableNo Where TableID = @p0", tableID)
+            Return If(dt.Rows.Count = 0, "", dt.Rows(0)("TableName").ToString())
         End Function
 
         ''' <summary>
@@ -244,7 +262,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateAmountInOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal transComID As Integer, ByVal amount As Decimal) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update OrderDetailFront Set Amount = @p3 Where OrderDetailID = @p0 AND TransactionID = @p1 AND ComputerID = @p2", _
+                                   orderDetailID, transID, transComID, amount)
         End Function
 
         Public Shared Function UpdateDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer, ByVal deliveryAddress1 As String, ByVal deliveryAddress2 As String, ByVal deliveryCity As String, ByVal provinceID As Integer, ByVal deliveryZipCode As String, ByVal deliveryTelephone As String, ByVal deliveryMobile As String, ByVal deliveryNote As String, ByVal deliveryDateTime As String) As Integer
@@ -272,7 +291,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean, ByVal transactionStatus As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update " & If(isFrontTable, "OrderTransactionFront", "OrderTransaction") & " Set TransactionStatusID = @p2 " & _
+                                   "Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, transactionStatus)
         End Function
 
     End Class
@@ -330,7 +350,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertMoveOrderHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveOrderDetailField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal productID As Integer, ByVal otherFoodName As String, ByVal fromAmount As Decimal, ByVal price As Decimal, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal alreadyProcessAmount As Decimal, ByVal moveAmount As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal submitOrderDateTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into HistoryOfMoveOrderDetail(FromTransactionID, FromComputerID, FromOrderDetailID, FromTableID, ProductID, OtherFoodName, " & _
+                                   "FromAmount, Price, ToTransactionID, ToComputerID, ToOrderDetailID, ToTableID, ToAmountBeforeMove, MoveAmount, MoveStaffID, MoveComputerID, " & _
+                                   "SubmitOrderDateTime, MoveDateTime, FrontFunctionID, MoveReason) Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, " & _
+                                   "@p13, @p14, @p15, @p16, @p17, @p18, @p19)", fromTransID, fromTransComID, fromOrderDetailID, fromTableID, productID, otherFoodName, fromAmount, price, _
+                                   toTransID, toTransComID, toOrderDetailID, toTableID, alreadyProcessAmount, moveAmount, moveStaffID, moveComputerID, _
+                                   If(submitOrderDateTime = Date.MinValue, CObj(DBNull.Value), submitOrderDateTime), moveDateTime, frontFunctionID, moveReason)
         End Function
 
         Public Shared Function InsertMoveTableHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveTableField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toTableID As Integer, ByVal totalPrice As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal openTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer

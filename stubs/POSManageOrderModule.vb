@@ -183,7 +183,30 @@ Namespace POSManageOrderModule
                                                        ByVal reasonText As String, ByVal isForSplitTransaction As Boolean,
                                                        ByVal fromSplitName As String, ByVal toSplitName As String,
                                                        ByRef newOrderIDList As String, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The part of a line moved to another bill: a copy of the line with the moved amount as the target's next line,
+            ' remembering the bill it came from (LastTransactionID), and the move in HistoryOfMoveOrderDetail.
+            Dim dt As DataTable = StubSql.Query(_conn, "Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                fromTransactionID, fromComputerID, orderID)
+            If dt.Rows.Count = 0 Then
+                resultText = "This order is not found."
+                Return False
+            End If
+            Dim row As DataRow = dt.Rows(0)
+            Dim newID As Integer = NewOrderDetailID(toTransactionID, toComputerID)
+            Dim fromAmount As Decimal = CDec(row("Amount"))
+            row("OrderDetailID") = newID
+            row("TransactionID") = toTransactionID
+            row("ComputerID") = toComputerID
+            row("Amount") = amount
+            row("LastTransactionID") = fromTransactionID
+            row("LastComputerID") = fromComputerID
+            InsertOrderRow(row)
+            POSDBSQLFront.POSManageTransactionHistory.InsertMoveOrderHistory(_dbUtil, _conn, FrontUtil.clsUtilData.dtHistoryOfMoveOrderDetailField, fromTransactionID, fromComputerID, _
+                orderID, fromTableID, productID, row("OtherFoodName").ToString(), fromAmount, CDec(row("Price")), toTransactionID, toComputerID, newID, toTableID, 0D, amount, _
+                staffID, computerID, If(IsDBNull(row("SubmitOrderDateTime")), Date.MinValue, CDate(row("SubmitOrderDateTime"))), moveDateTime, functionID, reasonText)
+            newOrderIDList = newID.ToString()
+            resultText = ""
+            Return True
         End Function
 
 #End Region
@@ -860,7 +883,8 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Sub ReCheckBonusProductListInOrderDetail(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal saleDate As Date)
-            Throw New NotImplementedException()
+            ' Bonus products come from the promotion engine, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.ReCheckBonusProductListInOrderDetail", "TransactionID=" & transactionID, "ComputerID=" & computerID)
         End Sub
 
         Public Function Discount_ConvertNPromotionOrderToBonusProduct(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal isConvert As Boolean) As Boolean
