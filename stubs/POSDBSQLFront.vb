@@ -32,7 +32,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dtField As DataTable, ByVal fieldName As String) As Boolean
-            Throw New NotImplementedException()
+            ' dtField: a table's column list as Show Columns gives it (one row a column, its name in Field).
+            Return dtField.Columns.Contains("Field") AndAlso _
+                dtField.Rows.Cast(Of DataRow)().Any(Function(r) String.Equals(r("Field").ToString(), fieldName, StringComparison.OrdinalIgnoreCase))
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String, ByVal fieldName As String) As Boolean
@@ -168,7 +170,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As String
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select TransactionName From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
+            If dt.Rows.Count = 0 OrElse IsDBNull(dt.Rows(0)(0)) Then Return ""
+            Return dt.Rows(0)(0).ToString()
         End Function
 
         Public Shared Function GetTransactionReceiptNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As String
@@ -176,7 +180,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionSaleDate(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Date
-            Throw New NotImplementedException()
+            Return CDate(StubSql.Query(objCnn, "Select SaleDate From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID).Rows(0)(0))
         End Function
 
         Public Shared Function GetTransactionSaleMode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
@@ -304,7 +308,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsPermissionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal permissionItemID As Integer) As Boolean
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select PermissionItemID From PermissionItem Where PermissionItemID = @p0", permissionItemID).Rows.Count > 0
         End Function
 
     End Class
@@ -330,11 +334,28 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertMoveOrderHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveOrderDetailField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal productID As Integer, ByVal otherFoodName As String, ByVal fromAmount As Decimal, ByVal price As Decimal, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal alreadyProcessAmount As Decimal, ByVal moveAmount As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal submitOrderDateTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
-            Throw New NotImplementedException()
+            ' A Date.MinValue submit time stands for an order never submitted (NULL).
+            Return StubSql.Execute(objCnn, "Insert Into HistoryOfMoveOrderDetail(FromTransactionID, FromComputerID, FromOrderDetailID, FromTableID, ProductID, " & _
+                                   "OtherFoodName, FromAmount, Price, ToTransactionID, ToComputerID, ToOrderDetailID, ToTableID, ToAmountBeforeMove, MoveAmount, " & _
+                                   "MoveStaffID, MoveComputerID, SubmitOrderDateTime, MoveDateTime, FrontFunctionID, MoveReason) " & _
+                                   "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17, @p18, @p19)", _
+                                   fromTransID, fromTransComID, fromOrderDetailID, fromTableID, productID, otherFoodName, fromAmount, price, toTransID, toTransComID, _
+                                   toOrderDetailID, toTableID, alreadyProcessAmount, moveAmount, moveStaffID, moveComputerID, _
+                                   If(submitOrderDateTime = Date.MinValue, CObj(DBNull.Value), submitOrderDateTime), moveDateTime, frontFunctionID, moveReason)
         End Function
 
         Public Shared Function InsertMoveTableHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveTableField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toTableID As Integer, ByVal totalPrice As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal openTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
-            Throw New NotImplementedException()
+            ' TotalPrice and OpenTime are written where the table has them (dtHistoryOfMoveTableField); a Date.MinValue open time is NULL.
+            Dim sql As String = "Insert Into HistoryOfMoveTable(FromTransactionID, FromComputerID, FromTableID, ToTransactionID, ToComputerID, ToTableID, " & _
+                                "MoveStaffID, MoveComputerID, MoveDateTime, FrontFunctionID, MoveReason"
+            Dim values As New List(Of Object) From {fromTransID, fromTransComID, fromTableID, toTransID, toTransComID, toTableID, _
+                                                    moveStaffID, moveComputerID, moveDateTime, frontFunctionID, moveReason}
+            If POSUtilSQL.IsFieldNameExist(dtHistoryOfMoveTableField, "TotalPrice") Then
+                sql &= ", TotalPrice, OpenTime"
+                values.Add(totalPrice)
+                values.Add(If(openTime = Date.MinValue, CObj(DBNull.Value), openTime))
+            End If
+            Return StubSql.Execute(objCnn, sql & ") Values(" & String.Join(", ", Enumerable.Range(0, values.Count).Select(Function(i) "@p" & i)) & ")", values.ToArray())
         End Function
 
         Public Shared Function InsertPrintBillHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal printDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
@@ -352,7 +373,8 @@ Namespace POSDBSQLFront
     Public Class POSManagePriceAndDiscountSQL
 
         Public Shared Function DeleteCalculatePrice(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
-            Throw New NotImplementedException()
+            StubSql.Execute(objCnn, "Delete From OrderDetailPriceOtherDiscountTemp Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
+            Return StubSql.Execute(objCnn, "Delete From OrderDetailPriceCalculateTemp Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
         End Function
 
         Public Shared Function DeleteUseVoucherCoupon(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal voucherTypeID As Integer, ByVal voucherID As Integer, ByVal voucherComputerID As Integer) As Integer

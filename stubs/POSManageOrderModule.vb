@@ -804,7 +804,9 @@ Namespace POSManageOrderModule
 
         Public Sub RefreshTransactionDiscountDetailAndSummary(ByVal isRefreshOrder As Boolean, ByVal isRecalculateDiscount As Boolean,
                                                               ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            ' Discounts are not kept apart here: the bill's totals are those of its reloaded orders.
+            If isRefreshOrder = False Then Throw New NotImplementedException()
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
         End Sub
 
         Public Sub RefreshTransactionOrderAndDiscountDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail)

@@ -327,6 +327,23 @@ CREATE TABLE IF NOT EXISTS `HistoryOfMoveOrderDetail` (
   `MoveReason` TEXT NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- HistoryOfMoveTable: rows from POSDBSQLFront InsertMoveTableHistory (moves, combines and splits of tables).
+CREATE TABLE IF NOT EXISTS `HistoryOfMoveTable` (
+  `FromTransactionID` INT NULL DEFAULT 0,
+  `FromComputerID` INT NULL DEFAULT 0,
+  `FromTableID` INT NULL DEFAULT 0,
+  `ToTransactionID` INT NULL DEFAULT 0,
+  `ToComputerID` INT NULL DEFAULT 0,
+  `ToTableID` INT NULL DEFAULT 0,
+  `TotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `MoveStaffID` INT NULL DEFAULT 0,
+  `MoveComputerID` INT NULL DEFAULT 0,
+  `OpenTime` DATETIME NULL,
+  `MoveDateTime` DATETIME NULL,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `MoveReason` TEXT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `HistoryOfPrintBillDetail` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,

@@ -43,6 +43,7 @@ Public Class FrontDatabase
         clsUtilData.SetShopPropertyAndOperateTimeVAT(DbUtil, Conn, ShopID, ComputerID)
         clsUtilData.SetPOSComputerPropertyAndPaymentAvailable(DbUtil, Conn, ComputerID, StaffID)
         clsUtilData.SetStaffDetail(DbUtil, Conn, StaffID)
+        clsUtilData.dtHistoryOfMoveTableField = Query("Show Columns From HistoryOfMoveTable")
     End Sub
 
     Public Function NewManager() As Global.POSMainManageTransaction.POSMainManageTransaction

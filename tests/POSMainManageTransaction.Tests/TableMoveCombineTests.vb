@@ -1,0 +1,229 @@
+''' <summary>Moving a bill to another table, combining tables and splitting combined tables, through the public class.</summary>
+Public Class TableMoveCombineTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
+    Private resultText As String = ""
+
+    Public Sub New()
+        db.GrantPermission("MoveCombine_Table")
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
+    End Sub
+
+    <Fact>
+    Public Sub MoveTableFromTableID_MovesTheBillToAFreeTable()
+        Dim transID As Integer = OpenTable(1, 2, 50D)
+        db.AddTable(2)
+
+        Assert.True(manager.MoveTableFromTableID(1, 2, resultText), resultText)
+
+        AssertTable(1, 0, Nothing)
+        AssertTable(2, 1, "Guest")
+        Assert.Equal(2, CInt(Bill(transID)("TableID")))
+        Assert.Equal({2}, Links(transID))
+        AssertHistory(transID, 1, transID, 2, 8, 100D)
+    End Sub
+
+    <Fact>
+    Public Sub MoveTableFromTransactionDetail_JoinsTheBillOnAnOccupiedTable()
+        Dim fromID As Integer = OpenTable(1, 1, 50D)
+        Dim toID As Integer = OpenTable(2, 1, 30D)
+        Dim detail As Data_TransactionDetail = BillDetail(1)
+
+        Assert.True(manager.MoveTableFromTransactionDetail(detail, 2, resultText), resultText)
+
+        Assert.Equal(toID, detail.TransactionID)
+        Assert.Equal(2, detail.TableID)
+        Assert.Equal(80D, detail.TransactionSummary.fSubTotalPrice)
+        AssertTable(1, 0, Nothing)
+        Assert.Equal(1, TableStatusOf(2))
+        Assert.Equal(4, CInt(Bill(toID)("NoCustomer")))
+        Assert.Equal(2, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", toID).Rows.Count)
+        AssertClosedByMove(fromID)
+        AssertHistory(fromID, 1, toID, 2, 8, 50D)
+        Dim moved As DataRow = db.Query("Select * From HistoryOfMoveOrderDetail").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({fromID, 1, toID, 2}, {CInt(moved("FromTransactionID")), CInt(moved("FromOrderDetailID")), CInt(moved("ToTransactionID")), CInt(moved("ToOrderDetailID"))})
+    End Sub
+
+    <Fact>
+    Public Sub MoveTableFromTableID_RefusesATableInUseOnAnotherComputer()
+        Dim transID As Integer = OpenTable(1, 1, 50D)
+        OpenTable(2, 1, 30D)
+        db.Execute("Update TableNo Set CurrentAccessComputer = 2 Where TableID = 2")
+
+        Assert.False(manager.MoveTableFromTableID(1, 2, resultText))
+
+        Assert.Equal("โต๊ะตัวนี้กำลังถูกใช้งานโดยPOS 2(T2) จึงไม่สามารถดำเนินการต่อได้", resultText)
+        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
+        Assert.Equal(0, CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = 1").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub CombineTableFromTableID_AddsAFreeTableToTheBill()
+        Dim transID As Integer = OpenTable(1, 1, 50D)
+        db.AddTable(2)
+
+        Assert.True(manager.CombineTableFromTableID(1, 2, resultText), resultText)
+
+        Assert.Equal(1, TableStatusOf(1))
+        AssertTable(2, 1, "Guest")
+        Assert.Equal({1, 2}, Links(transID))
+        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        AssertHistory(transID, 1, transID, 2, 9, 50D)
+    End Sub
+
+    <Fact>
+    Public Sub CombineTableFromTableID_JoinsSeveralTablesIntoTheBillOfAnOccupiedOne()
+        Dim fromID As Integer = OpenTable(1, 1, 50D)
+        Dim toID As Integer = OpenTable(2, 1, 30D)
+        db.AddTable(3)
+
+        Assert.True(manager.CombineTableFromTableID(1, {2, 3}, resultText), resultText)
+
+        Assert.Equal({1, 2, 3}, Links(toID).OrderBy(Function(t) t))
+        AssertTable(1, 1, "Guest")
+        Assert.Equal(1, TableStatusOf(2))
+        AssertTable(3, 1, "Guest")
+        Assert.Equal(1, CInt(Bill(toID)("TableID")))
+        Assert.Equal(2, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", toID).Rows.Count)
+        AssertClosedByMove(fromID)
+        AssertHistory(fromID, 1, toID, 2, 9, 50D)
+        AssertHistory(toID, 1, toID, 3, 9, 50D)
+    End Sub
+
+    <Fact>
+    Public Sub CombineTableFromTableID_WithItselfChangesNothing()
+        Dim transID As Integer = OpenTable(1, 1, 50D)
+
+        Assert.True(manager.CombineTableFromTableID(1, 1, resultText), resultText)
+
+        Assert.Equal({1}, Links(transID))
+        Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CombineTableFromTransactionDetail_JoinsTheBillsOfSeveralTables()
+        Dim firstID As Integer = OpenTable(1, 1, 50D)
+        Dim secondID As Integer = OpenTable(2, 1, 30D)
+        db.AddTable(3)
+        Dim detail As Data_TransactionDetail = BillDetail(2)
+
+        Assert.True(manager.CombineTableFromTransactionDetail(detail, {1, 3}, resultText), resultText)
+
+        Assert.Equal(firstID, detail.TransactionID)
+        Assert.Equal(1, detail.TableID)
+        Assert.Equal(80D, detail.TransactionSummary.fSubTotalPrice)
+        Assert.Equal({1, 2, 3}, Links(firstID).OrderBy(Function(t) t))
+        AssertClosedByMove(secondID)
+    End Sub
+
+    <Fact>
+    Public Sub SplitCombinedTableFromTableID_FreesOneTableOfTheBill()
+        Dim transID As Integer = CombinedOnTables1To3()
+
+        Assert.True(manager.SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, 1, resultText), resultText)
+
+        Assert.Equal({2, 3}, Links(transID))
+        AssertTable(1, 0, Nothing)
+        AssertTable(2, 1, "Guest")
+        Assert.Equal(2, CInt(Bill(transID)("TableID")))
+        AssertHistory(transID, 1, 0, 0, 33, 50D)
+    End Sub
+
+    <Fact>
+    Public Sub SplitCombinedTableFromTableID_KeepsOneTableWhenAllAreSplit()
+        Dim transID As Integer = CombinedOnTables1To3()
+
+        Assert.True(manager.SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, {1, 2, 3}, resultText), resultText)
+
+        Assert.Equal({1}, Links(transID))
+        Assert.Equal(1, TableStatusOf(1))
+        AssertTable(2, 0, Nothing)
+        AssertTable(3, 0, Nothing)
+        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+    End Sub
+
+    <Fact>
+    Public Sub SplitCombinedTableFromTableID_OfATableNotCombinedChangesNothing()
+        Dim transID As Integer = OpenTable(1, 1, 50D)
+
+        Assert.True(manager.SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, 1, resultText), resultText)
+
+        Assert.Equal({1}, Links(transID))
+        Assert.Equal(1, TableStatusOf(1))
+        Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
+    End Sub
+
+    ''' <summary>A bill for two guests on table tableID with orders of products 10 (orderCount lines at price each); returns its ID.</summary>
+    Private Function OpenTable(ByVal tableID As Integer, ByVal orderCount As Integer, ByVal price As Decimal) As Integer
+        db.AddTable(tableID)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        For orderID As Integer = 1 To orderCount
+            db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                       "Values(@p0, @p1, @p2, 10, 1, @p3, @p3, 1, 1)", orderID, transID, comID, price)
+        Next
+        db.Execute("Update OrderTransactionFront Set HasOrder = 1 Where TransactionID = @p0", transID)
+        db.Execute("Update TableNo Set CurrentAccessComputer = 0")
+        Return transID
+    End Function
+
+    ''' <summary>Table 1's bill combined with free tables 2 and 3.</summary>
+    Private Function CombinedOnTables1To3() As Integer
+        Dim transID As Integer = OpenTable(1, 1, 50D)
+        db.AddTable(2)
+        db.AddTable(3)
+        Assert.True(manager.CombineTableFromTableID(1, {2, 3}, resultText), resultText)
+        Return transID
+    End Function
+
+    Private Function BillDetail(ByVal tableID As Integer) As Data_TransactionDetail
+        Dim transDetail As New Data_TransactionDetail
+        Assert.True(manager.RefreshTransactionDetail(tableID, transDetail, resultText), resultText)
+        Return transDetail
+    End Function
+
+    Private Function Bill(ByVal transID As Integer) As DataRow
+        Return db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows(0)
+    End Function
+
+    ''' <summary>The tables the bill sits on now (its links of the latest history track).</summary>
+    Private Function Links(ByVal transID As Integer) As Integer()
+        Return db.Query("Select TableNo From TableNoForOrder Where TransactionID = @p0 AND HistoryTrack = " &
+                        "(Select Max(HistoryTrack) From TableNoForOrder Where TransactionID = @p0) Order By InputID", transID).
+            Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+    End Function
+
+    Private Function TableStatusOf(ByVal tableID As Integer) As Integer
+        Return CInt(db.Query("Select Status From TableNo Where TableID = @p0", tableID).Rows(0)(0))
+    End Function
+
+    ''' <summary>The bill whose orders went to another bill: closed as moved (status 7, no order) and copied to the real tables.</summary>
+    Private Sub AssertClosedByMove(ByVal transID As Integer)
+        Assert.Equal({7, 0}, {CInt(Bill(transID)("TransactionStatusID")), CInt(Bill(transID)("HasOrder"))})
+        Assert.Equal(0, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", transID).Rows.Count)
+        Assert.Equal(7, CInt(db.Query("Select TransactionStatusID From OrderTransaction Where TransactionID = @p0", transID).Rows(0)(0)))
+        Assert.Empty(Links(transID))
+    End Sub
+
+    Private Sub AssertTable(ByVal tableID As Integer, ByVal status As Integer, ByVal transName As String)
+        Dim row As DataRow = db.Query("Select Status, CurrentTransName From TableNo Where TableID = @p0", tableID).Rows(0)
+        Assert.Equal(status, CInt(row("Status")))
+        Assert.Equal(transName, If(IsDBNull(row("CurrentTransName")), Nothing, CStr(row("CurrentTransName"))))
+    End Sub
+
+    ''' <summary>The one move-table history row from fromTableID to toTableID.</summary>
+    Private Sub AssertHistory(ByVal fromTransID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTableID As Integer, ByVal frontFunctionID As Integer, ByVal totalPrice As Decimal)
+        Dim row As DataRow = Assert.Single(db.Query("Select * From HistoryOfMoveTable Where FromTableID = @p0 AND ToTableID = @p1", fromTableID, toTableID).Rows.Cast(Of DataRow)())
+        Assert.Equal({fromTransID, toTransID, frontFunctionID, FrontDatabase.StaffID},
+                     {CInt(row("FromTransactionID")), CInt(row("ToTransactionID")), CInt(row("FrontFunctionID")), CInt(row("MoveStaffID"))})
+        Assert.Equal(totalPrice, CDec(row("TotalPrice")))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        db.Dispose()
+    End Sub
+End Class
