@@ -368,6 +368,14 @@ CREATE TABLE IF NOT EXISTS `InventoryView` (
   PRIMARY KEY (`InventoryID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- KDS_OrderProcessDetailFront: the kitchen display's rows of each order (POSOrderProcessSQL KDS_* members).
+CREATE TABLE IF NOT EXISTS `KDS_OrderProcessDetailFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetail` (
   `KDSDate` DATE NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -670,6 +678,16 @@ CREATE TABLE IF NOT EXISTS `OrderPrintNoRecordFront` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
   `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderProcessDetailFront: the checker system's rows of each order (POSOrderProcessSQL SetTableIDToOrderProcessDetailFront).
+CREATE TABLE IF NOT EXISTS `OrderProcessDetailFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `FinishDateTime` DATETIME NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetailFront` (

@@ -15,6 +15,10 @@ Public Class TableMoveCombineTests
     Public Sub MoveTableFromTableID_MovesTheBillToAFreeTable()
         Dim transID As Integer = OpenTable(1, 2, 50D)
         db.AddTable(2)
+        ' A checker system (1): order 1 already served at table 1, order 2 not yet.
+        db.Execute("Insert Into OrderProcessDetailFront(TransactionID, ComputerID, OrderDetailID, ShopID, TableID, FinishDateTime) " &
+                   "Values(@p0, 1, 1, 1, 1, Now()), (@p0, 1, 2, 1, 1, Null)", transID)
+        UseCheckerSystem(1)
 
         Assert.True(manager.MoveTableFromTableID(1, 2, resultText), resultText)
 
@@ -23,6 +27,7 @@ Public Class TableMoveCombineTests
         Assert.Equal(2, CInt(Bill(transID)("TableID")))
         Assert.Equal({2}, Links(transID))
         AssertHistory(transID, 1, transID, 2, 8, 100D)
+        Assert.Equal({1, 2}, db.Query("Select TableID From OrderProcessDetailFront Order By OrderDetailID").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
     End Sub
 
     <Fact>
@@ -79,6 +84,9 @@ Public Class TableMoveCombineTests
         Dim fromID As Integer = OpenTable(1, 1, 50D)
         Dim toID As Integer = OpenTable(2, 1, 30D)
         db.AddTable(3)
+        ' A kitchen display (3) showing each bill's order on its table.
+        db.Execute("Insert Into KDS_OrderProcessDetailFront(TransactionID, ComputerID, OrderDetailID, TableID) Values(@p0, 1, 1, 1), (@p1, 1, 1, 2)", fromID, toID)
+        UseCheckerSystem(3)
 
         Assert.True(manager.CombineTableFromTableID(1, {2, 3}, resultText), resultText)
 
@@ -91,6 +99,9 @@ Public Class TableMoveCombineTests
         AssertClosedByMove(fromID)
         AssertHistory(fromID, 1, toID, 2, 9, 50D)
         AssertHistory(toID, 1, toID, 3, 9, 50D)
+        Dim kds As DataTable = db.Query("Select TransactionID, OrderDetailID, TableID From KDS_OrderProcessDetailFront Order By OrderDetailID")
+        Assert.Equal({toID, 1, 1, toID, 2, 1}, kds.Rows.Cast(Of DataRow)().SelectMany(Function(r) r.ItemArray.Select(Function(v) CInt(v))))
+        Assert.Equal(1, db.Query("Select * From KDSTransactionDetailFront Where TransactionID = @p0", toID).Rows.Count)
     End Sub
 
     <Fact>
@@ -156,7 +167,7 @@ Public Class TableMoveCombineTests
         Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
     End Sub
 
-    ''' <summary>A bill for two guests on table tableID with orders of products 10 (orderCount lines at price each); returns its ID.</summary>
+    ''' <summary>A bill for two guests on table tableID with orderCount sent orders of product 10 at price each; returns its ID.</summary>
     Private Function OpenTable(ByVal tableID As Integer, ByVal orderCount As Integer, ByVal price As Decimal) As Integer
         db.AddTable(tableID)
         Dim transID, comID As Integer
@@ -170,6 +181,11 @@ Public Class TableMoveCombineTests
         db.Execute("Update TableNo Set CurrentAccessComputer = 0")
         Return transID
     End Function
+
+    Private Sub UseCheckerSystem(ByVal checkerSystem As Integer)
+        db.Execute("Update ProductLevel Set HasCheckerSystem = @p0", checkerSystem)
+        db.LoadFrontState()
+    End Sub
 
     ''' <summary>Table 1's bill combined with free tables 2 and 3.</summary>
     Private Function CombinedOnTables1To3() As Integer
