@@ -327,6 +327,23 @@ CREATE TABLE IF NOT EXISTS `HistoryOfMoveOrderDetail` (
   `MoveReason` TEXT NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- HistoryOfMoveTable: rows from POSDBSQLFront InsertMoveTableHistory (moves, combines and splits of tables).
+CREATE TABLE IF NOT EXISTS `HistoryOfMoveTable` (
+  `FromTransactionID` INT NULL DEFAULT 0,
+  `FromComputerID` INT NULL DEFAULT 0,
+  `FromTableID` INT NULL DEFAULT 0,
+  `ToTransactionID` INT NULL DEFAULT 0,
+  `ToComputerID` INT NULL DEFAULT 0,
+  `ToTableID` INT NULL DEFAULT 0,
+  `TotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `MoveStaffID` INT NULL DEFAULT 0,
+  `MoveComputerID` INT NULL DEFAULT 0,
+  `OpenTime` DATETIME NULL,
+  `MoveDateTime` DATETIME NULL,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `MoveReason` TEXT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `HistoryOfPrintBillDetail` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
@@ -349,6 +366,14 @@ CREATE TABLE IF NOT EXISTS `InventoryView` (
   `InventoryID` INT NOT NULL DEFAULT 0,
   `InventoryName` VARCHAR(100) NULL,
   PRIMARY KEY (`InventoryID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- KDS_OrderProcessDetailFront: the kitchen display's rows of each order (POSOrderProcessSQL KDS_* members).
+CREATE TABLE IF NOT EXISTS `KDS_OrderProcessDetailFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetail` (
@@ -653,6 +678,16 @@ CREATE TABLE IF NOT EXISTS `OrderPrintNoRecordFront` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
   `OrderDetailID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderProcessDetailFront: the checker system's rows of each order (POSOrderProcessSQL SetTableIDToOrderProcessDetailFront).
+CREATE TABLE IF NOT EXISTS `OrderProcessDetailFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `OrderDetailID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `TableID` INT NULL DEFAULT 0,
+  `FinishDateTime` DATETIME NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetailFront` (
