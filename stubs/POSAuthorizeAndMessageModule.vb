@@ -154,14 +154,18 @@ Namespace POSAuthorizeAndMessageModule
         ''' </summary>
         Public Shared Function AuthorizeReason(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                ByVal reasonTypeID As Integer) As POSTypeClass.Data_POSAuthorize
-            Throw New NotImplementedException()
+            ' The reason is typed into frmPOSAuthorize (its staff fields are not used); Cancel gives an empty reason.
+            Using dlg As New frmPOSAuthorize("Reason", "Please enter the reason.", False, True)
+                If dlg.ShowDialog() <> DialogResult.OK Then Return New POSTypeClass.Data_POSAuthorize()
+                Return ReturnReasonData(dlg.txtReason.Text.Trim(), New Integer() {})
+            End Using
         End Function
 
         ''' <summary>
         ''' Builds the authorization/reason data from a reason text and the chosen reason IDs.
         ''' </summary>
         Public Shared Function ReturnReasonData(ByVal reasonText As String, ByVal reasonID() As Integer) As POSTypeClass.Data_POSAuthorize
-            Throw New NotImplementedException()
+            Return New POSTypeClass.Data_POSAuthorize() With {.ReasonText = reasonText, .ReasonID = reasonID, .AllReasonText = reasonText}
         End Function
 
 #End Region

@@ -92,7 +92,16 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCurrentOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
-            Throw New NotImplementedException()
+            ' The bill's order lines (all of them, or those of orderIDList such as "1, 4"): OrderID, the product's name or the
+            ' other-food name, and OrderLinkID, the order a set item or a comment line belongs to (0 for none); shown in order
+            ' of entry, or newest first unless displayOrderAtEndOfList.
+            Return StubSql.Query(objCnn, "Select od.OrderDetailID As OrderID, od.*, IfNull(p.ProductName, od.OtherFoodName) As ProductName, p.ProductCode, " & _
+                                 "Coalesce((Select s.OrderLinkID From OrderProductSetLinkDetailFront s Where s.TransactionID = od.TransactionID AND s.ComputerID = od.ComputerID " & _
+                                 "AND s.OrderDetailID = od.OrderDetailID Limit 1), (Select c.CommentForOrderID From OrderCommentLinkFront c Where c.TransactionID = od.TransactionID " & _
+                                 "AND c.ComputerID = od.ComputerID AND c.OrderDetailID = od.OrderDetailID Limit 1), 0) As OrderLinkID " & _
+                                 "From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID Where od.TransactionID = @p0 AND od.ComputerID = @p1 " & _
+                                 "AND (@p2 = '' OR Find_In_Set(od.OrderDetailID, Replace(@p2, ' ', '')) > 0) Order By od.OrderDetailID " & If(displayOrderAtEndOfList, "", "DESC"), _
+                                 transID, transComID, orderIDList)
         End Function
 
         Public Shared Function GetCurrentOrderDetailFromCompleteTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
@@ -144,7 +153,11 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Sub GetOrderForReturn(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal posComputerID As Integer, ByVal isFrontTable As Boolean, ByVal langID As Integer, ByRef dtOrderForReturn As DataTable)
-            Throw New NotImplementedException()
+            ' The products of the bill that have been returned: the lines that the return lines (OrderReturnProductLinkTemp) were taken from.
+            dtOrderForReturn = StubSql.Query(objCnn, "Select od.OrderDetailID, od.ProductID, IfNull(p.ProductName, od.OtherFoodName) As ProductName, od.Amount " & _
+                                             "From OrderReturnProductLinkTemp r Join " & If(isFrontTable, "OrderDetailFront", "OrderDetail") & " od On od.TransactionID = r.TransactionID " & _
+                                             "AND od.ComputerID = r.ComputerID AND od.OrderDetailID = r.ReturnFromOrderDetailID Left Join Products p On p.ProductID = od.ProductID " & _
+                                             "Where r.TransactionID = @p0 AND r.ComputerID = @p1", transID, transComID)
         End Sub
 
         Public Shared Function GetOrderProductForCopyOrderTo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
@@ -152,7 +165,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTableName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As String
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select TableName From TableNo Where TableID = @p0", tableID)
+            Return If(dt.Rows.Count = 0, "", dt.Rows(0)("TableName").ToString())
         End Function
 
         ''' <summary>
@@ -168,7 +182,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As String
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select TransactionName From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
+            Return If(dt.Rows.Count = 0, "", dt.Rows(0)("TransactionName").ToString())
         End Function
 
         Public Shared Function GetTransactionReceiptNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As String
@@ -176,11 +191,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionSaleDate(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Date
-            Throw New NotImplementedException()
+            Return CDate(StubSql.Query(objCnn, "Select SaleDate From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID).Rows(0)("SaleDate"))
         End Function
 
         Public Shared Function GetTransactionSaleMode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(objCnn, "Select SaleMode From " & If(isFrontTable, "OrderTransactionFront", "OrderTransaction") & _
+                                      " Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID).Rows(0)("SaleMode"))
         End Function
 
         Public Shared Function InsertChangeTransactionLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal changeReason As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal changeDateTime As Date) As Integer
@@ -244,7 +260,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateAmountInOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal transComID As Integer, ByVal amount As Decimal) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update OrderDetailFront Set Amount = @p3 Where OrderDetailID = @p0 AND TransactionID = @p1 AND ComputerID = @p2", _
+                                   orderDetailID, transID, transComID, amount)
         End Function
 
         Public Shared Function UpdateDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer, ByVal deliveryAddress1 As String, ByVal deliveryAddress2 As String, ByVal deliveryCity As String, ByVal provinceID As Integer, ByVal deliveryZipCode As String, ByVal deliveryTelephone As String, ByVal deliveryMobile As String, ByVal deliveryNote As String, ByVal deliveryDateTime As String) As Integer
@@ -304,7 +321,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsPermissionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal permissionItemID As Integer) As Boolean
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select PermissionItemID From PermissionItem Where PermissionItemID = @p0", permissionItemID).Rows.Count > 0
         End Function
 
     End Class
@@ -330,7 +347,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertMoveOrderHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveOrderDetailField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal productID As Integer, ByVal otherFoodName As String, ByVal fromAmount As Decimal, ByVal price As Decimal, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal alreadyProcessAmount As Decimal, ByVal moveAmount As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal submitOrderDateTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into HistoryOfMoveOrderDetail(FromTransactionID, FromComputerID, FromOrderDetailID, FromTableID, ProductID, OtherFoodName, " & _
+                                   "FromAmount, Price, ToTransactionID, ToComputerID, ToOrderDetailID, ToTableID, ToAmountBeforeMove, MoveAmount, MoveStaffID, MoveComputerID, " & _
+                                   "SubmitOrderDateTime, MoveDateTime, FrontFunctionID, MoveReason) Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, " & _
+                                   "@p13, @p14, @p15, @p16, @p17, @p18, @p19)", fromTransID, fromTransComID, fromOrderDetailID, fromTableID, productID, otherFoodName, _
+                                   fromAmount, price, toTransID, toTransComID, toOrderDetailID, toTableID, alreadyProcessAmount, moveAmount, moveStaffID, moveComputerID, _
+                                   If(submitOrderDateTime = Date.MinValue, CObj(DBNull.Value), submitOrderDateTime), moveDateTime, frontFunctionID, moveReason)
         End Function
 
         Public Shared Function InsertMoveTableHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtHistoryOfMoveTableField As DataTable, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toTableID As Integer, ByVal totalPrice As Decimal, ByVal moveStaffID As Integer, ByVal moveComputerID As Integer, ByVal openTime As Date, ByVal moveDateTime As Date, ByVal frontFunctionID As Integer, ByVal moveReason As String) As Integer
@@ -352,7 +374,9 @@ Namespace POSDBSQLFront
     Public Class POSManagePriceAndDiscountSQL
 
         Public Shared Function DeleteCalculatePrice(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The bill's cached price calculation, rebuilt when its prices are next calculated.
+            StubSql.Execute(objCnn, "Delete From OrderDetailPriceOtherDiscountTemp Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
+            Return StubSql.Execute(objCnn, "Delete From OrderDetailPriceCalculateTemp Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
         End Function
 
         Public Shared Function DeleteUseVoucherCoupon(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal voucherTypeID As Integer, ByVal voucherID As Integer, ByVal voucherComputerID As Integer) As Integer

@@ -183,7 +183,33 @@ Namespace POSManageOrderModule
                                                        ByVal reasonText As String, ByVal isForSplitTransaction As Boolean,
                                                        ByVal fromSplitName As String, ByVal toSplitName As String,
                                                        ByRef newOrderIDList As String, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Copies the order line onto the other bill as its next line with the given amount, remembering the bill it came
+            ' from (LastTransactionID), and records the move in HistoryOfMoveOrderDetail. newOrderIDList is the new line's ID.
+            resultText = ""
+            Dim dt As DataTable = StubSql.Query(_conn, "Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                fromTransactionID, fromComputerID, orderID)
+            If dt.Rows.Count = 0 Then
+                resultText = "Order " & orderID & " is not found."
+                Return False
+            End If
+            Dim row As DataRow = dt.Rows(0)
+            Dim newID As Integer = CInt(StubSql.Query(_conn, "Select IfNull(Max(OrderDetailID), 0) + 1 From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                      toTransactionID, toComputerID).Rows(0)(0))
+            Dim newValues As New Dictionary(Of String, Object) From {{"OrderDetailID", newID}, {"TransactionID", toTransactionID}, {"ComputerID", toComputerID},
+                {"Amount", amount}, {"OrderTableID", toTableID}, {"LastTransactionID", fromTransactionID}, {"LastComputerID", fromComputerID}}
+            Dim names As New List(Of String)
+            Dim values As New List(Of Object)
+            For Each col As DataColumn In dt.Columns
+                names.Add(col.ColumnName)
+                values.Add(If(newValues.ContainsKey(col.ColumnName), newValues(col.ColumnName), row(col)))
+            Next
+            StubSql.Execute(_conn, "Insert Into OrderDetailFront(" & String.Join(", ", names) & ") Values(" & _
+                            String.Join(", ", names.Select(Function(n, i) "@p" & i)) & ")", values.ToArray())
+            POSDBSQLFront.POSManageTransactionHistory.InsertMoveOrderHistory(_dbUtil, _conn, FrontUtil.clsUtilData.dtHistoryOfMoveOrderDetailField, fromTransactionID, fromComputerID, _
+                orderID, fromTableID, productID, row("OtherFoodName").ToString(), CDec(row("Amount")), CDec(row("Price")), toTransactionID, toComputerID, newID, toTableID, 0, amount, _
+                staffID, computerID, If(IsDBNull(row("SubmitOrderDateTime")), Date.MinValue, row("SubmitOrderDateTime")), moveDateTime, functionID, reasonText)
+            newOrderIDList = CStr(newID)
+            Return True
         End Function
 
 #End Region
@@ -686,11 +712,17 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub SetSeatAndOrderGroupNameInOrderDataTable(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal dtOrder As DataTable)
-            Throw New NotImplementedException()
+            ' The seat and group of each order line, by number ("" for none).
+            If Not dtOrder.Columns.Contains("SeatName") Then dtOrder.Columns.Add("SeatName", GetType(String))
+            If Not dtOrder.Columns.Contains("OrderGroupName") Then dtOrder.Columns.Add("OrderGroupName", GetType(String))
+            For Each row As DataRow In dtOrder.Rows
+                row("SeatName") = If(CInt(row("SeatID")) = 0, "", row("SeatID").ToString())
+                row("OrderGroupName") = If(CInt(row("OrderGroupNo")) = 0, "", row("OrderGroupNo").ToString())
+            Next
         End Sub
 
         Public Function GetDisplayProductNameFromOrderDataTable(ByVal orderRow As DataRow) As String
-            Throw New NotImplementedException()
+            Return orderRow("ProductName").ToString()
         End Function
 
 #End Region
@@ -804,7 +836,8 @@ Namespace POSManageOrderModule
 
         Public Sub RefreshTransactionDiscountDetailAndSummary(ByVal isRefreshOrder As Boolean, ByVal isRecalculateDiscount As Boolean,
                                                               ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            ' No discount engine here: the bill's orders and totals are reloaded.
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
         End Sub
 
         Public Sub RefreshTransactionOrderAndDiscountDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail)
@@ -860,7 +893,7 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Sub ReCheckBonusProductListInOrderDetail(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal saleDate As Date)
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.ReCheckBonusProductListInOrderDetail (promotion engine)", "TransactionID=" & transactionID, "ComputerID=" & computerID)
         End Sub
 
         Public Function Discount_ConvertNPromotionOrderToBonusProduct(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal isConvert As Boolean) As Boolean
@@ -1021,7 +1054,8 @@ Namespace POSManageOrderModule
         Public Sub PrintChangeOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal fromTableID As Integer, ByVal toTableID As Integer,
                                     ByVal functionID As Integer, ByVal orderIDList As String, ByVal staffID As Integer, ByVal staffCode As String,
                                     ByVal staffFirstName As String, ByVal staffLastName As String, ByVal reasonText As String, ByRef resultText As String)
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.PrintChangeOrder (kitchen print)", "TransactionID=" & transactionID, "ComputerID=" & computerID, _
+                             "FromTableID=" & fromTableID, "ToTableID=" & toTableID, "OrderDetailIDs=" & orderIDList, "StaffID=" & staffID, "Reason=" & reasonText)
         End Sub
 
         Public Function GetNumberOfPrintNoInPrintJobOrder(ByVal groupOfOrderFromComputerID As String) As Integer

@@ -1,0 +1,212 @@
+''' <summary>Moving orders from one table to another (MoveOrderToOtherTable), by a list and through its dialogs.</summary>
+Public Class MoveOrderTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+        ' The staff's role holds the move-order permission (permission item 206).
+        db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(206, 'MoveOrderBetweenTable')")
+        db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(1, 206)")
+        db.Execute("Update Staffs Set StaffRoleID = 1 Where StaffID = @p0", FrontDatabase.StaffID)
+        db.Execute("Insert Into ProductDept(ProductDeptID, ProductDeptCode, ProductDeptName, ProductGroupID) Values(10, 'D10', 'Food', 1)")
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductDeptID, ProductSet, ProductActivate, Deleted) Values(1, 'F01', 'Fried rice', 10, 0, 1, 0), (2, 'B01', 'Iced tea', 10, 0, 1, 0)")
+    End Sub
+
+    <Fact>
+    Public Sub MoveOrderToOtherTable_ByListMovesWholeAndPartOfOrdersToTheOpenBillWithTheReason()
+        ' The shop asks for the reason of a move.
+        db.Execute("Update ProductLevel Set RequiredNoteMoveTableAndOrder = 1")
+        db.LoadFrontState()
+        Dim manager = db.NewManager()
+        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        AddOrder(fromBill, 1, 1, 3, 50)
+        AddOrder(fromBill, 2, 2, 1, 20)
+        Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
+        AddOrder(toBill, 1, 2, 2, 20)
+        Dim moves As New List(Of Data_OrderAndAmount) From {NewMove(1, 1), NewMove(2, 1)}
+        Dim afterMove As New Data_TableDetail
+        Dim resultText As String = ""
+
+        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f)
+                                                           Control(Of TextBox)(f, "txtReason").Text = "Guests moved"
+                                                           Control(Of Button)(f, "btnOK").PerformClick()
+                                                       End Sub, Function() manager.MoveOrderToOtherTable(1, moves, 2, afterMove, resultText)), resultText)
+
+        Assert.Equal(1, afterMove.iTableID)
+        Assert.Equal({"1:1:2"}, Lines(fromBill))
+        Assert.Equal({"1:2:2", "2:1:1", "3:2:1"}, Lines(toBill))
+        Dim moved As DataRow = db.Query("Select * From OrderDetailFront Where TransactionID = @p0 AND OrderDetailID = 3", toBill.TransactionID).Rows(0)
+        Assert.Equal(fromBill.TransactionID, CInt(moved("LastTransactionID")))
+        Dim history = db.Query("Select FromOrderDetailID, ToOrderDetailID, MoveAmount, MoveReason From HistoryOfMoveOrderDetail Where FromTransactionID = @p0 AND ToTransactionID = @p1 Order By FromOrderDetailID",
+                               fromBill.TransactionID, toBill.TransactionID).Rows.Cast(Of DataRow)().Select(Function(r) String.Join(":", r.ItemArray.Select(Function(v) If(TypeOf v Is Decimal, CDec(v).ToString("0.##"), v.ToString()))))
+        Assert.Equal({"1:2:1:Guests moved", "2:3:1:Guests moved"}, history.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub MoveOrderToOtherTable_DialogMovesAPickedAmountToAnEmptyTable()
+        Dim manager = db.NewManager()
+        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        AddOrder(fromBill, 1, 1, 3, 50)
+        AddOrder(fromBill, 2, 2, 1, 20)
+        db.AddTable(2)
+        Dim afterMoveTableID As Integer
+        Dim resultText As String = ""
+
+        Dim listed As String = ""
+
+        Assert.True(MovingInDialog("2", Function() manager.MoveOrderToOtherTable(1, 2, afterMoveTableID, resultText), listed), resultText)
+
+        Assert.Equal("T1 > T2: Iced tea, Fried rice", listed)
+        Assert.Equal(1, afterMoveTableID)
+        Assert.Equal({"1:1:1", "2:2:1"}, Lines(fromBill))
+        Dim toBill As DataRow = db.Query("Select t.* From OrderTransactionFront t, TableNoForOrder o Where o.TransactionID = t.TransactionID AND o.ComputerID = t.ComputerID AND o.TableNo = 2").Rows(0)
+        Assert.Equal({"1:1:2"}, Lines(CInt(toBill("TransactionID"))))
+        Assert.Equal(1, CInt(toBill("TransactionStatusID")))
+        Assert.Equal(1, CInt(db.Query("Select Status From TableNo Where TableID = 2").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub MoveOrderToOtherTable_DialogMovesNoMoreThanTheOrderedAmount()
+        Dim manager = db.NewManager()
+        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        AddOrder(fromBill, 1, 1, 3, 50)
+        AddOrder(fromBill, 2, 2, 1, 20)
+        Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
+        AddOrder(toBill, 1, 2, 2, 20)
+        Dim afterMove As New Data_TableDetail
+        Dim resultText As String = ""
+
+        Assert.True(MovingInDialog("5", Function() manager.MoveOrderToOtherTable(1, 2, afterMove, resultText), ""), resultText)
+
+        Assert.Equal({"2:2:1"}, Lines(fromBill))
+        Assert.Equal({"1:2:2", "2:1:3"}, Lines(toBill))
+    End Sub
+
+    <Fact>
+    Public Sub MoveOrderToOtherTable_RefusesATableInUseOnAnotherComputer()
+        Dim manager = db.NewManager()
+        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        AddOrder(fromBill, 1, 1, 3, 50)
+        Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
+        AddOrder(toBill, 1, 2, 2, 20)
+        db.Execute("Update TableNo Set CurrentAccessComputer = @p0 Where TableID = 2", FrontDatabase.ComputerID + 1)
+        Dim afterMove As New Data_TableDetail
+        Dim resultText As String = ""
+
+        Assert.False(manager.MoveOrderToOtherTable(1, {NewMove(1, 3)}.ToList(), 2, afterMove, resultText))
+
+        Assert.Equal("โต๊ะตัวนี้กำลังถูกใช้งานโดยPOS 2 จึงไม่สามารถดำเนินการต่อได้", resultText)
+        Assert.Equal({"1:1:3"}, Lines(fromBill))
+        Assert.Equal({"1:2:2"}, Lines(toBill))
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
+        db.AddTable(tableID)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Dim resultText As String = ""
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Return New Data_TransactionDetail With {.TransactionID = transID, .ComputerID = comID, .TableID = tableID}
+    End Function
+
+    Private Sub AddOrder(ByVal bill As Data_TransactionDetail, ByVal orderID As Integer, ByVal productID As Integer, ByVal amount As Decimal, ByVal price As Decimal)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, ProductSetType, SaleMode, OrderTableID) " &
+                   "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p5, 2, 0, 1, @p6)", orderID, bill.TransactionID, bill.ComputerID, productID, amount, price, bill.TableID)
+        db.Execute("Update OrderTransactionFront Set HasOrder = 1 Where TransactionID = @p0 AND ComputerID = @p1", bill.TransactionID, bill.ComputerID)
+    End Sub
+
+    Private Shared Function NewMove(ByVal orderID As Integer, ByVal amount As Decimal) As Data_OrderAndAmount
+        Return New Data_OrderAndAmount With {.iOrderID = orderID, .fAddAmount = amount}
+    End Function
+
+    ''' <summary>The bill's order lines as "OrderDetailID:ProductID:Amount".</summary>
+    Private Function Lines(ByVal bill As Data_TransactionDetail) As String()
+        Return Lines(bill.TransactionID)
+    End Function
+
+    Private Function Lines(ByVal transactionID As Integer) As String()
+        Return db.Query("Select OrderDetailID, ProductID, Amount From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 Order By OrderDetailID",
+                        transactionID, FrontDatabase.ComputerID).Rows.Cast(Of DataRow)().
+            Select(Function(r) r(0).ToString() & ":" & r(1).ToString() & ":" & CDec(r(2)).ToString("0.##")).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Runs the call while a timer works frmMoveOrderToOtherTable: presses the move button of the fried
+    ''' rice (3 ordered), types the amount into frmMoveOrderAmount and presses Ok, then Ok on the move dialog.
+    ''' </summary>
+    Private Shared Function MovingInDialog(ByVal amountText As String, ByVal callWithDialog As Func(Of Boolean), ByRef listed As String) As Boolean
+        Dim shown As String = ""
+        Dim stage As Integer = 0
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       Dim moveForm As Form = OpenForm("frmMoveOrderToOtherTable")
+                                       Dim amountForm As Form = OpenForm("frmMoveOrderAmount")
+                                       If stage = 0 AndAlso moveForm IsNot Nothing Then
+                                           stage = 1
+                                           Dim fromTable = Control(Of XPTable.Models.Table)(moveForm, "xptMoveOrderFrom")
+                                           shown = Control(Of Label)(moveForm, "txtMoveOrderFromTable").Text & " > " & Control(Of Label)(moveForm, "txtMoveOrderToTable").Text & ": " &
+                                               String.Join(", ", fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text))
+                                           Dim row As Integer = fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().First(Function(r) r.Cells(1).Text = "Fried rice").Index
+                                           ' Pressed after this tick ends: the amount dialog it opens is modal.
+                                           moveForm.BeginInvoke(Sub() ClickCell(fromTable, row, 3))
+                                       ElseIf stage = 1 AndAlso amountForm IsNot Nothing Then
+                                           stage = 2
+                                           Control(Of TextBox)(amountForm, "txtMoveAmount").Text = amountText
+                                           Control(Of Button)(amountForm, "xcmdOk").PerformClick()
+                                       ElseIf stage = 2 AndAlso amountForm Is Nothing Then
+                                           timer.Stop()
+                                           Control(Of Button)(moveForm, "xcmdSubmitMoveOrder").PerformClick()
+                                       End If
+                                   End Sub
+            timer.Start()
+            Dim result As Boolean = callWithDialog()
+            listed = shown
+            Return result
+        End Using
+    End Function
+
+    ''' <summary>Presses the button cell of a row the way a mouse click does (down and up over the cell).</summary>
+    Private Shared Sub ClickCell(ByVal table As XPTable.Models.Table, ByVal row As Integer, ByVal column As Integer)
+        Dim x As Integer = table.ColumnModel.Columns.Cast(Of XPTable.Models.Column)().Take(column).Sum(Function(c) c.Width) + table.ColumnModel.Columns(column).Width \ 2
+        Dim y As Integer = table.ColumnModel.HeaderHeight + row * table.TableModel.RowHeight + table.TableModel.RowHeight \ 2
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+        For Each handler As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(table, {e})
+        Next
+    End Sub
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       Dim f As Form = OpenForm(formName)
+                                       If f IsNot Nothing Then
+                                           timer.Stop()
+                                           answer(f)
+                                       End If
+                                   End Sub
+            timer.Start()
+            Return callWithDialog()
+        End Using
+    End Function
+
+    Private Shared Function OpenForm(ByVal formName As String) As Form
+        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = formName)
+    End Function
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        If File.Exists(logPath) Then File.Delete(logPath)
+        db.Dispose()
+    End Sub
+End Class
