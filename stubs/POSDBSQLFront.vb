@@ -163,7 +163,11 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Sub GetOrderForReturn(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal posComputerID As Integer, ByVal isFrontTable As Boolean, ByVal langID As Integer, ByRef dtOrderForReturn As DataTable)
-            Throw New NotImplementedException()
+            ' The products of the bill that have been returned: the lines that the return lines (OrderReturnProductLinkTemp) were taken from.
+            dtOrderForReturn = StubSql.Query(objCnn, "Select od.OrderDetailID, od.ProductID, IfNull(p.ProductName, od.OtherFoodName) As ProductName, od.Amount " & _
+                                             "From OrderReturnProductLinkTemp r Join " & If(isFrontTable, "OrderDetailFront", "OrderDetail") & " od On od.TransactionID = r.TransactionID " & _
+                                             "AND od.ComputerID = r.ComputerID AND od.OrderDetailID = r.ReturnFromOrderDetailID Left Join Products p On p.ProductID = od.ProductID " & _
+                                             "Where r.TransactionID = @p0 AND r.ComputerID = @p1", transID, transComID)
         End Sub
 
         Public Shared Function GetOrderProductForCopyOrderTo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
@@ -202,7 +206,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionSaleMode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(objCnn, "Select SaleMode From " & If(isFrontTable, "OrderTransactionFront", "OrderTransaction") & _
+                                      " Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID).Rows(0)("SaleMode"))
         End Function
 
         Public Shared Function InsertChangeTransactionLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal changeReason As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal changeDateTime As Date) As Integer

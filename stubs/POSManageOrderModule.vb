@@ -198,6 +198,7 @@ Namespace POSManageOrderModule
             row("TransactionID") = toTransactionID
             row("ComputerID") = toComputerID
             row("Amount") = amount
+            row("OrderTableID") = toTableID
             row("LastTransactionID") = fromTransactionID
             row("LastComputerID") = fromComputerID
             InsertOrderRow(row)
@@ -709,11 +710,17 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub SetSeatAndOrderGroupNameInOrderDataTable(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal dtOrder As DataTable)
-            Throw New NotImplementedException()
+            ' The seat and group of each order line, by number ("" for none).
+            If Not dtOrder.Columns.Contains("SeatName") Then dtOrder.Columns.Add("SeatName", GetType(String))
+            If Not dtOrder.Columns.Contains("OrderGroupName") Then dtOrder.Columns.Add("OrderGroupName", GetType(String))
+            For Each row As DataRow In dtOrder.Rows
+                row("SeatName") = If(CInt(row("SeatID")) = 0, "", row("SeatID").ToString())
+                row("OrderGroupName") = If(CInt(row("OrderGroupNo")) = 0, "", row("OrderGroupNo").ToString())
+            Next
         End Sub
 
         Public Function GetDisplayProductNameFromOrderDataTable(ByVal orderRow As DataRow) As String
-            Throw New NotImplementedException()
+            Return orderRow("ProductName").ToString()
         End Function
 
 #End Region
@@ -827,8 +834,7 @@ Namespace POSManageOrderModule
 
         Public Sub RefreshTransactionDiscountDetailAndSummary(ByVal isRefreshOrder As Boolean, ByVal isRecalculateDiscount As Boolean,
                                                               ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            ' Discounts are not kept apart here: the bill's totals are those of its reloaded orders.
-            If isRefreshOrder = False Then Throw New NotImplementedException()
+            ' No discount engine here: the bill's orders and totals are reloaded.
             RefreshTransactionOrderAndDiscountDetail(transDetail)
         End Sub
 
@@ -1047,7 +1053,8 @@ Namespace POSManageOrderModule
         Public Sub PrintChangeOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal fromTableID As Integer, ByVal toTableID As Integer,
                                     ByVal functionID As Integer, ByVal orderIDList As String, ByVal staffID As Integer, ByVal staffCode As String,
                                     ByVal staffFirstName As String, ByVal staffLastName As String, ByVal reasonText As String, ByRef resultText As String)
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.PrintChangeOrder (kitchen print)", "TransactionID=" & transactionID, "ComputerID=" & computerID, _
+                             "FromTableID=" & fromTableID, "ToTableID=" & toTableID, "OrderDetailIDs=" & orderIDList, "StaffID=" & staffID, "Reason=" & reasonText)
         End Sub
 
         Public Function GetNumberOfPrintNoInPrintJobOrder(ByVal groupOfOrderFromComputerID As String) As Integer
