@@ -341,7 +341,9 @@ Namespace POSDBSQLFront
     Public Class POSManageTransactionHistory
 
         Public Shared Function GetDetailOfPrintBillDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' One row (NoPrintBill: how many times it was printed) once the bill's detail has been printed; none before.
+            Return StubSql.Query(objCnn, "Select Count(*) As NoPrintBill From HistoryOfPrintBillDetail Where TransactionID = @p0 AND ComputerID = @p1 " & _
+                                 "Having Count(*) > 0", transID, transComID)
         End Function
 
         Public Shared Function InsertCreateTransactionFromVoidHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal newTransID As Integer, ByVal newTransComID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal createDateTime As Date, ByVal frontFunctionID As Integer, ByVal transactionStatus As Integer, ByVal note As String) As Integer

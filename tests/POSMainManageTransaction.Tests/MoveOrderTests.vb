@@ -47,6 +47,22 @@ Public Class MoveOrderTests
     End Sub
 
     <Fact>
+    Public Sub MoveOrderToOtherTable_ByListMovingEveryOrderMovesTheBill()
+        Dim manager = db.NewManager()
+        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        AddOrder(fromBill, 1, 1, 3, 50)
+        db.AddTable(2)
+        Dim afterMove As New Data_TableDetail
+        Dim resultText As String = ""
+
+        Assert.True(manager.MoveOrderToOtherTable(1, New List(Of Data_OrderAndAmount) From {NewMove(1, 3)}, 2, afterMove, resultText), resultText)
+
+        Assert.Equal(2, afterMove.iTableID)
+        Assert.Equal(fromBill.TransactionID, CInt(db.Query("Select TransactionID From TableNoForOrder Where TableNo = 2").Rows(0)(0)))
+        Assert.Equal({"1:1:3"}, Lines(fromBill))
+    End Sub
+
+    <Fact>
     Public Sub MoveOrderToOtherTable_DialogMovesAPickedAmountToAnEmptyTable()
         Dim manager = db.NewManager()
         Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
