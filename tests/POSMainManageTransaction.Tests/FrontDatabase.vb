@@ -44,16 +44,18 @@ Public Class FrontDatabase
         clsUtilData.SetPOSComputerPropertyAndPaymentAvailable(DbUtil, Conn, ComputerID, StaffID)
         clsUtilData.SetStaffDetail(DbUtil, Conn, StaffID)
         clsUtilData.dtHistoryOfMoveTableField = Query("Show Columns From HistoryOfMoveTable")
+        ' The front end's link to other systems (none chosen), read when a paid bill completes.
+        clsUtilData.POSExportToOtherSystem = New POSExportDataToOtherSystem.POSExportDataToOtherSystem(DbUtil, Conn)
     End Sub
 
     Public Function NewManager() As Global.POSMainManageTransaction.POSMainManageTransaction
         Return New Global.POSMainManageTransaction.POSMainManageTransaction(DbUtil, Conn)
     End Function
 
-    ''' <summary>Gives the test staff's role (1) the named permission.</summary>
-    Public Sub GrantPermission(ByVal permissionName As String)
-        Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(1, @p0)", permissionName)
-        Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(1, 1)")
+    ''' <summary>Gives the test staff's role (1) the named permission (as permission item permissionItemID).</summary>
+    Public Sub GrantPermission(ByVal permissionName As String, Optional ByVal permissionItemID As Integer = 1)
+        Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(@p0, @p1)", permissionItemID, permissionName)
+        Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(1, @p0)", permissionItemID)
         Execute("Update Staffs Set StaffRoleID = 1 Where StaffID = @p0", StaffID)
     End Sub
 
@@ -84,6 +86,7 @@ Public Class FrontDatabase
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        clsUtilData.POSExportToOtherSystem = Nothing
         Conn.Dispose()
     End Sub
 End Class

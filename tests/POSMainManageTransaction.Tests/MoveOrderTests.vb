@@ -8,10 +8,7 @@ Public Class MoveOrderTests
 
     Public Sub New()
         Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
-        ' The staff's role holds the move-order permission (permission item 206).
-        db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(206, 'MoveOrderBetweenTable')")
-        db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(1, 206)")
-        db.Execute("Update Staffs Set StaffRoleID = 1 Where StaffID = @p0", FrontDatabase.StaffID)
+        db.GrantPermission("MoveOrderBetweenTable", 206)
         db.Execute("Insert Into ProductDept(ProductDeptID, ProductDeptCode, ProductDeptName, ProductGroupID) Values(10, 'D10', 'Food', 1)")
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductDeptID, ProductSet, ProductActivate, Deleted) Values(1, 'F01', 'Fried rice', 10, 0, 1, 0), (2, 'B01', 'Iced tea', 10, 0, 1, 0)")
     End Sub

@@ -4,13 +4,7 @@ Public Class SplitBillTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
-    Private ReadOnly previousExport As Object = clsUtilData.POSExportToOtherSystem
     Private transID As Integer
-
-    Public Sub New()
-        ' The front end's link to other systems (none chosen), read when a paid bill completes.
-        clsUtilData.POSExportToOtherSystem = New POSExportDataToOtherSystem.POSExportDataToOtherSystem(db.DbUtil, db.Conn)
-    End Sub
 
     <Fact>
     Public Sub Split_SplitTransactionTo_MovesTheChosenAmountsToANewSplitBill()
@@ -216,7 +210,6 @@ Public Class SplitBillTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        clsUtilData.POSExportToOtherSystem = previousExport
         db.Dispose()
     End Sub
 End Class

@@ -68,8 +68,6 @@ Public Class TableAccessTests
         db.Execute("Update OrderTransactionFront Set TransactionStatusID = 2 Where TransactionID = @p0", transID)
         Dim paid As Data_TransactionDetail = Detail(2)
         paid.IsPaymentComplete = True
-        ' The host's link to the export library (no export system set).
-        FrontUtil.clsUtilData.POSExportToOtherSystem = New POSExportDataToOtherSystem.POSExportDataToOtherSystem(db.DbUtil, db.Conn)
 
         Assert.True(manager.LeaveTableAfterAccess(paid, resultText), resultText)
 
@@ -290,7 +288,6 @@ Public Class TableAccessTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        FrontUtil.clsUtilData.POSExportToOtherSystem = Nothing
         db.Dispose()
     End Sub
 End Class
