@@ -223,7 +223,7 @@ Namespace FrontUtil
         End Function
 
         Public Shared Sub OpenCashDrawer()
-            Throw New NotImplementedException()
+            StandInLog.Write("clsUtilData.OpenCashDrawer", "ComputerID=" & POSComputerID)
         End Sub
 
         Public Shared Function PrintDocumentDefaultPrinter(ByVal printerSettings As System.Drawing.Printing.PrinterSettings) As String

@@ -259,7 +259,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function ProductionProgram_GetDocumentTypeForPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' The shop's pay types that make a stock document (sale or void document type set).
+            Return StubSql.Query(objCnn, "Select TypeID, SaleDocumentTypeID, VoidDocumentTypeID From PayType Where ProductLevelID = @p0 " & _
+                                 "AND (SaleDocumentTypeID Is Not Null OR VoidDocumentTypeID Is Not Null) Order By TypeID", shopID)
         End Function
 
         Public Shared Function ProductionProgram_GetPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable
@@ -329,7 +331,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select StaffID, StaffCode, StaffFirstName, StaffLastName From Staffs Where StaffID = @p0", staffID)
         End Function
 
         Public Shared Function IsPermissionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal permissionItemID As Integer) As Boolean

@@ -887,6 +887,8 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Sub CheckAndReInsertMissingOrderDiscountDetailData()
+            ' Discount rows can only go missing when orders are added after payment (buffet mode).
+            If FrontUtil.clsUtilData.POSBuffet_AddOrderAfterPaidTransaction = 0 Then Return
             Throw New NotImplementedException()
         End Sub
 

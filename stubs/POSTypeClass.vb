@@ -1416,7 +1416,16 @@ Namespace POSTypeClass
     End Class
     Public Class Data_SearchProductDetail
     End Class
+    ''' <summary>One SessionBankAccount row: the takings of a closed session.</summary>
     Public Class Data_SessionAccountInfo
+        Public AccountID As Integer
+        Public AccountShopID As Integer
+        Public SessionID As Integer
+        Public ComputerID As Integer
+        Public SessionDate As Date
+        Public OpenSessionAmount As Decimal
+        Public TotalSaleAmount As Decimal
+        Public AccountStatus As String
     End Class
     Public Class PrintDataListToPrinter_Data
     End Class

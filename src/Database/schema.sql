@@ -1003,6 +1003,15 @@ CREATE TABLE IF NOT EXISTS `PayDetailFront` (
   `ComputerID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- PayType: pay types; SaleDocumentTypeID / VoidDocumentTypeID set for the stock-document pay types of the production program.
+CREATE TABLE IF NOT EXISTS `PayType` (
+  `TypeID` INT NOT NULL DEFAULT 0,
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `SaleDocumentTypeID` INT NULL,
+  `VoidDocumentTypeID` INT NULL,
+  PRIMARY KEY (`TypeID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `PermissionItem` (
   `PermissionItemID` INT NOT NULL DEFAULT 0,
   `PermissionName` VARCHAR(100) NULL,
@@ -1058,8 +1067,8 @@ CREATE TABLE IF NOT EXISTS `ProductLevel` (
   `PrintBillDetailBeforeCheckBill` INT NULL DEFAULT 0,
   `FastFoodAddCustomerDetailForNewTransaction` INT NULL DEFAULT 0,
   `FastFoodType` INT NULL DEFAULT 0,
-  `StartHourForCheckingCloseSession` INT NULL DEFAULT 0,
-  `EndHourForCheckingCloseSession` INT NULL DEFAULT 0,
+  `StartHourForCheckingCloseSession` DATETIME NULL,
+  `EndHourForCheckingCloseSession` DATETIME NULL,
   `ReleaseReserveTime` INT NULL DEFAULT 0,
   `BuffetTime` INT NULL DEFAULT 0,
   PRIMARY KEY (`ProductLevelID`)
@@ -1377,7 +1386,24 @@ CREATE TABLE IF NOT EXISTS `Session` (
   `ProductLevelID` INT NULL DEFAULT 0,
   `SessionDate` DATE NULL,
   `SessionUpdateDate` DATETIME NULL,
+  `OpenSessionDateTime` DATETIME NULL,
+  `OpenStaffID` INT NULL DEFAULT 0,
+  `OpenSessionAmount` DECIMAL(18,4) NULL DEFAULT 0,
   PRIMARY KEY (`SessionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- SessionBankAccount: the account of a closed session's takings, made when the shop has HasBankAccountFeature.
+CREATE TABLE IF NOT EXISTS `SessionBankAccount` (
+  `AccountID` INT NOT NULL AUTO_INCREMENT,
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `SessionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `SessionDate` DATE NULL,
+  `OpenSessionAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalSaleAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `AccountStatus` VARCHAR(20) NULL DEFAULT '0',
+  `CreateDateTime` DATETIME NULL,
+  PRIMARY KEY (`AccountID`, `ShopID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `SessionEndDayDetail` (

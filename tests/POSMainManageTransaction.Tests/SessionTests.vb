@@ -1,0 +1,291 @@
+''' <summary>Cashier sessions (open, amount, close, end of day, current sale, bank accounts) and the cash deposit check, through the public class.</summary>
+Public Class SessionTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly today As Date = clsUtilData.POSCurrentDate
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+        ' The front end's loyalty link (feature off), read at end of day.
+        clsUtilData.POSPTTProperty = New POSManagePTTFeature.POSPTTFeature()
+    End Sub
+
+    <Fact>
+    Public Sub Session_OpenOrGetCurrentSession_OpensWithTheOpeningCashThenFindsIt()
+        Assert.False(AnsweringDialog("frmSessionAmount", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Function() manager.Session_OpenOrGetCurrentSession()))
+        Assert.Equal(0, db.Query("Select * From Session").Rows.Count)
+
+        Assert.True(AnsweringDialog("frmSessionAmount", Sub(f)
+                                                             Control(Of NumericUpDown)(f, "nudAmount").Value = 500
+                                                             Control(Of Button)(f, "btnOK").PerformClick()
+                                                         End Sub, Function() manager.Session_OpenOrGetCurrentSession()))
+        Assert.True(manager.Session_OpenOrGetCurrentSession())
+
+        Dim session As DataRow = db.Query("Select * From Session").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal(1, CInt(session("SessionID")))
+        Assert.Equal(today, CDate(session("SessionDate")))
+        Assert.Equal(500D, CDec(session("OpenSessionAmount")))
+        Assert.Equal(FrontDatabase.StaffID, CInt(session("OpenStaffID")))
+        Assert.True(IsDBNull(session("CloseSessionDateTime")))
+        Assert.Equal(0, CInt(db.Query("Select IsEndDay From SessionEndDayDetail Where SessionDate = @p0", today).Rows(0)(0)))
+        Assert.Equal(1, clsUtilData.POSCurrentSessionID)
+        Assert.Contains(LogLines(), Function(l) l.Contains("OpenCashDrawer"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_CloseCurrentSession_ClosesTheSessionAndMakesItsBankAccount()
+        db.Execute("Update ProductLevel Set HasBankAccountFeature = 1")
+        db.LoadFrontState()
+        OpenSession(500)
+        AddPaidBill(250)
+        db.GrantPermission("POS_CloseSession")
+        Dim resultText As String = ""
+
+        Assert.True(manager.Session_CloseCurrentSession(resultText), resultText)
+
+        Dim session As DataRow = db.Query("Select * From Session").Rows(0)
+        Assert.Equal(FrontDatabase.StaffID, CInt(session("CloseStaffID")))
+        Assert.False(IsDBNull(session("CloseSessionDateTime")))
+        Dim account As DataRow = db.Query("Select * From SessionBankAccount").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal(1, CInt(account("SessionID")))
+        Assert.Equal(500D, CDec(account("OpenSessionAmount")))
+        Assert.Equal(250D, CDec(account("TotalSaleAmount")))
+        Assert.Contains(LogLines(), Function(l) l.Contains("PrintCloseSession") AndAlso l.Contains("SessionID=1"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_EditSessionAmount_ChangesTheOpeningCash()
+        OpenSession(500)
+
+        AnsweringDialog("frmSessionAmount", Sub(f)
+                                                Control(Of NumericUpDown)(f, "nudAmount").Value = 750
+                                                Control(Of Button)(f, "btnOK").PerformClick()
+                                            End Sub, Function()
+                                                         manager.Session_EditSessionAmount()
+                                                         Return True
+                                                     End Function)
+
+        Assert.Equal(750D, CDec(db.Query("Select OpenSessionAmount From Session").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Session_EndCurrentDay_ClosesTheSessionAndEndsTheDay()
+        OpenSession(500)
+        db.GrantPermission("POS_EndDay")
+        Dim resultText As String = ""
+
+        Assert.True(AnsweringDialog("frmPOSConfirm", Sub(f) Control(Of Button)(f, "btnYes").PerformClick(),
+                                    Function() manager.Session_EndCurrentDay(resultText)), resultText)
+
+        Assert.False(IsDBNull(db.Query("Select CloseSessionDateTime From Session").Rows(0)(0)))
+        Dim endDay As DataRow = db.Query("Select * From SessionEndDayDetail Where SessionDate = @p0", today).Rows(0)
+        Assert.Equal(1, CInt(endDay("IsEndDay")))
+        Assert.Equal(FrontDatabase.StaffID, CInt(endDay("EndDayStaffID")))
+        Assert.Equal(FrontDatabase.ComputerID, CInt(endDay("EndDayComputerID")))
+    End Sub
+
+    <Fact>
+    Public Sub Session_EndCurrentDay_IsRefusedWhileAnotherComputerOrABillIsStillOpen()
+        OpenSession(500)
+        db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate) Values(1, 2, 1, @p0)", today)
+        Dim resultText As String = ""
+
+        Assert.False(manager.Session_EndCurrentDay(resultText))
+        Assert.Contains("(POS 2)", resultText)
+
+        db.Execute("Update Session Set CloseSessionDateTime = Now() Where ComputerID = 2")
+        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID, HasOrder) Values(7, 1, 1, @p0, 1, 1)", today)
+        Assert.False(manager.Session_EndCurrentDay(resultText))
+        Assert.Contains("ยังมีรายการที่ยังไม่ได้เก็บเงิน", resultText)
+
+        Assert.True(IsDBNull(db.Query("Select CloseSessionDateTime From Session Where ComputerID = 1").Rows(0)(0)))
+        Assert.Equal(0, CInt(db.Query("Select IsEndDay From SessionEndDayDetail").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Session_AutoCloseEndDay_CreatesAClosedSessionAndEndsThatDay()
+        Dim yesterday As Date = today.AddDays(-1)
+        Dim resultText As String = ""
+
+        Assert.True(manager.Session_AutoCloseEndDay(yesterday, resultText), resultText)
+
+        Dim session As DataRow = db.Query("Select * From Session").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal(yesterday, CDate(session("SessionDate")))
+        Assert.False(IsDBNull(session("CloseSessionDateTime")))
+        Assert.Equal(1, CInt(db.Query("Select IsEndDay From SessionEndDayDetail Where SessionDate = @p0", yesterday).Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Session_DisplayCurrentSale_ShowsTheSessionsBillsAndTotal()
+        OpenSession(500)
+        AddPaidBill(250)
+        AddPaidBill(120)
+        db.GrantPermission("POS_ViewCurrentSaleAndSession")
+        Dim shown As String = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(AnsweringDialog("frmPOSMessage", Sub(f)
+                                                         shown = Control(Of Label)(f, "lblMessage").Text
+                                                         Control(Of Button)(f, "btnOK").PerformClick()
+                                                     End Sub, Function() manager.Session_DisplayCurrentSale(resultText)))
+
+        Assert.Contains("Open amount: 500.00", shown)
+        Assert.Contains("Bills: 2", shown)
+        Assert.Contains("Total sale: 370.00", shown)
+    End Sub
+
+    <Fact>
+    Public Sub Session_SearchSessionBankAccountInfoList_ListsTheShopsAccountsOfTheDatesAndStatus()
+        AddAccount(1, today.AddDays(-3), "1")
+        AddAccount(2, today.AddDays(-1), "0")
+        AddAccount(3, today, "1")
+
+        Dim found = manager.Session_SearchSessionBankAccountInfoList(today.AddDays(-3), today.AddDays(-1), "")
+        Assert.Equal({1, 2}, found.Select(Function(a) a.AccountID).ToArray())
+        found = manager.Session_SearchSessionBankAccountInfoList(today.AddDays(-3), today, "1")
+        Assert.Equal({1, 3}, found.Select(Function(a) a.AccountID).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Session_GetSessionBankAccountInfo_ReadsTheAccount()
+        AddAccount(4, today, "0")
+
+        Dim info As Data_SessionAccountInfo = manager.Session_GetSessionBankAccountInfo(4, FrontDatabase.ShopID)
+
+        Assert.Equal(4, info.SessionID)
+        Assert.Equal(today, info.SessionDate)
+        Assert.Equal(400D, info.TotalSaleAmount)
+        Assert.Null(manager.Session_GetSessionBankAccountInfo(5, FrontDatabase.ShopID))
+    End Sub
+
+    <Fact>
+    Public Sub Session_PrintSessionAccountInformation_PrintsTheAccountItReads()
+        AddAccount(6, today, "0")
+        Dim info As Data_SessionAccountInfo = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(manager.Session_PrintSessionAccountInformation(6, FrontDatabase.ShopID, FrontDatabase.StaffID, info, resultText), resultText)
+
+        Assert.Equal(600D, info.TotalSaleAmount)
+        Assert.Contains(LogLines(), Function(l) l.Contains("PrintSessionAccountInformation") AndAlso l.Contains("AccountID=6") AndAlso l.Contains("PrintStaffID=1"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_PrintSessionAccountInformation_PrintsTheAccountGiven()
+        Dim info As New Data_SessionAccountInfo With {.AccountID = 8, .AccountShopID = FrontDatabase.ShopID, .SessionID = 8, .TotalSaleAmount = 800}
+        Dim resultText As String = ""
+
+        Assert.True(manager.Session_PrintSessionAccountInformation(FrontDatabase.StaffID, info, resultText), resultText)
+
+        Assert.Contains(LogLines(), Function(l) l.Contains("PrintSessionAccountInformation") AndAlso l.Contains("AccountID=8") AndAlso l.Contains("TotalSaleAmount=800"))
+    End Sub
+
+    <Fact>
+    Public Sub DepositCash_CheckForDepositCash_AsksOnlyAboveTheLimitAndMovesTheDeposit()
+        SetDepositCash(3000, 2000)
+        Assert.False(DepositDialogShown())
+        SetDepositCash(3000, 3000)
+        Assert.False(DepositDialogShown())
+        Assert.Equal(3000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
+
+        SetDepositCash(3000, 5000)
+        Assert.True(AnsweringDialog("frmDepositCash", Sub(f)
+                                                          Control(Of TextBox)(f, "txtDepositAmount").Text = "3000"
+                                                          Control(Of Button)(f, "xcmdOk").PerformClick()
+                                                      End Sub, AddressOf CheckForDepositCash))
+        Assert.Equal(2000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
+        Assert.Equal(3000D, clsUtilData.POSDepositCashSetting.CurrentDepositAmount)
+    End Sub
+
+    <Fact>
+    Public Sub DepositCash_CheckForDepositCash_CancelCountsASkip()
+        SetDepositCash(3000, 5000)
+
+        Assert.True(DepositDialogShown())
+
+        Assert.Equal(1, CInt(db.Query("Select SkipNumber From DepositSkipTransaction Where ComputerID = @p0", FrontDatabase.ComputerID).Rows(0)(0)))
+        Assert.Equal(5000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
+        Assert.Equal(0D, clsUtilData.POSDepositCashSetting.CurrentDepositAmount)
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    ''' <summary>An open session 1 of this computer today, as the front end holds it.</summary>
+    Private Sub OpenSession(ByVal amount As Decimal)
+        db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate, OpenSessionDateTime, OpenStaffID, OpenSessionAmount) Values(1, @p0, @p1, @p2, Now(), @p3, @p4)",
+                   FrontDatabase.ComputerID, FrontDatabase.ShopID, today, FrontDatabase.StaffID, amount)
+        db.Execute("Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, IsEndDay) Values(@p0, @p1, 0)", today, FrontDatabase.ShopID)
+        clsUtilData.POSCurrentSessionID = 1
+        clsUtilData.POSCurrentSessionDate = today
+    End Sub
+
+    ''' <summary>A bill paid in session 1 on this computer, already moved to the real table.</summary>
+    Private Sub AddPaidBill(ByVal paid As Decimal)
+        db.Execute("Insert Into OrderTransaction(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID, ReceiptID, ReceiptPayPrice, SessionID, CloseComputerID) " &
+                   "Values(@p0, @p1, @p2, @p3, 2, @p0, @p4, 1, @p1)",
+                   CInt(db.Query("Select Count(*) + 1 From OrderTransaction").Rows(0)(0)), FrontDatabase.ComputerID, FrontDatabase.ShopID, today, paid)
+    End Sub
+
+    Private Sub AddAccount(ByVal sessionID As Integer, ByVal sessionDate As Date, ByVal status As String)
+        db.Execute("Insert Into SessionBankAccount(AccountID, ShopID, SessionID, ComputerID, SessionDate, OpenSessionAmount, TotalSaleAmount, AccountStatus) Values(@p0, @p1, @p0, @p2, @p3, 0, @p4, @p5)",
+                   sessionID, FrontDatabase.ShopID, FrontDatabase.ComputerID, sessionDate, sessionID * 100, status)
+    End Sub
+
+    Private Shared Sub SetDepositCash(ByVal limit As Decimal, ByVal cashSale As Decimal)
+        clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data With {.HasDepositCashFeature = True, .DepositAmount = limit, .CurrentCashSaleAmount = cashSale}
+    End Sub
+
+    Private Function CheckForDepositCash() As Boolean
+        manager.DepositCash_CheckForDepositCash()
+        Return True
+    End Function
+
+    ''' <summary>Runs the deposit check; True when it opened frmDepositCash (then cancelled).</summary>
+    Private Function DepositDialogShown() As Boolean
+        Dim shown As Boolean
+        AnsweringDialog("frmDepositCash", Sub(f)
+                                              shown = True
+                                              Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                          End Sub, AddressOf CheckForDepositCash)
+        Return shown
+    End Function
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms
+                                           If f.Name = formName Then
+                                               timer.Stop()
+                                               answer(f)
+                                               Exit For
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            Return callWithDialog()
+        End Using
+    End Function
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Function LogLines() As String()
+        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        clsUtilData.POSPTTProperty = Nothing
+        clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data()
+        clsUtilData.POSCurrentSessionID = 0
+        clsUtilData.POSCurrentSessionDate = Nothing
+        If File.Exists(logPath) Then File.Delete(logPath)
+        db.Dispose()
+    End Sub
+End Class
