@@ -552,8 +552,9 @@ Partial Public Class POSMainManageTransaction
                                              ByRef hasUpdateData As Boolean, _
                                              ByRef resultText As String) As Boolean
 
+        Dim authorizeStaffID As Integer
         If TransactionModule.CanUseThisFunction(clsVariable, transDetail, ManageOrderOperation.ManageOtherIncome, _
-                                                clsUtilData.POSStaffData.iStaffID, resultText) = False Then
+                                                authorizeStaffID, resultText) = False Then
             Return False
         End If
 

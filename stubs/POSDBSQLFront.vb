@@ -431,8 +431,15 @@ Namespace POSDBSQLFront
                                  "Where p.ProductCode = @p0 AND p.Deleted = 0", productCode, saleMode, saleDate.Date)
         End Function
 
+        ''' <summary>
+        ''' The products (not deleted) whose code is searchCode or whose name starts with it; with searchByPartial,
+        ''' whose code or name holds it anywhere. The other arguments narrow nothing here.
+        ''' </summary>
         Public Shared Function SearchProductByCodeAndName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal searchCode As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal searchFlag As Boolean, ByVal searchMode As Integer, ByVal searchFilter As String, ByVal searchText As String, ByVal searchByPartial As Boolean) As DataTable
-            Throw New NotImplementedException()
+            If searchByPartial Then
+                Return StubSql.Query(objCnn, "Select * From Products Where Deleted = 0 AND (ProductCode Like @p0 OR ProductName Like @p0) Order By ProductCode", "%" & searchCode & "%")
+            End If
+            Return StubSql.Query(objCnn, "Select * From Products Where Deleted = 0 AND (ProductCode = @p0 OR ProductName Like @p1) Order By ProductCode", searchCode, searchCode & "%")
         End Function
 
     End Class

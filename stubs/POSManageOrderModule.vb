@@ -867,6 +867,7 @@ Namespace POSManageOrderModule
                 End If
             Next
             transDetail.TransactionSummary.fGrandTotalPrice = transDetail.TransactionSummary.fSubTotalPrice
+            LoadOtherIncome(transDetail)
         End Sub
 
         Public Function RefreshDepositTransactionOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal splitNo As Integer,
@@ -960,9 +961,49 @@ Namespace POSManageOrderModule
             Throw New NotImplementedException()
         End Function
 
+        ''' <summary>
+        ''' The bill's own other incomes (OtherIncomeDetailFront rows) in frmOtherIncome, where a new one or the
+        ''' selected one is saved by name and amount; the bill's OtherIncome is then their sum. hasUpdateData
+        ''' tells whether one was saved.
+        ''' </summary>
         Public Function OtherIncome_AddEditManualOtherIncome(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef hasUpdateData As Boolean, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Using dlg As New frmOtherIncome(Me, transDetail)
+                dlg.ShowDialog()
+                hasUpdateData = dlg.HasSaved
+            End Using
+            If hasUpdateData Then
+                StubSql.Execute(_conn, "Update OrderTransactionFront Set OtherIncome = (Select Coalesce(Sum(IncomeAmount), 0) From OtherIncomeDetailFront " & _
+                                "Where TransactionID = @p0 AND ComputerID = @p1) Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID)
+            End If
+            LoadOtherIncome(transDetail)
+            resultText = ""
+            Return True
         End Function
+
+        Friend Function ListOtherIncome(ByVal transDetail As POSTypeClass.Data_TransactionDetail) As DataTable
+            Return StubSql.Query(_conn, "Select IncomeID, IncomeName, IncomeAmount From OtherIncomeDetailFront Where TransactionID = @p0 AND ComputerID = @p1 " & _
+                                 "Order By IncomeID", transDetail.TransactionID, transDetail.ComputerID)
+        End Function
+
+        ''' <summary>Adds the other income (incomeID 0) or changes the one of incomeID.</summary>
+        Friend Sub SaveOtherIncome(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal incomeID As Integer, ByVal incomeName As String, ByVal amount As Decimal)
+            If incomeID = 0 Then
+                StubSql.Execute(_conn, "Insert Into OtherIncomeDetailFront(TransactionID, ComputerID, IncomeName, IncomeAmount, StaffID, UpdateDate) Values(@p0, @p1, @p2, @p3, @p4, Now())", _
+                                transDetail.TransactionID, transDetail.ComputerID, incomeName, amount, FrontUtil.clsUtilData.POSStaffData.iStaffID)
+            Else
+                StubSql.Execute(_conn, "Update OtherIncomeDetailFront Set IncomeName = @p1, IncomeAmount = @p2, StaffID = @p3, UpdateDate = Now() Where IncomeID = @p0", _
+                                incomeID, incomeName, amount, FrontUtil.clsUtilData.POSStaffData.iStaffID)
+            End If
+        End Sub
+
+        Private Sub LoadOtherIncome(ByVal transDetail As POSTypeClass.Data_TransactionDetail)
+            transDetail.OtherIncomeList = New List(Of POSTypeClass.Data_OtherIncome)()
+            transDetail.TransactionSummary.fOtherIncomeSummary = 0
+            For Each row As DataRow In ListOtherIncome(transDetail).Rows
+                transDetail.OtherIncomeList.Add(New POSTypeClass.Data_OtherIncome With {.IncomeID = CInt(row("IncomeID"))})
+                transDetail.TransactionSummary.fOtherIncomeSummary += CDec(row("IncomeAmount"))
+            Next
+        End Sub
 
         Public Function OtherIncome_AddOrUpdateOtherIncomeFromList(ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                                    ByVal addOtherIncomeList As List(Of POSTypeClass.Data_AddEditOtherIncome),
@@ -1107,6 +1148,69 @@ Namespace POSManageOrderModule
         End Function
 
 #End Region
+
+    End Class
+
+    ''' <summary>
+    ''' The other-income dialog of a bill: its other incomes (lstIncome; choosing one puts it in the boxes), the
+    ''' name (txtIncomeName) and amount (txtAmount, above 0) saved by btnSave as the chosen one or a new one, and btnClose.
+    ''' </summary>
+    Friend Class frmOtherIncome
+        Inherits Form
+
+        Friend WithEvents lstIncome As ListBox
+        Friend WithEvents txtIncomeName As TextBox
+        Friend WithEvents txtAmount As TextBox
+        Friend WithEvents btnSave As Button
+        Friend WithEvents btnClose As Button
+        Private ReadOnly _orders As POSManageOrderModule
+        Private ReadOnly _transDetail As POSTypeClass.Data_TransactionDetail
+        Private _incomes As DataTable
+        Public HasSaved As Boolean
+
+        Public Sub New(ByVal orders As POSManageOrderModule, ByVal transDetail As POSTypeClass.Data_TransactionDetail)
+            _orders = orders
+            _transDetail = transDetail
+            Me.Name = "frmOtherIncome"
+            Me.Text = "Other income"
+            Me.FormBorderStyle = FormBorderStyle.FixedDialog
+            Me.StartPosition = FormStartPosition.CenterScreen
+            Me.ShowInTaskbar = False
+            Me.ClientSize = New Size(420, 300)
+            lstIncome = New ListBox() With {.Name = "lstIncome", .Location = New Point(12, 12), .Size = New Size(396, 180)}
+            txtIncomeName = New TextBox() With {.Name = "txtIncomeName", .Location = New Point(12, 204), .Size = New Size(266, 24)}
+            txtAmount = New TextBox() With {.Name = "txtAmount", .Location = New Point(288, 204), .Size = New Size(120, 24)}
+            btnSave = New Button() With {.Name = "btnSave", .Text = "Save", .Location = New Point(222, 256), .Size = New Size(90, 32)}
+            btnClose = New Button() With {.Name = "btnClose", .Text = "Close", .DialogResult = DialogResult.OK, .Location = New Point(318, 256), .Size = New Size(90, 32)}
+            Me.Controls.AddRange(New Control() {lstIncome, txtIncomeName, txtAmount, btnSave, btnClose})
+            Me.CancelButton = btnClose
+            ShowIncomes()
+        End Sub
+
+        Private Sub ShowIncomes()
+            _incomes = _orders.ListOtherIncome(_transDetail)
+            lstIncome.Items.Clear()
+            For Each row As DataRow In _incomes.Rows
+                lstIncome.Items.Add(row("IncomeName").ToString() & "  " & CDec(row("IncomeAmount")).ToString("#,##0.00"))
+            Next
+        End Sub
+
+        Private Sub lstIncome_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstIncome.SelectedIndexChanged
+            If lstIncome.SelectedIndex < 0 Then Return
+            txtIncomeName.Text = _incomes.Rows(lstIncome.SelectedIndex)("IncomeName").ToString()
+            txtAmount.Text = CDec(_incomes.Rows(lstIncome.SelectedIndex)("IncomeAmount")).ToString("0.##")
+        End Sub
+
+        Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
+            Dim amount As Decimal
+            If txtIncomeName.Text.Trim() = "" OrElse Not Decimal.TryParse(txtAmount.Text, amount) OrElse amount <= 0 Then Return
+            Dim incomeID As Integer = If(lstIncome.SelectedIndex < 0, 0, CInt(_incomes.Rows(lstIncome.SelectedIndex)("IncomeID")))
+            _orders.SaveOtherIncome(_transDetail, incomeID, txtIncomeName.Text.Trim(), amount)
+            HasSaved = True
+            txtIncomeName.Text = ""
+            txtAmount.Text = ""
+            ShowIncomes()
+        End Sub
 
     End Class
 

@@ -1406,7 +1406,16 @@ Namespace POSTypeClass
     End Class
     Public Class Data_DisplayColumnAndValue
     End Class
+    ''' <summary>One line of a paid bill as shown: an order (product, amount, total price) or, with bIsPayment, a payment.</summary>
     Public Class Data_PaidOrderDetail
+        Public bIsPayment As Boolean
+        Public iOrderDetailID As Integer
+        Public iProductID As Integer
+        Public szProductName As String = ""
+        Public fAmount As Decimal
+        Public fTotalPrice As Decimal
+        Public iPayTypeID As Integer
+        Public fPayPrice As Decimal
     End Class
     Public Class Data_PaidTransactionDetail
     End Class

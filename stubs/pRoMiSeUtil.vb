@@ -76,16 +76,28 @@ Namespace pRoMiSeUtil
             Throw New NotImplementedException()
         End Function
 
+        ''' <summary>
+        ''' The barcode text of a receipt: closing computer (3 digits), document type (2), receipt year (4), receipt
+        ''' month (2) and the receipt number (the digits left), as GetDataFromStringForPrintDepositDeliveryBarCode reads it.
+        ''' </summary>
         Public Shared Function CreateStringForPrintDepositDeliveryBarCode(ByVal closeComputerID As Integer, ByVal docType As Integer,
                                                                           ByVal receiptYear As String, ByVal receiptMonth As Integer,
                                                                           ByVal receiptID As Integer) As String
-            Throw New NotImplementedException()
+            Return closeComputerID.ToString("000") & docType.ToString("00") & receiptYear.Trim().PadLeft(4, "0"c) & receiptMonth.ToString("00") & receiptID
         End Function
 
-        Public Shared Function GetDataFromStringForPrintDepositDeliveryBarCode(ByVal barCodeString As String, ByRef orderNo As Integer,
-                                                                               ByRef balcony As Integer, ByRef refDate As Integer,
-                                                                               ByRef shopID As Integer, ByRef refMonth As Integer) As Boolean
-            Throw New NotImplementedException()
+        ''' <summary>The parts of a receipt barcode text (see CreateStringForPrintDepositDeliveryBarCode); False when it has not that form.</summary>
+        Public Shared Function GetDataFromStringForPrintDepositDeliveryBarCode(ByVal barCodeString As String, ByRef closeComputerID As Integer,
+                                                                               ByRef docType As Integer, ByRef receiptYear As Integer,
+                                                                               ByRef receiptMonth As Integer, ByRef receiptID As Integer) As Boolean
+            Dim text As String = If(barCodeString, "").Trim()
+            If text.Length < 12 OrElse text.Length > 20 OrElse Not text.All(Function(c) Char.IsDigit(c)) Then Return False
+            closeComputerID = CInt(text.Substring(0, 3))
+            docType = CInt(text.Substring(3, 2))
+            receiptYear = CInt(text.Substring(5, 4))
+            receiptMonth = CInt(text.Substring(9, 2))
+            receiptID = CInt(text.Substring(11))
+            Return True
         End Function
 
         Public Shared Function CreateTransKeyForSyncLog(ByVal transID As Integer, ByVal transComID As Integer) As String

@@ -1,5 +1,19 @@
 -- Schema for the POSMainManageTransaction SQL in src/*.vb (MariaDB 10.11): every table and column it reads or writes.
 
+CREATE TABLE IF NOT EXISTS `CashInOutDetail` (
+  `CashInOutID` INT NOT NULL AUTO_INCREMENT,
+  `CashType` INT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `SessionID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `CashAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `Note` VARCHAR(255) NULL,
+  `StaffID` INT NULL DEFAULT 0,
+  `InsertDateTime` DATETIME NULL,
+  PRIMARY KEY (`CashInOutID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `ComputerAccess` (
   `ProductLevelID` INT NULL DEFAULT 0,
   `StockToInvID` INT NULL DEFAULT 0
@@ -973,6 +987,17 @@ CREATE TABLE IF NOT EXISTS `OrderUnSelectComponent` (
   `OrderDetailID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE IF NOT EXISTS `OtherIncomeDetailFront` (
+  `IncomeID` INT NOT NULL AUTO_INCREMENT,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `IncomeName` VARCHAR(100) NULL,
+  `IncomeAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  PRIMARY KEY (`IncomeID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `PayByVoucherFront` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
@@ -1000,7 +1025,10 @@ CREATE TABLE IF NOT EXISTS `PayDetailFromTabletLink` (
 
 CREATE TABLE IF NOT EXISTS `PayDetailFront` (
   `TransactionID` INT NULL DEFAULT 0,
-  `ComputerID` INT NULL DEFAULT 0
+  `ComputerID` INT NULL DEFAULT 0,
+  `PayDetailID` INT NULL DEFAULT 0,
+  `PayTypeID` INT NULL DEFAULT 0,
+  `PayPrice` DECIMAL(18,4) NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `PermissionItem` (
