@@ -375,7 +375,8 @@ Partial Public Class POSMainManageTransaction
         Return AddOtherProduct(addSaleMode, currentSplitNo, addSeatID, 0, transDetail, resultText)
     End Function
     Public Function AddOtherProduct(ByVal addSaleMode As Integer, ByVal currentSplitNo As Integer, ByVal addSeatID As Integer, ByVal addOrderGroupID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-        If TransactionModule.CanUseThisFunction(clsVariable, transDetail, ManageOrderOperation.AddOtherProduct, clsUtilData.POSStaffData.iStaffID, resultText) = False Then Return False
+        Dim authorizeStaffID As Integer
+        If TransactionModule.CanUseThisFunction(clsVariable, transDetail, ManageOrderOperation.AddOtherProduct, authorizeStaffID, resultText) = False Then Return False
         ' Sale mode, split, seat and order group come from the caller. The product itself is
         ' chosen inside the order manager.
         Return clsVariable.clsManageOrder.AddOtherProductInTransaction(currentSplitNo, addSeatID, addOrderGroupID, addSaleMode, transDetail, resultText)
