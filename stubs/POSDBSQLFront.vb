@@ -70,7 +70,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function CopyTransactionToNewTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal newTransID As Integer, ByVal newTransComID As Integer, ByVal staffID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal shopID As Integer, ByVal memberID As Integer, ByVal transactionName As String, ByVal noOfCustomer As Integer, ByVal transactionStatus As Integer, ByVal copyOrderDetail As Boolean, ByVal copyPayDetail As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' A new closed bill (OrderTransaction) with the values given and the source bill's document type and table.
+            If copyOrderDetail OrElse copyPayDetail Then Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into OrderTransaction(TransactionID, ComputerID, OpenStaffID, SaleMode, SaleDate, OpenTime, ShopID, MemberDiscountID, " & _
+                                   "TransactionName, NoCustomer, NoCustomerWhenOpen, TransactionStatusID, DocType, TableID) Select @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, " & _
+                                   "@p11, @p12, DocType, TableID From OrderTransaction Where TransactionID = @p0 AND ComputerID = @p1", fromTransID, fromTransComID, newTransID, _
+                                   newTransComID, staffID, saleMode, saleDate.Date, StubSql.FromSqlLiteral(openTime), shopID, memberID, transactionName, noOfCustomer, transactionStatus)
         End Function
 
         Public Shared Function CreateAndUpdateBillDetailReferenceNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal shopID As Integer, ByVal saleDate As String) As Integer
@@ -78,7 +83,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function DeleteChangeTransactionOrderLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Delete From ChangeTransactionLinkFront Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
         End Function
 
         Public Shared Function GetAllBuffetProductAmountInOrder(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal productCategoryList As String) As Decimal
@@ -115,7 +120,14 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCurrentOrderDetailFromCompleteTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable
-            Throw New NotImplementedException()
+            ' GetCurrentOrderDetail (all lines) for a closed bill, from the real tables.
+            If orderIDList.Trim() <> "" Then Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select od.*, od.OrderDetailID As OrderID, IfNull(p.ProductCode, '') As ProductCode, Coalesce(p.ProductName, od.OtherFoodName, '') As ProductName, " & _
+                "Coalesce((Select Min(l.OrderLinkID) From OrderProductSetLinkDetail l Where l.TransactionID = od.TransactionID AND l.ComputerID = od.ComputerID " & _
+                "AND l.OrderDetailID = od.OrderDetailID), (Select Min(c.CommentForOrderID) From OrderCommentLink c Where c.TransactionID = od.TransactionID " & _
+                "AND c.ComputerID = od.ComputerID AND c.OrderDetailID = od.OrderDetailID), 0) As OrderLinkID " & _
+                "From OrderDetail od Left Join Products p On p.ProductID = od.ProductID Where od.TransactionID = @p0 AND od.ComputerID = @p1 " & _
+                "Order By od.OrderDetailID" & If(displayOrderAtEndOfList, "", " DESC"), transID, transComID)
         End Function
 
         Public Shared Function GetCurrentTransactionIDComputerID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal transactionStatusList As String, ByVal shopID As Integer) As DataTable
@@ -211,7 +223,10 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertChangeTransactionLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal changeReason As String, ByVal shopID As Integer, ByVal saleDate As String, ByVal changeDateTime As Date) As Integer
-            Throw New NotImplementedException()
+            ' The open bill (to) takes products changed from the closed receipt (from).
+            Return StubSql.Execute(objCnn, "Insert Into ChangeTransactionLinkFront(TransactionID, ComputerID, FromTransactionID, FromComputerID, ChangeReason, ShopID, " & _
+                                   "SaleDate, ChangeDateTime) Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)", toTransID, toTransComID, fromTransID, fromTransComID, _
+                                   changeReason, shopID, StubSql.FromSqlLiteral(saleDate), changeDateTime)
         End Function
 
         Public Shared Function IsDeliveryTransactionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Boolean
@@ -347,7 +362,10 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertCreateTransactionFromVoidHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal newTransID As Integer, ByVal newTransComID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal createDateTime As Date, ByVal frontFunctionID As Integer, ByVal transactionStatus As Integer, ByVal note As String) As Integer
-            Throw New NotImplementedException()
+            ' The bill (trans) made from another bill (newTrans: the voided receipt, or the back-sale dummy).
+            Return StubSql.Execute(objCnn, "Insert Into HistoryOfCreateTransactionFromVoid(TransactionID, ComputerID, FromTransactionID, FromComputerID, CreateStaffID, " & _
+                                   "CreateComputerID, CreateDateTime, FrontFunctionID, TransactionStatusID, Note) Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9)", _
+                                   transID, transComID, newTransID, newTransComID, staffID, computerID, createDateTime, frontFunctionID, transactionStatus, note)
         End Function
 
         Public Shared Function InsertFeatureOnComputerHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal actionDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer

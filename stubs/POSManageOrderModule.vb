@@ -172,7 +172,31 @@ Namespace POSManageOrderModule
         Public Function CloneOrderFromOtherTransaction(ByVal fromTransactionID As Integer, ByVal fromComputerID As Integer, ByVal isBackSale As Boolean,
                                                        ByVal staffID As Integer, ByVal currentDateTime As String,
                                                        ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The lines of the closed bill (OrderDetail) that are neither void nor cancelled become the open bill's lines under
+            ' their numbers, already sent (the kitchen made them) at currentDateTime by staffID; a back sale takes the bill's sale date.
+            Dim dt As DataTable = StubSql.Query(_conn, "Select * From OrderDetail Where TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID Not In (3, 4) " & _
+                                                "Order By OrderDetailID", fromTransactionID, fromComputerID)
+            For Each row As DataRow In dt.Rows
+                row("TransactionID") = transDetail.TransactionID
+                row("ComputerID") = transDetail.ComputerID
+                row("OrderTableID") = transDetail.TableID
+                row("OrderStatusID") = POSTypeClass.OrderStatus.SendToKitchen
+                row("SubmitOrderDateTime") = CDate(StubSql.FromSqlLiteral(currentDateTime))
+                row("OrderStaffID") = staffID
+                row("OrderComputerID") = FrontUtil.clsUtilData.POSComputerID
+                row("LastTransactionID") = fromTransactionID
+                row("LastComputerID") = fromComputerID
+                InsertOrderRow(row)
+            Next
+            If isBackSale Then
+                StubSql.Execute(_conn, "Update OrderTransactionFront Set SaleDate = (Select SaleDate From OrderTransaction Where TransactionID = @p2 AND ComputerID = @p3) " & _
+                                "Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID, fromTransactionID, fromComputerID)
+                transDetail.SaleDate = POSDBSQLFront.POSManageTransaction.GetTransactionSaleDate(_dbUtil, _conn, transDetail.TransactionID, transDetail.ComputerID)
+            End If
+            UpdateHasOrder(transDetail)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function CopyOrderToNewOrderDetailFront(ByVal fromTransactionID As Integer, ByVal fromComputerID As Integer, ByVal orderID As Integer,
@@ -187,6 +211,9 @@ Namespace POSManageOrderModule
             ' remembering the bill it came from (LastTransactionID), and the move in HistoryOfMoveOrderDetail.
             Dim dt As DataTable = StubSql.Query(_conn, "Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
                                                 fromTransactionID, fromComputerID, orderID)
+            ' A closed bill's line (a change of product from a receipt) is in the real table.
+            If dt.Rows.Count = 0 Then dt = StubSql.Query(_conn, "Select * From OrderDetail Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                         fromTransactionID, fromComputerID, orderID)
             If dt.Rows.Count = 0 Then
                 resultText = "This order is not found."
                 Return False

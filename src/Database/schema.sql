@@ -1,5 +1,17 @@
 -- Schema for the POSMainManageTransaction SQL in src/*.vb (MariaDB 10.11): every table and column it reads or writes.
 
+CREATE TABLE IF NOT EXISTS `ChangeTransactionLinkFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `FromTransactionID` INT NOT NULL DEFAULT 0,
+  `FromComputerID` INT NOT NULL DEFAULT 0,
+  `ChangeReason` TEXT NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `ChangeDateTime` DATETIME NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `ComputerAccess` (
   `ProductLevelID` INT NULL DEFAULT 0,
   `StockToInvID` INT NULL DEFAULT 0
@@ -304,6 +316,19 @@ CREATE TABLE IF NOT EXISTS `HistoryOfChangeDetailSubmitOrder` (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- HistoryOfMoveOrderDetail: only locked in src; rows come from POSDBSQLFront InsertMoveOrderHistory, columns follow its arguments.
+CREATE TABLE IF NOT EXISTS `HistoryOfCreateTransactionFromVoid` (
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `FromTransactionID` INT NULL DEFAULT 0,
+  `FromComputerID` INT NULL DEFAULT 0,
+  `CreateStaffID` INT NULL DEFAULT 0,
+  `CreateComputerID` INT NULL DEFAULT 0,
+  `CreateDateTime` DATETIME NULL,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `TransactionStatusID` INT NULL DEFAULT 0,
+  `Note` TEXT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `HistoryOfMoveOrderDetail` (
   `FromTransactionID` INT NULL DEFAULT 0,
   `FromComputerID` INT NULL DEFAULT 0,
@@ -592,6 +617,9 @@ CREATE TABLE IF NOT EXISTS `OrderCommentLinkFront` (
   PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`, `CommentForOrderID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- OrderCommentLink: the real table the comment links of a closed transaction are transferred to.
+CREATE TABLE IF NOT EXISTS `OrderCommentLink` LIKE `OrderCommentLinkFront`;
+
 CREATE TABLE IF NOT EXISTS `OrderDetailFront` (
   `OrderDetailID` INT NOT NULL DEFAULT 0,
   `TransactionID` INT NOT NULL DEFAULT 0,
@@ -703,6 +731,9 @@ CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetailFront` (
   `SetGroupNo` INT NULL DEFAULT 0,
   PRIMARY KEY (`OrderDetailID`, `TransactionID`, `ComputerID`, `OrderLinkID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderProductSetLinkDetail: the real table the set links of a closed transaction are transferred to.
+CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetail` LIKE `OrderProductSetLinkDetailFront`;
 
 CREATE TABLE IF NOT EXISTS `OrderPromotionDiscountDetailFront` (
   `TransactionID` INT NULL DEFAULT 0,
@@ -1366,6 +1397,7 @@ CREATE TABLE IF NOT EXISTS `SaleModeProperty` (
   `PrefixQueue` VARCHAR(20) NULL,
   `AutoCloseTransactionAfterPaid` INT NULL DEFAULT 0,
   `ServiceChargePercent` DECIMAL(18,4) NULL,
+  `PrintReceiptCopyToPrinter` VARCHAR(255) NULL,
   PRIMARY KEY (`ShopID`, `SaleMode`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
