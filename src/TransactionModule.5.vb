@@ -219,11 +219,13 @@ Partial Module TransactionModule
         If RefreshTransactionDetail(clsVariable, transID, transComID, objTrans, 0, resultText) = False Then Return False
         Dim r As Data_POSAuthorize = POSFrontAuthorizeAndMessage.ReturnReasonData(printBillReasonText, printBillReasonID)
         Dim printResult As New List(Of PrintReceiptOrder_Data)
-        ' A print failure is only logged with the transaction and computer IDs.
+        ' A print failure is logged with the transaction and computer IDs.
         If PrintBillDetailProcess(clsVariable, objTrans, False, r, PrintBillFrom.PrintManager, False, False, printResult, 0, resultText) = False Then
             Dim errorText As String = "Error From Print Bill Detail From Print Manager TransactionID = " & transID & ", ComputerID = " & transComID & ": " & resultText
             POSDBSQLFront.POSUtilSQL.InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, errorText)
+            Return False
         End If
+        Return True
     End Function
 
 #End Region

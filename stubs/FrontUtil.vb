@@ -227,7 +227,9 @@ Namespace FrontUtil
         End Sub
 
         Public Shared Function PrintDocumentDefaultPrinter(ByVal printerSettings As System.Drawing.Printing.PrinterSettings) As String
-            Throw New NotImplementedException()
+            ' Points the settings at the machine's default printer and gives its name.
+            printerSettings.PrinterName = New System.Drawing.Printing.PrinterSettings().PrinterName
+            Return printerSettings.PrinterName
         End Function
 
         Public Shared Sub RefreshCurrentDepositCashAmount(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection)

@@ -9,7 +9,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetPrinter(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal printerID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From Printers Where PrinterID = @p0", printerID)
         End Function
 
         Public Shared Function GetServerCurrentDateTime(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection) As DateTime
@@ -74,7 +74,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function CreateAndUpdateBillDetailReferenceNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal shopID As Integer, ByVal saleDate As String) As Integer
-            Throw New NotImplementedException()
+            ' The shop's next bill-detail reference number of the sale date (front and real bills), kept on the transaction.
+            Dim nextNo As Integer = CInt(StubSql.Query(objCnn, "Select IfNull(Max(n), 0) + 1 From (Select BillDetailReferenceNo As n From OrderTransactionFront " & _
+                "Where ShopID = @p0 AND SaleDate = @p1 Union All Select BillDetailReferenceNo From OrderTransaction Where ShopID = @p0 AND SaleDate = @p1) t", _
+                shopID, StubSql.FromSqlLiteral(saleDate)).Rows(0)(0))
+            StubSql.Execute(objCnn, "Update OrderTransactionFront Set BillDetailReferenceNo = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, nextNo)
+            Return nextNo
         End Function
 
         Public Shared Function DeleteChangeTransactionOrderLink(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
@@ -284,7 +289,10 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateNoPrintBillDetailInOrderTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal noPrintBillDetail As Integer, ByVal printBillDetailStatus As Integer, ByVal printBillDetailDateTime As String, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' printBillDetailStatus goes to CallForCheckBill: 99 marks a call for the bill as answered (calls count while 0 < value < 99).
+            Return StubSql.Execute(objCnn, "Update " & If(isFrontTable, "OrderTransactionFront", "OrderTransaction") & " Set NoPrintBillDetail = @p2, " & _
+                                   "CallForCheckBill = @p3, PrintBillDetailDateTime = @p4 Where TransactionID = @p0 AND ComputerID = @p1", _
+                                   transID, transComID, noPrintBillDetail, printBillDetailStatus, StubSql.FromSqlLiteral(printBillDetailDateTime))
         End Function
 
         Public Shared Function UpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal queueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
@@ -329,7 +337,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From Staffs Where StaffID = @p0", staffID)
         End Function
 
         Public Shared Function IsPermissionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal permissionItemID As Integer) As Boolean
@@ -390,7 +398,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertReasonOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal reasonIDList() As Integer, ByVal frontFunctionID As Integer, ByVal reasonDateTime As Date) As Integer
-            Throw New NotImplementedException()
+            ' One row for each reason chosen from the reason list.
+            For Each reasonID As Integer In reasonIDList
+                StubSql.Execute(objCnn, "Insert Into ReasonOrderDetail(TransactionID, ComputerID, ReasonID, StaffID, FrontFunctionID, ReasonDateTime) " & _
+                                "Values(@p0, @p1, @p2, @p3, @p4, @p5)", transID, transComID, reasonID, staffID, frontFunctionID, reasonDateTime)
+            Next
+            Return reasonIDList.Length
         End Function
 
     End Class

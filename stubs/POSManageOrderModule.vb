@@ -875,7 +875,15 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function GetDisplaySummaryPriceList(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal isFullList As Boolean) As List(Of POSTypeClass.Data_DisplayColumnAndValue)
-            Throw New NotImplementedException()
+            ' The bill's price lines from its totals (RefreshTransactionOrderAndDiscountDetail); the short list leaves out zero lines.
+            Dim summary As POSTypeClass.Data_TransactionSummary = transDetail.TransactionSummary
+            Dim result As New List(Of POSTypeClass.Data_DisplayColumnAndValue)
+            For Each line As Tuple(Of String, Decimal) In {Tuple.Create("Sub Total", summary.fSubTotalPrice), Tuple.Create("Discount", summary.fDiscount_Summary),
+                    Tuple.Create("Service Charge", summary.ServiceCharge.fServiceChargeWithoutVAT), Tuple.Create("Other Income", summary.fOtherIncomeSummary),
+                    Tuple.Create("Grand Total", summary.fGrandTotalPrice)}
+                If isFullList OrElse line.Item2 <> 0 Then result.Add(New POSTypeClass.Data_DisplayColumnAndValue With {.ColumnName = line.Item1, .Value = line.Item2})
+            Next
+            Return result
         End Function
 
         Public Sub CheckAndReCreateOrderDetailPriceCalculateTemp(ByVal transDetail As POSTypeClass.Data_TransactionDetail)
@@ -900,7 +908,9 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function InsertPricePromotionAndBonusProductIntoOrderPromotionDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Price promotions and bonus products come from the promotion engine, a plain stand-in: nothing to record.
+            StandInLog.Write("POSManageOrderModule.InsertPricePromotionAndBonusProductIntoOrderPromotionDetail", StandInLog.Fields(transDetail, "TransactionID", "ComputerID"))
+            Return True
         End Function
 
         Public Sub SCDDiscount_CheckTransactionForSCDDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail)

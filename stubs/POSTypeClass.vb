@@ -286,10 +286,11 @@ Namespace POSTypeClass
         EditTransactionDate
         ManageOtherIncome
         MergeTable
-        PRINT_BILL_DETAIL
         PayByCash
         PayCash
         PrintBillDetail
+        ' The print path passes this spelling; CanUseThisFunction checks the other.
+        PRINT_BILL_DETAIL = PrintBillDetail
         Refund
         ReprintOrder
         ReturnProduct
@@ -1404,7 +1405,10 @@ Namespace POSTypeClass
     End Class
     Public Class Data_DiscountButtonForMobilePOS
     End Class
+    ''' <summary>One line of a displayed list: its caption and its value.</summary>
     Public Class Data_DisplayColumnAndValue
+        Public ColumnName As String = ""
+        Public Value As Decimal
     End Class
     Public Class Data_PaidOrderDetail
     End Class

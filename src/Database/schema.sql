@@ -787,6 +787,7 @@ CREATE TABLE IF NOT EXISTS `OrderTransaction` (
   `VoidTime` DATETIME NULL,
   `PaidStaffID` INT NULL DEFAULT 0,
   `BillDetailReferenceNo` INT NULL DEFAULT 0,
+  `PrintBillDetailDateTime` DATETIME NULL,
   `SessionID` INT NULL DEFAULT 0,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -914,6 +915,7 @@ CREATE TABLE IF NOT EXISTS `OrderTransactionFront` (
   `VoidTime` DATETIME NULL,
   `PaidStaffID` INT NULL DEFAULT 0,
   `BillDetailReferenceNo` INT NULL DEFAULT 0,
+  `PrintBillDetailDateTime` DATETIME NULL,
   `SessionID` INT NULL DEFAULT 0,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1033,6 +1035,13 @@ CREATE TABLE IF NOT EXISTS `PrintJobOrderLineDetailFront` (
 
 CREATE TABLE IF NOT EXISTS `PrintJobOrderPrintNo` (
   `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Printers` (
+  `PrinterID` INT NOT NULL DEFAULT 0,
+  `PrinterName` VARCHAR(100) NULL,
+  `PrinterDeviceName` VARCHAR(200) NULL,
+  PRIMARY KEY (`PrinterID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- ProductLevel: one row per shop, its properties as the front state reads them (clsUtilData.POSShopProperty).
@@ -1205,6 +1214,15 @@ CREATE TABLE IF NOT EXISTS `QueueTransactionConfigSetting` (
   PRIMARY KEY (`ConfigID`, `ProductLevelID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE IF NOT EXISTS `ReasonOrderDetail` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `ReasonID` INT NOT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `ReasonDateTime` DATETIME NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `RecordOrderDetail` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,
@@ -1366,6 +1384,7 @@ CREATE TABLE IF NOT EXISTS `SaleModeProperty` (
   `PrefixQueue` VARCHAR(20) NULL,
   `AutoCloseTransactionAfterPaid` INT NULL DEFAULT 0,
   `ServiceChargePercent` DECIMAL(18,4) NULL,
+  `PrintReceiptCopyToPrinter` VARCHAR(200) NULL,
   PRIMARY KEY (`ShopID`, `SaleMode`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
