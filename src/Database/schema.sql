@@ -832,6 +832,7 @@ CREATE TABLE IF NOT EXISTS `OrderTransaction` (
   `VoidTime` DATETIME NULL,
   `PaidStaffID` INT NULL DEFAULT 0,
   `BillDetailReferenceNo` INT NULL DEFAULT 0,
+  `PrintBillDetailDateTime` DATETIME NULL,
   `SessionID` INT NULL DEFAULT 0,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -959,6 +960,7 @@ CREATE TABLE IF NOT EXISTS `OrderTransactionFront` (
   `VoidTime` DATETIME NULL,
   `PaidStaffID` INT NULL DEFAULT 0,
   `BillDetailReferenceNo` INT NULL DEFAULT 0,
+  `PrintBillDetailDateTime` DATETIME NULL,
   `SessionID` INT NULL DEFAULT 0,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1101,6 +1103,13 @@ CREATE TABLE IF NOT EXISTS `PrintJobOrderLineDetailFront` (
 
 CREATE TABLE IF NOT EXISTS `PrintJobOrderPrintNo` (
   `SaleDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Printers` (
+  `PrinterID` INT NOT NULL DEFAULT 0,
+  `PrinterName` VARCHAR(100) NULL,
+  `PrinterDeviceName` VARCHAR(200) NULL,
+  PRIMARY KEY (`PrinterID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- ProductLevel: one row per shop, its properties as the front state reads them (clsUtilData.POSShopProperty).
@@ -1271,6 +1280,15 @@ CREATE TABLE IF NOT EXISTS `QueueTransactionConfigSetting` (
   `MaxQueueNumber` INT NULL DEFAULT 0,
   `ResetType` INT NULL DEFAULT 0,
   PRIMARY KEY (`ConfigID`, `ProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `ReasonOrderDetail` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `ReasonID` INT NOT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `FrontFunctionID` INT NULL DEFAULT 0,
+  `ReasonDateTime` DATETIME NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `RecordOrderDetail` (
