@@ -17,10 +17,10 @@ Namespace FrontUtil
 
         '==== Kinds and settings records ======================================================
 
-        ''' <summary>Which build of the front-end program is running.</summary>
+        ''' <summary>Which build of the front-end program is running; 0 (the default) is the ordinary front.</summary>
         Public Enum ProgramFor
-            k_Production_Program
-            Kiosk
+            k_Production_Program = 1
+            Kiosk = 2
         End Enum
 
         ''' <summary>Which language a product name is shown in.</summary>
@@ -219,11 +219,13 @@ Namespace FrontUtil
 
         Public Shared Function ListSpecificPaymentDataTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                             ByVal payTypeIDList As String) As DataTable
-            Throw New NotImplementedException()
+            ' The pay types (PayType rows) of a comma-separated list of IDs.
+            Dim ids As IEnumerable(Of String) = payTypeIDList.Split(","c).Select(Function(id) CInt(id.Trim()).ToString())
+            Return StubSql.Query(objCnn, "Select * From PayType Where PayTypeID In (" & String.Join(", ", ids) & ") Order By PayTypeID")
         End Function
 
         Public Shared Sub OpenCashDrawer()
-            Throw New NotImplementedException()
+            StandInLog.Write("clsUtilData.OpenCashDrawer")
         End Sub
 
         Public Shared Function PrintDocumentDefaultPrinter(ByVal printerSettings As System.Drawing.Printing.PrinterSettings) As String

@@ -879,11 +879,25 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub CheckAndReCreateOrderDetailPriceCalculateTemp(ByVal transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            ' Rebuilt when an order the bill counts has no price row or one of another amount or price, or a row has no such order.
+            Dim stale As Integer = CInt(StubSql.Query(_conn, "Select (Select Count(*) From OrderDetailFront od Left Join OrderDetailPriceCalculateTemp t " & _
+                "On t.OrderID = od.OrderDetailID AND t.TransactionID = od.TransactionID AND t.ComputerID = od.ComputerID " & _
+                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID Not In (@p2, @p3) AND " & _
+                "(t.OrderID Is Null Or t.FoodAmount <> od.Amount Or t.FoodTotalPrice <> od.Amount * od.Price)) + " & _
+                "(Select Count(*) From OrderDetailPriceCalculateTemp t Left Join OrderDetailFront od On t.OrderID = od.OrderDetailID AND " & _
+                "t.TransactionID = od.TransactionID AND t.ComputerID = od.ComputerID AND od.OrderStatusID Not In (@p2, @p3) " & _
+                "Where t.TransactionID = @p0 AND t.ComputerID = @p1 AND od.OrderDetailID Is Null)", transDetail.TransactionID, transDetail.ComputerID, _
+                CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel)).Rows(0)(0))
+            If stale > 0 Then ReCreateOrderDetailPriceCalculateTemp(transDetail.TransactionID, transDetail.ComputerID)
         End Sub
 
         Public Sub ReCreateOrderDetailPriceCalculateTemp(ByVal transactionID As Integer, ByVal computerID As Integer)
-            Throw New NotImplementedException()
+            ' One price row for each order the bill counts; with no discount engine the sale price is the order total.
+            StubSql.Execute(_conn, "Delete From OrderDetailPriceCalculateTemp Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+            StubSql.Execute(_conn, "Insert Into OrderDetailPriceCalculateTemp(OrderID, TransactionID, ComputerID, FoodAmount, FoodRetailPrice, FoodTotalPrice, CalculatePrice) " & _
+                            "Select OrderDetailID, TransactionID, ComputerID, Amount, Amount * RetailPrice, Amount * Price, Amount * Price From OrderDetailFront " & _
+                            "Where TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID Not In (@p2, @p3)", transactionID, computerID, _
+                            CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
         End Sub
 
         Public Sub CheckAndReInsertMissingOrderDiscountDetailData()
@@ -900,7 +914,10 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function InsertPricePromotionAndBonusProductIntoOrderPromotionDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Price promotions and bonus products come from the promotion engine, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.InsertPricePromotionAndBonusProductIntoOrderPromotionDetail", "TransactionID=" & transDetail.TransactionID, "ComputerID=" & transDetail.ComputerID)
+            resultText = ""
+            Return True
         End Function
 
         Public Sub SCDDiscount_CheckTransactionForSCDDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail)

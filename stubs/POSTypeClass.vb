@@ -165,16 +165,18 @@ Namespace POSTypeClass
         Product_Set_Mix_And_Match = 3
     End Enum
 
+    ' 0 (the default) is none of these; 5 is the company whose orders get GP figures (TransactionModule.8.vb
+    ' recalculates missing GP when POSMainSystemCompany = 5, FinalizeBill calculates them for GP).
     Public Enum MainSystemForCompany
-        GP = 0
         TORREVIK = 1
         SyreBexT_1 = 2
         SyreBex_Indo = 3
         SYREBEXINDONESIA = 3
         VALRALOR = 4
-        TelvoNex = 5
-        SyteVik = 6
-        COMPANY_B = 7
+        GP = 5
+        TelvoNex = 6
+        SyteVik = 7
+        COMPANY_B = 8
     End Enum
 
     Public Enum ShopType

@@ -73,7 +73,8 @@ Namespace pRoMiSeUtil
 
         Public Shared Function GetReceiptHeader(ByVal documentTypeHeader As String, ByVal receiptYear As Integer,
                                                 ByVal receiptMonth As Integer, ByVal receiptID As String) As String
-            Throw New NotImplementedException()
+            ' The receipt number: header, year and month of the receipt (yyMM), then the receipt ID of six digits.
+            Return documentTypeHeader & (receiptYear Mod 100).ToString("00") & receiptMonth.ToString("00") & "/" & receiptID.PadLeft(6, "0"c)
         End Function
 
         Public Shared Function CreateStringForPrintDepositDeliveryBarCode(ByVal closeComputerID As Integer, ByVal docType As Integer,

@@ -999,8 +999,25 @@ CREATE TABLE IF NOT EXISTS `PayDetailFromTabletLink` (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `PayDetailFront` (
-  `TransactionID` INT NULL DEFAULT 0,
-  `ComputerID` INT NULL DEFAULT 0
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `PayDetailID` INT NOT NULL DEFAULT 0,
+  `PayTypeID` INT NULL DEFAULT 0,
+  `PayAmount` DECIMAL(18,4) NULL DEFAULT 0,
+  `CashChange` DECIMAL(18,4) NULL DEFAULT 0,
+  `PaidBy` VARCHAR(100) NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`, `PayDetailID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- PayDetail: the paid bills' payment rows in the real tables (same columns as PayDetailFront).
+CREATE TABLE IF NOT EXISTS `PayDetail` LIKE `PayDetailFront`;
+
+-- PayType: the pay types the pay dialog offers (IsStockOnly 1: those of the stock-only payment); 1 is cash.
+CREATE TABLE IF NOT EXISTS `PayType` (
+  `PayTypeID` INT NOT NULL DEFAULT 0,
+  `PayTypeName` VARCHAR(100) NULL,
+  `IsStockOnly` TINYINT NULL DEFAULT 0,
+  PRIMARY KEY (`PayTypeID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `PermissionItem` (

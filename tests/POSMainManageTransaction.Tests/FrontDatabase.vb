@@ -46,6 +46,8 @@ Public Class FrontDatabase
         clsUtilData.dtHistoryOfMoveTableField = Query("Show Columns From HistoryOfMoveTable")
         ' The front end's link to other systems (none chosen), read when a paid bill completes.
         clsUtilData.POSExportToOtherSystem = New POSExportDataToOtherSystem.POSExportDataToOtherSystem(DbUtil, Conn)
+        ' The loyalty link (loyalty off), read when a bill is paid.
+        clsUtilData.POSPTTProperty = New POSManagePTTFeature.POSPTTFeature()
     End Sub
 
     Public Function NewManager() As Global.POSMainManageTransaction.POSMainManageTransaction
@@ -87,6 +89,7 @@ Public Class FrontDatabase
 
     Public Sub Dispose() Implements IDisposable.Dispose
         clsUtilData.POSExportToOtherSystem = Nothing
+        clsUtilData.POSPTTProperty = Nothing
         Conn.Dispose()
     End Sub
 End Class

@@ -1,0 +1,205 @@
+''' <summary>Paying a bill (pay dialog, fast, stock-only) and moving the paid bill to the real tables, through the public class.</summary>
+Public Class PaymentTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
+    Private resultText As String = ""
+    Private payComplete As Boolean
+    Private paymentResult As New Data_PaymentResult
+
+    Public Sub New()
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0), (2, 'Credit card', 0), (20, 'Staff meal', 1)")
+    End Sub
+
+    <Fact>
+    Public Sub PayTransaction_PaysWhatThePayDialogReceives()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+        Dim refusal As String = Nothing
+
+        Assert.True(AnsweringDialog("frmPOSPayment", Sub(f)
+                                                         Control(Of TextBox)(f, "txtReceived").Text = "50"
+                                                         Control(Of Button)(f, "btnPay").PerformClick()
+                                                         refusal = Control(Of Label)(f, "lblMessage").Text
+                                                         Control(Of TextBox)(f, "txtReceived").Text = "100"
+                                                         Control(Of CheckBox)(f, "chkPrintReceipt").Checked = False
+                                                         Control(Of Button)(f, "btnPay").PerformClick()
+                                                     End Sub, Function() manager.PayTransaction(detail, paymentResult, payComplete, resultText)), resultText)
+
+        Assert.NotEmpty(refusal)
+        Assert.True(payComplete)
+        Assert.Equal({"1:80.0000:20.0000"}, Payments())
+        AssertPaidWithReceipt(1)
+        Assert.False(paymentResult.bIsPrintReceipt)
+        Assert.Equal(FrontDatabase.StaffID, CInt(Bill()("PaidStaffID")))
+    End Sub
+
+    <Fact>
+    Public Sub PayTransaction_LeavesTheBillOpenWhenThePayDialogIsCancelled()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+
+        Assert.True(AnsweringDialog("frmPOSPayment", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(),
+                                    Function() manager.PayTransaction(detail, payComplete, resultText)), resultText)
+
+        Assert.False(payComplete)
+        Assert.Empty(Payments())
+        Assert.Equal(1, CInt(Bill()("TransactionStatusID")))
+        Assert.Equal(0, CInt(Bill()("ReceiptID")))
+    End Sub
+
+    <Fact>
+    Public Sub FastPayTransaction_PaysWhatIsDueInCash()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+
+        Assert.True(manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), resultText)
+
+        Assert.True(payComplete)
+        Assert.True(detail.IsPaymentComplete)
+        Assert.Equal({"1:80.0000:0.0000"}, Payments())
+        AssertPaidWithReceipt(1)
+        ' The table stays in use by this computer until the front end leaves it.
+        Dim table As DataRow = db.Query("Select Status, CurrentAccessComputer From TableNo Where TableID = 5").Rows(0)
+        Assert.Equal(1, CInt(table("Status")))
+        Assert.Equal(FrontDatabase.ComputerID, CInt(table("CurrentAccessComputer")))
+        Assert.Equal(2, db.Query("Select * From OrderDiscountDetailFront Where TransactionID = @p0", detail.TransactionID).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub FastPayTransaction_GivesChangeFromTheCashGivenAndRefusesTooLittle()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+
+        Assert.False(manager.FastPayTransaction(detail, 70D, paymentResult, payComplete, resultText))
+        Assert.Equal("The cash given is less than the amount due.", resultText)
+        Assert.Empty(Payments())
+
+        Assert.True(manager.FastPayTransaction(detail, 100D, paymentResult, payComplete, resultText), resultText)
+        Assert.Equal({"1:80.0000:20.0000"}, Payments())
+        AssertPaidWithReceipt(1)
+    End Sub
+
+    <Fact>
+    Public Sub StockOnlyPayTransaction_PaysWithAStockOnlyPayType()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+        Dim offered As String() = Nothing
+
+        Assert.True(AnsweringDialog("frmPOSPayment", Sub(f)
+                                                         offered = Control(Of ComboBox)(f, "cboPayType").Items.Cast(Of String)().ToArray()
+                                                         Control(Of Button)(f, "btnPay").PerformClick()
+                                                     End Sub, Function() manager.StockOnlyPayTransaction(detail, paymentResult, payComplete, resultText)), resultText)
+
+        Assert.Equal({"Staff meal"}, offered)
+        Assert.True(payComplete)
+        Assert.Equal({"20:80.0000:0.0000"}, Payments())
+        AssertPaidWithReceipt(1)
+    End Sub
+
+    <Fact>
+    Public Sub FastStockOnlyPayTransaction_PaysWithTheGivenPayTypeAndNote()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+
+        Assert.False(manager.FastStockOnlyPayTransaction(detail, 99, "", paymentResult, payComplete, resultText))
+        Assert.Equal("Payment Not Found", resultText)
+
+        Assert.True(manager.FastStockOnlyPayTransaction(detail, 20, "Lunch of S1", paymentResult, payComplete, resultText), resultText)
+
+        Assert.True(payComplete)
+        Assert.Equal({"20:80.0000:0.0000"}, Payments())
+        Assert.Equal("Lunch of S1", db.Query("Select PaidBy From PayDetailFront").Rows(0)(0))
+        AssertPaidWithReceipt(1)
+    End Sub
+
+    <Fact>
+    Public Sub MoveCompleteTransaction_CopiesThePaidBillToTheRealTables()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+        Assert.True(manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), resultText)
+
+        Assert.True(manager.MoveCompleteTransaction(detail.TransactionID, detail.ComputerID, resultText), resultText)
+
+        Dim real As DataRow = db.Query("Select * From OrderTransaction Where TransactionID = @p0", detail.TransactionID).Rows(0)
+        Assert.Equal(2, CInt(real("TransactionStatusID")))
+        Assert.Equal(1, CInt(real("ReceiptID")))
+        Assert.False(IsDBNull(real("UpdateDate")))
+        Assert.Equal(2, db.Query("Select * From OrderDetail Where TransactionID = @p0", detail.TransactionID).Rows.Count)
+        Assert.Equal(1, db.Query("Select * From PayDetail Where TransactionID = @p0 AND PayAmount = 80", detail.TransactionID).Rows.Count)
+        Assert.Equal(1, db.Query("Select * From OrderTransactionFront").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Paying_RefusesABillWithNoOrdersAndABillPaidAlready()
+        Dim empty As Data_TransactionDetail = BillOfTable5(withOrders:=False)
+        Assert.False(manager.FastPayTransaction(empty, paymentResult, payComplete, resultText))
+        Assert.Equal("", resultText)
+        Assert.False(payComplete)
+        Assert.Equal(1, CInt(Bill()("TransactionStatusID")))
+
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                   "Values(1, @p0, @p1, 10, 1, 80, 80, 1, 1)", empty.TransactionID, empty.ComputerID)
+        Assert.True(manager.FastPayTransaction(empty, paymentResult, payComplete, resultText), resultText)
+        Assert.False(manager.FastPayTransaction(empty, paymentResult, payComplete, resultText))
+
+        Assert.Equal("This bill is already paid.", resultText)
+        Assert.Equal({"1:80.0000:0.0000"}, Payments())
+        AssertPaidWithReceipt(1)
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    ''' <summary>A bill for 2 guests on table 5 with two orders of product 10 sent to the kitchen (2 x 25 and 1 x 30), read as the front end reads it.</summary>
+    Private Function BillOfTable5(Optional ByVal withOrders As Boolean = True) As Data_TransactionDetail
+        db.AddTable(5)
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        If withOrders Then
+            db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                       "Values(1, @p0, @p1, 10, 2, 25, 25, 1, 1), (2, @p0, @p1, 10, 1, 30, 30, 1, 1)", transID, comID)
+        End If
+        Dim detail As New Data_TransactionDetail
+        Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
+        Return detail
+    End Function
+
+    Private Function Bill() As DataRow
+        Return db.Query("Select * From OrderTransactionFront").Rows(0)
+    End Function
+
+    ''' <summary>The bill's payment rows as "PayTypeID:PayAmount:CashChange".</summary>
+    Private Function Payments() As String()
+        Return db.Query("Select Concat(PayTypeID, ':', PayAmount, ':', CashChange) From PayDetailFront Order By PayDetailID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray()
+    End Function
+
+    ''' <summary>The bill is paid (status 2) by this computer with receipt receiptID of the sale document, and the result names it.</summary>
+    Private Sub AssertPaidWithReceipt(ByVal receiptID As Integer)
+        Dim paid As DataRow = Bill()
+        Dim saleDate As Date = CDate(paid("SaleDate"))
+        Assert.Equal({2, 8, receiptID, FrontDatabase.ComputerID, saleDate.Year, saleDate.Month},
+                     {CInt(paid("TransactionStatusID")), CInt(paid("DocType")), CInt(paid("ReceiptID")), CInt(paid("CloseComputerID")), CInt(paid("ReceiptYear")), CInt(paid("ReceiptMonth"))})
+        Assert.Equal(80D, CDec(paid("ReceiptPayPrice")))
+        Assert.False(IsDBNull(paid("PaidTime")))
+        Assert.Equal("RC" & saleDate.ToString("yyMM") & "/" & receiptID.ToString("000000"), paymentResult.szReceiptNo)
+    End Sub
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = formName)
+                                       If f Is Nothing Then Return
+                                       timer.Stop()
+                                       answer(f)
+                                   End Sub
+            timer.Start()
+            Return callWithDialog()
+        End Using
+    End Function
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return DirectCast(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        db.Dispose()
+    End Sub
+End Class
