@@ -280,8 +280,8 @@ Namespace POSDBSQLFront
 
         Public Shared Function ProductionProgram_GetDocumentTypeForPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable
             ' The shop's pay types that make a stock document (sale or void document type set).
-            Return StubSql.Query(objCnn, "Select TypeID, SaleDocumentTypeID, VoidDocumentTypeID From PayType Where ProductLevelID = @p0 " & _
-                                 "AND (SaleDocumentTypeID Is Not Null OR VoidDocumentTypeID Is Not Null) Order By TypeID", shopID)
+            Return StubSql.Query(objCnn, "Select PayTypeID As TypeID, SaleDocumentTypeID, VoidDocumentTypeID From PayType Where ProductLevelID = @p0 " & _
+                                 "AND (SaleDocumentTypeID Is Not Null OR VoidDocumentTypeID Is Not Null) Order By PayTypeID", shopID)
         End Function
 
         Public Shared Function ProductionProgram_GetPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable

@@ -1057,20 +1057,29 @@ CREATE TABLE IF NOT EXISTS `PayDetailFromTabletLink` (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `PayDetailFront` (
-  `TransactionID` INT NULL DEFAULT 0,
-  `ComputerID` INT NULL DEFAULT 0,
-  `PayDetailID` INT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `PayDetailID` INT NOT NULL DEFAULT 0,
   `PayTypeID` INT NULL DEFAULT 0,
-  `PayPrice` DECIMAL(18,4) NULL DEFAULT 0
+  `PayPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `CashChange` DECIMAL(18,4) NULL DEFAULT 0,
+  `PaidBy` VARCHAR(100) NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`, `PayDetailID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
--- PayType: pay types; SaleDocumentTypeID / VoidDocumentTypeID set for the stock-document pay types of the production program.
+-- PayDetail: the paid bills' payment rows in the real tables (same columns as PayDetailFront).
+CREATE TABLE IF NOT EXISTS `PayDetail` LIKE `PayDetailFront`;
+
+-- PayType: the pay types the pay dialog offers (IsStockOnly 1: those of the stock-only payment; 1 is cash);
+-- SaleDocumentTypeID / VoidDocumentTypeID set for the stock-document pay types of the production program.
 CREATE TABLE IF NOT EXISTS `PayType` (
-  `TypeID` INT NOT NULL DEFAULT 0,
+  `PayTypeID` INT NOT NULL DEFAULT 0,
   `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `PayTypeName` VARCHAR(100) NULL,
+  `IsStockOnly` TINYINT NULL DEFAULT 0,
   `SaleDocumentTypeID` INT NULL,
   `VoidDocumentTypeID` INT NULL,
-  PRIMARY KEY (`TypeID`, `ProductLevelID`)
+  PRIMARY KEY (`PayTypeID`, `ProductLevelID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `PermissionItem` (
