@@ -181,7 +181,7 @@ Friend Class QueueCustomerSQL
                         & "From QueueCustomerFront Where QueueID = " & queueID & " AND ShopID = " & ShopID
         dbUtil.sqlExecute(querySQL, objCnn, objTrans)
 
-        querySQL = "Delete From QueueCustomer " _
+        querySQL = "Delete From QueueCustomerFront " _
                         & "Where QueueID = " & queueID & " AND ShopID = " & ShopID
         dbUtil.sqlExecute(querySQL, objCnn, objTrans)
 
@@ -207,7 +207,7 @@ Friend Class QueueCustomerSQL
                         & "From QueueCustomerFront Where QueueDate < " & beforeQueueDate & " AND ShopID = " & ShopID
         dbUtil.sqlExecute(querySQL, objCnn, objTrans)
 
-        querySQL = "Delete From QueueCustomer " _
+        querySQL = "Delete From QueueCustomerFront " _
                         & "Where QueueDate < " & beforeQueueDate & " AND ShopID = " & ShopID
         dbUtil.sqlExecute(querySQL, objCnn, objTrans)
 

@@ -444,7 +444,10 @@ Namespace POSDBSQLFront
     Public Class POSProductSQL
 
         Public Shared Function GetGroupOfProductDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productIDList As String) As DataTable
-            Throw New NotImplementedException()
+            ' The rows (not deleted) of the products of productIDList, IDs separated by commas ("12, 15").
+            Dim ids() As Object = productIDList.Split(","c).Select(Function(t) CObj(CInt(t.Trim()))).ToArray()
+            Dim marks As String = String.Join(", ", Enumerable.Range(0, ids.Length).Select(Function(i) "@p" & i))
+            Return StubSql.Query(objCnn, "Select * From Products Where ProductID In (" & marks & ") AND Deleted = 0", ids)
         End Function
 
         Public Shared Function GetGroupOfProductDetailByCode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productCodeList() As String) As DataTable
