@@ -96,7 +96,13 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetAndUpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal startQueueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' The shop's next fast-food queue number of the sale date and sale mode (of the queue config
+            ' when hasQueueConfigID), from startQueueNumber; the counter row keeps the number given.
+            Dim configID As Integer = If(hasQueueConfigID, queueConfigID, 0)
+            StubSql.Execute(objCnn, "Insert Into FastFoodQueueNumber(ShopID, SaleDate, SaleMode, QueueConfigID, QueueNumber) Values(@p0, @p1, @p2, @p3, @p4) " & _
+                            "On Duplicate Key Update QueueNumber = QueueNumber + 1", shopID, StubSql.FromSqlLiteral(saleDate), saleMode, configID, startQueueNumber)
+            Return CInt(StubSql.Query(objCnn, "Select QueueNumber From FastFoodQueueNumber Where ShopID = @p0 AND SaleDate = @p1 AND SaleMode = @p2 AND QueueConfigID = @p3", _
+                                      shopID, StubSql.FromSqlLiteral(saleDate), saleMode, configID).Rows(0)(0))
         End Function
 
         Public Shared Function GetCloneFromTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
@@ -160,7 +166,24 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetGroupOfTransactionOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transIDList() As Integer, ByVal transComIDList() As Integer, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable, ByVal posComputerID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' The lines of every listed transaction (transIDList(i) with transComIDList(i)), as GetCurrentOrderDetail gives
+            ' them, with IsComment (a comment line) and IsParent (a line of its own: no set order or commented order above it).
+            Dim values As New List(Of Object)
+            Dim pairs As New List(Of String) From {"0 = 1"}
+            For i As Integer = 0 To transIDList.Length - 1
+                pairs.Add("(od.TransactionID = @p" & values.Count & " AND od.ComputerID = @p" & values.Count + 1 & ")")
+                values.Add(transIDList(i))
+                values.Add(transComIDList(i))
+            Next
+            Return StubSql.Query(objCnn, "Select t.*, If(t.OrderLinkID = 0, 1, 0) As IsParent From (Select od.*, od.OrderDetailID As OrderID, " & _
+                "IfNull(p.ProductCode, '') As ProductCode, Coalesce(p.ProductName, od.OtherFoodName, '') As ProductName, " & _
+                "Exists(Select 1 From OrderCommentLinkFront c Where c.TransactionID = od.TransactionID AND c.ComputerID = od.ComputerID " & _
+                "AND c.OrderDetailID = od.OrderDetailID) As IsComment, " & _
+                "Coalesce((Select Min(l.OrderLinkID) From OrderProductSetLinkDetailFront l Where l.TransactionID = od.TransactionID AND l.ComputerID = od.ComputerID " & _
+                "AND l.OrderDetailID = od.OrderDetailID), (Select Min(c.CommentForOrderID) From OrderCommentLinkFront c Where c.TransactionID = od.TransactionID " & _
+                "AND c.ComputerID = od.ComputerID AND c.OrderDetailID = od.OrderDetailID), 0) As OrderLinkID " & _
+                "From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID Where " & String.Join(" OR ", pairs) & ") t " & _
+                "Order By t.ComputerID, t.TransactionID, t.OrderDetailID", values.ToArray())
         End Function
 
         Public Shared Function GetMinBuffetTimeInEachBuffetProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal buffetPromotionList As String, ByVal defaultBuffetTime As Integer, ByVal isFrontTable As Boolean) As Integer
@@ -342,11 +365,11 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From Members Where MemberID = @p0", memberID)
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberCode As String) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From Members Where MemberCode = @p0", memberCode)
         End Function
 
         Public Shared Function GetMemberFullDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer, ByVal langID As Integer) As DataTable
@@ -448,7 +471,10 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetGroupOfProductDetailByCode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productCodeList() As String) As DataTable
-            Throw New NotImplementedException()
+            ' The products (not deleted) of the codes given.
+            If productCodeList.Length = 0 Then Return StubSql.Query(objCnn, "Select * From Products Where 0 = 1")
+            Return StubSql.Query(objCnn, "Select * From Products Where Deleted = 0 AND ProductCode In (" & _
+                                 String.Join(", ", Enumerable.Range(0, productCodeList.Length).Select(Function(i) "@p" & i)) & ")", productCodeList.Cast(Of Object)().ToArray())
         End Function
 
         Public Shared Function GetProductDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productID As Integer) As DataTable

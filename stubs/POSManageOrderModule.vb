@@ -1153,23 +1153,40 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Function GetNumberOfPrintNoInPrintJobOrder(ByVal groupOfOrderFromComputerID As String) As Integer
-            Throw New NotImplementedException()
+            ' Print jobs wait in the print manager, a stand-in that keeps none.
+            StandInLog.Write("POSManageOrderModule.GetNumberOfPrintNoInPrintJobOrder (print manager)", "FromComputerIDs=" & groupOfOrderFromComputerID)
+            Return 0
         End Function
 
         Public Function RedirectPrinter_SetKDSToTemporaryPrinter(ByVal toPrinterID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The shop's kitchen display jobs go to the printer from now on (one open KDS_RedirectPrinterHistory row).
+            RedirectPrinter_ClearKDSTemporaryPrinter(resultText)
+            StubSql.Execute(_conn, "Insert Into KDS_RedirectPrinterHistory(ShopID, ToPrinterID, RedirectStaffID, RedirectDateTime) Values(@p0, @p1, @p2, Now())", _
+                            FrontUtil.clsUtilData.POSShopID, toPrinterID, FrontUtil.clsUtilData.POSStaffData.iStaffID)
+            Return True
         End Function
 
         Public Function RedirectPrinter_ClearKDSTemporaryPrinter(ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StubSql.Execute(_conn, "Update KDS_RedirectPrinterHistory Set ClearStaffID = @p1, ClearDateTime = Now() Where ShopID = @p0 AND ClearDateTime Is Null", _
+                            FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSStaffData.iStaffID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function RedirectPrinter_IsKDSRedirectToPrinter(ByRef redirectToPrinter As POSTypeClass.Data_RedirectPrinterTo) As Boolean
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select h.ToPrinterID, p.PrinterName From KDS_RedirectPrinterHistory h Left Join Printers p On p.PrinterID = h.ToPrinterID " & _
+                                                "Where h.ShopID = @p0 AND h.ClearDateTime Is Null", FrontUtil.clsUtilData.POSShopID)
+            redirectToPrinter = New POSTypeClass.Data_RedirectPrinterTo()
+            If dt.Rows.Count = 0 Then Return False
+            redirectToPrinter.PrinterID = CInt(dt.Rows(0)("ToPrinterID"))
+            redirectToPrinter.PrinterName = If(IsDBNull(dt.Rows(0)("PrinterName")), "", CStr(dt.Rows(0)("PrinterName")))
+            Return True
         End Function
 
         Public Function RedirectPrinter_GetLastKDSRedirectToPrinterID() As Integer
-            Throw New NotImplementedException()
+            ' The printer of the shop's latest redirect, cleared or not; 0 when there was none.
+            Dim dt As DataTable = StubSql.Query(_conn, "Select ToPrinterID From KDS_RedirectPrinterHistory Where ShopID = @p0 Order By RedirectID Desc Limit 1", FrontUtil.clsUtilData.POSShopID)
+            Return If(dt.Rows.Count = 0, 0, CInt(dt.Rows(0)(0)))
         End Function
 
         Public Sub InsertKDSRefreshDataForDisplayQueueAndSendMessage(ByVal transactionID As Integer, ByVal computerID As Integer)

@@ -1427,7 +1427,10 @@ Namespace POSTypeClass
     End Class
     Public Class Data_PromotionInfo
     End Class
+    ''' <summary>The printer the kitchen display's jobs are redirected to.</summary>
     Public Class Data_RedirectPrinterTo
+        Public PrinterID As Integer
+        Public PrinterName As String = ""
     End Class
     Public Class Data_SearchProductDetail
     End Class

@@ -68,7 +68,10 @@ Namespace pRoMiSeUtil
         End Function
 
         Public Shared Function GetOperateDay(ByVal serverDateTime As Date, ByVal shopOpenTime As Date, ByVal shopCloseTime As Date) As Date
-            Throw New NotImplementedException()
+            ' The sale day a moment belongs to: a shop that closes after midnight (close time before open time)
+            ' still counts the hours before its close time to the day before.
+            If CompareOnlyTime(shopCloseTime, shopOpenTime) < 0 AndAlso CompareOnlyTime(serverDateTime, shopCloseTime) < 0 Then Return serverDateTime.Date.AddDays(-1)
+            Return serverDateTime.Date
         End Function
 
         Public Shared Function GetReceiptHeader(ByVal documentTypeHeader As String, ByVal receiptYear As Integer,

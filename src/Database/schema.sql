@@ -313,6 +313,16 @@ CREATE TABLE IF NOT EXISTS `EVoucher_UseInfoFront` (
   `ComputerID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- FastFoodQueueNumber: the last queue number given per shop, sale day, sale mode and queue config.
+CREATE TABLE IF NOT EXISTS `FastFoodQueueNumber` (
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `SaleDate` DATE NOT NULL,
+  `SaleMode` INT NOT NULL DEFAULT 0,
+  `QueueConfigID` INT NOT NULL DEFAULT 0,
+  `QueueNumber` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`ShopID`, `SaleDate`, `SaleMode`, `QueueConfigID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `FeatureOnComputerHistory` (
   `ShopID` INT NULL DEFAULT 0,
   `TableID` INT NULL DEFAULT 0,
@@ -421,6 +431,18 @@ CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetail` (
 
 CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetailFront` (
   `KDSDate` DATE NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- KDS_RedirectPrinterHistory: the kitchen display's jobs redirected to a printer (open while ClearDateTime is NULL).
+CREATE TABLE IF NOT EXISTS `KDS_RedirectPrinterHistory` (
+  `RedirectID` INT NOT NULL AUTO_INCREMENT,
+  `ShopID` INT NULL DEFAULT 0,
+  `ToPrinterID` INT NULL DEFAULT 0,
+  `RedirectStaffID` INT NULL DEFAULT 0,
+  `RedirectDateTime` DATETIME NULL,
+  `ClearStaffID` INT NULL DEFAULT 0,
+  `ClearDateTime` DATETIME NULL,
+  PRIMARY KEY (`RedirectID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `KDSTransactionDetail` (
