@@ -70,22 +70,36 @@ Public Class KitchenDisplayTests
         resultText = ""
         Assert.False(manager.KDS_SubmitAndHoldTransaction(New Data_TransactionDetail, False, resultText))
         Assert.Equal(NoKDSText, resultText)
+
+        resultText = ""
+        Assert.False(manager.KDS_SubmitAndPayTransactionWithPrepaid(7, False, 0D, 0D, New Data_TransactionDetail, resultText))
+        Assert.Equal(NoKDSText, resultText)
+    End Sub
+
+    <Fact>
+    Public Sub KDS_SubmitAndPayTransactionWithPrepaid_KeepsTheMemberAndPaysNothingOnAnEmptyBill()
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = OpenBill(manager)
+        Dim resultText As String = "x"
+
+        Assert.False(manager.KDS_SubmitAndPayTransactionWithPrepaid(7, False, 0D, 0D, detail, resultText))
+
+        Assert.Equal("", resultText)
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", detail.TransactionID, detail.ComputerID).Rows(0)
+        Assert.Equal(7, CInt(bill("MemberDiscountID")))
+        Assert.Equal(CInt(TransactionStatus.Open), CInt(bill("TransactionStatusID")))
+        Assert.Equal(0, db.Query("Select * From KDSTransactionDetailFront").Rows.Count)
     End Sub
 
     <Fact>
     Public Sub KDS_SubmitAndHoldTransaction_HoldsTheBill()
         Dim manager = db.NewManager()
-        db.AddTable(5)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
+        Dim detail As Data_TransactionDetail = OpenBill(manager)
         Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(transID, comID, detail, resultText), resultText)
 
         Assert.True(manager.KDS_SubmitAndHoldTransaction(detail, False, resultText), resultText)
 
-        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", transID, comID).Rows(0)
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", detail.TransactionID, detail.ComputerID).Rows(0)
         Assert.Equal(CInt(TransactionStatus.HoldOrder), CInt(bill("TransactionStatusID")))
         Assert.False(IsDBNull(bill("PaidTime")))
     End Sub
@@ -203,6 +217,17 @@ Public Class KitchenDisplayTests
             dt.Rows.Add(codeAndAmount(i), codeAndAmount(i + 1))
         Next
         Return dt
+    End Function
+
+    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction) As Data_TransactionDetail
+        db.AddTable(5)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Dim resultText As String = ""
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Dim detail As New Data_TransactionDetail
+        Assert.True(manager.RefreshTransactionDetail(transID, comID, detail, resultText), resultText)
+        Return detail
     End Function
 
     ''' <summary>A web-service bill on the kitchen display in the given status, started minutesAgo minutes ago.</summary>
