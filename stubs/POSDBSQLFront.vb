@@ -5,7 +5,7 @@ Namespace POSDBSQLFront
     Public Class POSUtilSQL
 
         Public Shared Function CreateNewGUID() As String
-            Throw New NotImplementedException()
+            Return Guid.NewGuid().ToString()
         End Function
 
         Public Shared Function GetPrinter(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal printerID As Integer) As DataTable
@@ -54,7 +54,8 @@ Namespace POSDBSQLFront
     Public Class POSManageTransaction
 
         Public Shared Function AddNewDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The order's delivery row, empty until its address, dispatcher and times are set.
+            Return StubSql.Execute(objCnn, "Insert Into OrderTransactionDeliveryDetailFront(TransactionID, ComputerID) Values(@p0, @p1)", transID, transComID)
         End Function
 
         Public Shared Function AddNewDeliveryTransactionAddressBaseOnMemberID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal memberID As Integer) As Integer
@@ -152,7 +153,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetDeliveryCustomerAddress(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal customerAddressID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From CustomerAddress Where CustomerAddressID = @p0", customerAddressID)
         End Function
 
         Public Shared Function GetDepositTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal depositTransID As Integer, ByVal depositComID As Integer) As DataTable
@@ -235,7 +236,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsDeliveryTransactionExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Boolean
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select TransactionID From OrderTransactionDeliveryDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                 transID, transComID).Rows.Count > 0
         End Function
 
         Public Shared Function IsEVoucherProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productID As Integer) As Boolean
@@ -298,11 +300,24 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer, ByVal deliveryAddress1 As String, ByVal deliveryAddress2 As String, ByVal deliveryCity As String, ByVal provinceID As Integer, ByVal deliveryZipCode As String, ByVal deliveryTelephone As String, ByVal deliveryMobile As String, ByVal deliveryNote As String, ByVal deliveryDateTime As String) As Integer
-            Throw New NotImplementedException()
+            ' The delivery name is the bill's name (TransactionName, as the delivery lists show it); the rest goes to the delivery row.
+            StubSql.Execute(objCnn, "Update OrderTransactionFront Set TransactionName = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, deliveryName)
+            Return StubSql.Execute(objCnn, "Update OrderTransactionDeliveryDetailFront Set MemberID = @p2, DeliveryAddress1 = @p3, DeliveryAddress2 = @p4, DeliveryCity = @p5, " & _
+                                   "DeliveryProvince = @p6, DeliveryZipCode = @p7, DeliveryTelephone = @p8, DeliveryMobile = @p9, DeliveryNote = @p10, DeliveryDateTime = @p11 " & _
+                                   "Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, memberID, deliveryAddress1, deliveryAddress2, deliveryCity, _
+                                   provinceID, deliveryZipCode, deliveryTelephone, deliveryMobile, deliveryNote, StubSql.FromSqlLiteral(deliveryDateTime))
         End Function
 
         Public Shared Function UpdateDeliveryTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer, ByVal customerID As Integer, ByVal addressName As String, ByVal buildingNo As String, ByVal floor As String, ByVal roomNumber As String, ByVal addressArea As String, ByVal addressNumber As String, ByVal soi As String, ByVal moo As String, ByVal address1 As String, ByVal address2 As String, ByVal city As String, ByVal district As String, ByVal provinceID As Integer, ByVal countryID As Integer, ByVal zipCode As String, ByVal generalDirection As String, ByVal areaLV1ID As Integer, ByVal areaLV2ID As Integer, ByVal areaLV3ID As Integer, ByVal telephone As String, ByVal mobile As String, ByVal deliveryNote As String, ByVal deliveryQuoteTime As Integer) As Integer
-            Throw New NotImplementedException()
+            StubSql.Execute(objCnn, "Update OrderTransactionFront Set TransactionName = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, deliveryName)
+            Return StubSql.Execute(objCnn, "Update OrderTransactionDeliveryDetailFront Set MemberID = @p2, DeliveryCustomerID = @p3, DeliveryAddressName = @p4, " & _
+                                   "DeliveryBuildingNo = @p5, DeliveryFloor = @p6, DeliveryRoomNumber = @p7, DeliveryAddressArea = @p8, DeliveryAddressNumber = @p9, " & _
+                                   "DeliverySoi = @p10, DeliveryMoo = @p11, DeliveryAddress1 = @p12, DeliveryAddress2 = @p13, DeliveryCity = @p14, DeliveryDistrict = @p15, " & _
+                                   "DeliveryProvince = @p16, DeliveryCountry = @p17, DeliveryZipCode = @p18, DeliveryGeneralDirection = @p19, DeliveryAreaLV1ID = @p20, " & _
+                                   "DeliveryAreaLV2ID = @p21, DeliveryAreaLV3ID = @p22, DeliveryTelephone = @p23, DeliveryMobile = @p24, DeliveryNote = @p25, QuoteTime = @p26 " & _
+                                   "Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, memberID, customerID, addressName, buildingNo, floor, roomNumber, _
+                                   addressArea, addressNumber, soi, moo, address1, address2, city, district, provinceID, countryID, zipCode, generalDirection, _
+                                   areaLV1ID, areaLV2ID, areaLV3ID, telephone, mobile, deliveryNote, deliveryQuoteTime)
         End Function
 
         Public Shared Function UpdateNoPrintBillDetailInOrderTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal noPrintBillDetail As Integer, ByVal printBillDetailStatus As Integer, ByVal printBillDetailDateTime As String, ByVal isFrontTable As Boolean) As Integer
@@ -334,7 +349,9 @@ Namespace POSDBSQLFront
     Public Class POSMemberStaff
 
         Public Shared Function GetGroupOfStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffIDList As String) As DataTable
-            Throw New NotImplementedException()
+            ' staffIDList: staff IDs as a comma list ("3, 8").
+            Dim ids As Object() = staffIDList.Split(","c).Select(Function(t) CObj(CInt(t.Trim()))).ToArray()
+            Return StubSql.Query(objCnn, "Select * From Staffs Where StaffID In (" & String.Join(", ", Enumerable.Range(0, ids.Length).Select(Function(i) "@p" & i)) & ")", ids)
         End Function
 
         Public Shared Function GetMemberActivateReNewSetting(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal settingFor As Integer, ByVal memberGroupID As Integer) As DataTable
@@ -342,7 +359,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From Members Where MemberID = @p0", memberID)
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberCode As String) As DataTable

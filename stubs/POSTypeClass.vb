@@ -350,10 +350,11 @@ Namespace POSTypeClass
         NotSave = 0
     End Enum
 
+    ''' <summary>OrderTransactionDeliveryDetailFront.SourceID: 1 sent out to another shop, 2 received from one (DeliveryModule, GetDeliveryTransactionDetail).</summary>
     Public Enum Enum_DeliveryTransactionType
         Delivery = 0
-        TransferIn = 1
-        TransferOut = 2
+        TransferOut = 1
+        TransferIn = 2
     End Enum
 
     Public Enum ProductType
@@ -1423,7 +1424,15 @@ Namespace POSTypeClass
         Public iPayTypeID As Integer
         Public fPayPrice As Decimal
     End Class
+    ''' <summary>One paid bill (OrderTransaction) as listed for a customer.</summary>
     Public Class Data_PaidTransactionDetail
+        Public iTransactionID As Integer
+        Public iComputerID As Integer
+        Public dtSaleDate As Date
+        Public iReceiptID As Integer
+        Public szTransactionName As String = ""
+        Public fReceiptPayPrice As Decimal
+        Public dtPaidTime As Date
     End Class
     Public Class Data_PromotionInfo
     End Class

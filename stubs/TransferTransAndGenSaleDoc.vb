@@ -57,7 +57,10 @@ Namespace TransferTransAndGenSaleDoc
         Public Shared Sub TransferDeliveryTransferOutFromFrontToRealTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                           ByVal sqlTrans As MySqlTransaction, ByVal transactionID As Integer,
                                                                           ByVal computerID As Integer)
-            Throw New NotImplementedException()
+            ' The order's transfer-out row (send status and time included) replaces its real copy; the front row stays.
+            StubSql.Execute(conn, "Delete From Delivery_TransferOutTransaction Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+            StubSql.Execute(conn, "Insert Into Delivery_TransferOutTransaction Select * From Delivery_TransferOutTransactionFront " & _
+                            "Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
         End Sub
 
         Public Shared Sub TransferOrderProcessFromOneDayFromFrontToRealTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,

@@ -46,15 +46,42 @@ CREATE TABLE IF NOT EXISTS `ComputerName` (
   PRIMARY KEY (`ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE IF NOT EXISTS `CustomerAddress` (
+  `CustomerAddressID` INT NOT NULL DEFAULT 0,
+  `CustomerID` INT NULL DEFAULT 0,
+  `ContactName` VARCHAR(100) NULL,
+  `AddressName` VARCHAR(100) NULL,
+  `BuildingNo` VARCHAR(100) NULL,
+  `Floor` VARCHAR(100) NULL,
+  `RoomNumber` VARCHAR(100) NULL,
+  `AddressArea` VARCHAR(100) NULL,
+  `AddressNumber` VARCHAR(100) NULL,
+  `Soi` VARCHAR(100) NULL,
+  `Moo` VARCHAR(100) NULL,
+  `Address1` VARCHAR(100) NULL,
+  `Address2` VARCHAR(100) NULL,
+  `District` VARCHAR(100) NULL,
+  `City` VARCHAR(100) NULL,
+  `ProvinceID` INT NULL DEFAULT 0,
+  `CountryID` INT NULL DEFAULT 0,
+  `ZipCode` VARCHAR(100) NULL,
+  `GeneralDirection` TEXT NULL,
+  `AreaLV1ID` INT NULL DEFAULT 0,
+  `AreaLV2ID` INT NULL DEFAULT 0,
+  `AreaLV3ID` INT NULL DEFAULT 0,
+  `PhoneNumber` VARCHAR(100) NULL,
+  PRIMARY KEY (`CustomerAddressID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Delivery_DispatcherTaskLinkFront` (
   `TaskID` VARCHAR(50) NOT NULL DEFAULT '',
-  `TransactionID` INT NULL DEFAULT 0,
-  `ComputerID` INT NULL DEFAULT 0,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
   `DeliveryDate` DATE NULL,
   `DispatchID` INT NULL DEFAULT 0,
   `InsertDateTime` DATETIME NULL,
   `ShopID` INT NULL DEFAULT 0,
-  PRIMARY KEY (`TaskID`)
+  PRIMARY KEY (`TaskID`, `TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `Delivery_TransferInTransactionFront` (
@@ -82,6 +109,8 @@ CREATE TABLE IF NOT EXISTS `Delivery_TransferOutTransactionFront` (
   `TransferOutTelephone` VARCHAR(100) NULL,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `Delivery_TransferOutTransaction` LIKE `Delivery_TransferOutTransactionFront`;
 
 -- Per-terminal table, name built at run time as "DeliveryTransactionNumberTemp" & posComID: created here for computer IDs 1 and 2 (layout as in the code's own CREATE).
 CREATE TABLE IF NOT EXISTS `DeliveryTransactionNumberTemp1` (
@@ -868,6 +897,18 @@ CREATE TABLE IF NOT EXISTS `OrderTransactionDeliveryDetail` (
   `DeliveryNote` TEXT NULL,
   `DeliveryTelephone` VARCHAR(100) NULL,
   `DeliveryZipCode` VARCHAR(100) NULL,
+  `DeliveryBuildingNo` VARCHAR(100) NULL,
+  `DeliveryFloor` VARCHAR(100) NULL,
+  `DeliveryRoomNumber` VARCHAR(100) NULL,
+  `DeliveryAddressNumber` VARCHAR(100) NULL,
+  `DeliverySoi` VARCHAR(100) NULL,
+  `DeliveryMoo` VARCHAR(100) NULL,
+  `DeliveryCountry` INT NULL DEFAULT 0,
+  `DeliveryGeneralDirection` TEXT NULL,
+  `DeliveryAreaLV1ID` INT NULL DEFAULT 0,
+  `DeliveryAreaLV2ID` INT NULL DEFAULT 0,
+  `DeliveryAreaLV3ID` INT NULL DEFAULT 0,
+  `DeliveryDateTime` DATETIME NULL,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -896,6 +937,18 @@ CREATE TABLE IF NOT EXISTS `OrderTransactionDeliveryDetailFront` (
   `DeliveryNote` TEXT NULL,
   `DeliveryTelephone` VARCHAR(100) NULL,
   `DeliveryZipCode` VARCHAR(100) NULL,
+  `DeliveryBuildingNo` VARCHAR(100) NULL,
+  `DeliveryFloor` VARCHAR(100) NULL,
+  `DeliveryRoomNumber` VARCHAR(100) NULL,
+  `DeliveryAddressNumber` VARCHAR(100) NULL,
+  `DeliverySoi` VARCHAR(100) NULL,
+  `DeliveryMoo` VARCHAR(100) NULL,
+  `DeliveryCountry` INT NULL DEFAULT 0,
+  `DeliveryGeneralDirection` TEXT NULL,
+  `DeliveryAreaLV1ID` INT NULL DEFAULT 0,
+  `DeliveryAreaLV2ID` INT NULL DEFAULT 0,
+  `DeliveryAreaLV3ID` INT NULL DEFAULT 0,
+  `DeliveryDateTime` DATETIME NULL,
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
