@@ -38,7 +38,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String, ByVal fieldName As String) As Boolean
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(objCnn, "Select Count(*) From information_schema.columns Where table_schema = Database() AND table_name = @p0 AND column_name = @p1", _
+                                      tableName, fieldName).Rows(0)(0)) > 0
         End Function
 
         Public Shared Function IsTableExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String) As Boolean
@@ -96,7 +97,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetAndUpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal startQueueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' The next number of the counter (QueueItemPPC) of shop, queue date, sale mode and, when the counter has it, config; a new counter starts at startQueueNumber.
+            Dim configID As Integer = If(hasQueueConfigID, queueConfigID, 0)
+            StubSql.Execute(objCnn, "Insert Into QueueItemPPC(ProductLevelID, QueueDate, SaleMode, QueueConfigID, QueueNumber) Values(@p0, @p1, @p2, @p3, @p4) " & _
+                            "On Duplicate Key Update QueueNumber = QueueNumber + 1", shopID, StubSql.FromSqlLiteral(saleDate), saleMode, configID, startQueueNumber)
+            Return CInt(StubSql.Query(objCnn, "Select QueueNumber From QueueItemPPC Where ProductLevelID = @p0 AND QueueDate = @p1 AND SaleMode = @p2 AND QueueConfigID = @p3", _
+                                      shopID, StubSql.FromSqlLiteral(saleDate), saleMode, configID).Rows(0)(0))
         End Function
 
         Public Shared Function GetCloneFromTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
@@ -148,7 +154,10 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCurrentTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' The bill's TransactionStatusID; 0 when there is no such bill.
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select TransactionStatusID From " & If(isFrontTable, "OrderTransactionFront", "OrderTransaction") & _
+                                                " Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
+            Return If(dt.Rows.Count = 0, 0, CInt(dt.Rows(0)(0)))
         End Function
 
         Public Shared Function GetDeliveryCustomerAddress(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal customerAddressID As Integer) As DataTable
@@ -313,7 +322,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal queueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update QueueItemPPC Set QueueNumber = @p4 Where ProductLevelID = @p0 AND QueueDate = @p1 AND SaleMode = @p2 AND QueueConfigID = @p3", _
+                                   shopID, StubSql.FromSqlLiteral(saleDate), saleMode, If(hasQueueConfigID, queueConfigID, 0), queueNumber)
         End Function
 
         Public Shared Function UpdateTransactionDeliveryName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer) As Integer

@@ -1272,6 +1272,15 @@ CREATE TABLE IF NOT EXISTS `QueueCustomerFront` (
   PRIMARY KEY (`QueueID`, `ShopID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE IF NOT EXISTS `QueueItemPPC` (
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `QueueDate` DATE NOT NULL,
+  `SaleMode` INT NOT NULL DEFAULT 0,
+  `QueueConfigID` INT NOT NULL DEFAULT 0,
+  `QueueNumber` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductLevelID`, `QueueDate`, `SaleMode`, `QueueConfigID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `QueueTransactionConfigSaleMode` (
   `ConfigID` INT NOT NULL DEFAULT 0,
   `ProductLevelID` INT NOT NULL DEFAULT 0,
