@@ -342,16 +342,6 @@ CREATE TABLE IF NOT EXISTS `EVoucher_UseInfoFront` (
   `ComputerID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
--- FastFoodQueueNumber: the last queue number given per shop, sale day, sale mode and queue config.
-CREATE TABLE IF NOT EXISTS `FastFoodQueueNumber` (
-  `ShopID` INT NOT NULL DEFAULT 0,
-  `SaleDate` DATE NOT NULL,
-  `SaleMode` INT NOT NULL DEFAULT 0,
-  `QueueConfigID` INT NOT NULL DEFAULT 0,
-  `QueueNumber` INT NOT NULL DEFAULT 0,
-  PRIMARY KEY (`ShopID`, `SaleDate`, `SaleMode`, `QueueConfigID`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
-
 CREATE TABLE IF NOT EXISTS `FeatureOnComputerHistory` (
   `ShopID` INT NULL DEFAULT 0,
   `TableID` INT NULL DEFAULT 0,
@@ -1345,6 +1335,15 @@ CREATE TABLE IF NOT EXISTS `QueueCustomerFront` (
   `QueueStatusID` INT NULL DEFAULT 0,
   `UpdateDateTime` DATETIME NULL,
   PRIMARY KEY (`QueueID`, `ShopID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `QueueItemPPC` (
+  `ProductLevelID` INT NOT NULL DEFAULT 0,
+  `QueueDate` DATE NOT NULL,
+  `SaleMode` INT NOT NULL DEFAULT 0,
+  `QueueConfigID` INT NOT NULL DEFAULT 0,
+  `QueueNumber` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductLevelID`, `QueueDate`, `SaleMode`, `QueueConfigID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `QueueTransactionConfigSaleMode` (

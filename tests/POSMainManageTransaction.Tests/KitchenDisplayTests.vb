@@ -53,7 +53,7 @@ Public Class KitchenDisplayTests
         Dim bill As DataRow = db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", hold.TransactionID, hold.ComputerID).Rows(0)
         Assert.Equal(CInt(EnumSaleMode.HoldBill), CInt(bill("SaleMode")))
         Assert.Equal(CInt(TransactionStatus.HoldOrder), CInt(bill("TransactionStatusID")))
-        Assert.Equal(1, db.Query("Select QueueNumber From FastFoodQueueNumber Where SaleMode = @p0", CInt(EnumSaleMode.HoldBill)).Rows(0)(0))
+        Assert.Equal(1, db.Query("Select QueueNumber From QueueItemPPC Where SaleMode = @p0", CInt(EnumSaleMode.HoldBill)).Rows(0)(0))
     End Sub
 
     <Fact>
