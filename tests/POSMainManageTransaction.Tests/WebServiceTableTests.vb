@@ -1,0 +1,245 @@
+''' <summary>Table and order calls of the web service (move, combine, split, move order, delete, seat, group), through the web-service instance.</summary>
+Public Class WebServiceTableTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly web As New Global.POSMainManageTransaction.POSMainManageTransaction(db.DbUtil, db.Conn, True)
+    Private resultID As Integer = -1
+    Private resultText As String = ""
+
+    Public Sub New()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
+    End Sub
+
+    <Fact>
+    Public Sub WebService_MoveTableFromTableID_MovesTheBillWithTheReasonAndLeavesNoTableHeld()
+        db.GrantPermission("MoveCombine_Table")
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.AddTable(2)
+
+        Assert.True(web.WebService_MoveTableFromTableID(1, 2, Reason("Window seat"), resultID, resultText), resultText)
+
+        Assert.Equal(2, CInt(Bill(transID)("TableID")))
+        Assert.Equal({2}, Links(transID))
+        Assert.Equal({0, 1}, {TableStatusOf(1), TableStatusOf(2)})
+        Assert.Equal(0, CInt(db.Query("Select Sum(CurrentAccessComputer) From TableNo").Rows(0)(0)))
+        Dim history As DataRow = db.Query("Select * From HistoryOfMoveTable").Rows(0)
+        Assert.Equal({1, 2, 8}, {CInt(history("FromTableID")), CInt(history("ToTableID")), CInt(history("FrontFunctionID"))})
+    End Sub
+
+    <Fact>
+    Public Sub WebService_MoveTableFromTableID_RefusesAStaffWithoutThePermissionWithoutAsking()
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.AddTable(2)
+
+        Assert.False(web.WebService_MoveTableFromTableID(1, 2, Reason(""), resultID, resultText))
+
+        Assert.Equal(99, resultID)
+        Assert.Equal("ไม่สามารถให้ย้ายหรือรวมโต๊ะได้เพราะท่านไม่มีสิทธิ์", resultText)
+        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+    End Sub
+
+    <Fact>
+    Public Sub WebService_MoveTableFromTableID_RefusesATableInUseOnAnotherComputer()
+        db.GrantPermission("MoveCombine_Table")
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.AddTable(2)
+        db.Execute("Update TableNo Set CurrentAccessComputer = 2 Where TableID = 1")
+
+        Assert.False(web.WebService_MoveTableFromTableID(1, 2, Reason(""), resultID, resultText))
+
+        Assert.Equal(99, resultID)
+        Assert.NotEqual("", resultText)
+        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub WebService_MoveTableFromTableID_AfterTheBillDetailIsPrintedNeedsTheEditPermission()
+        db.GrantPermission("MoveCombine_Table")
+        db.Execute("Update ProductLevel Set AllowMoveOrderAfterPrintBillDetail = 1, LockEditOrderAfterPrintBillDetail = 1")
+        db.LoadFrontState()
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.AddTable(2)
+        db.Execute("Update OrderTransactionFront Set NoPrintBillDetail = 1, TransactionStatusID = 11 Where TransactionID = @p0", transID)
+        db.Execute("Update TableNo Set Status = 2 Where TableID = 1")
+
+        Assert.False(web.WebService_MoveTableFromTableID(1, 2, Reason(""), resultID, resultText))
+
+        Assert.Equal(99, resultID)
+        Assert.Equal("ไม่สามารถให้แก้ไขรายการได้เพราะท่านไม่มีสิทธิ์", resultText)
+        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+    End Sub
+
+    <Fact>
+    Public Sub WebService_CombineTableFromTableID_AddsFreeTablesToTheBill()
+        db.GrantPermission("MoveCombine_Table")
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.AddTable(2)
+        db.AddTable(3)
+
+        Assert.True(web.WebService_CombineTableFromTableID(1, {2, 3}, Reason(""), resultID, resultText), resultText)
+
+        Assert.Equal({1, 2, 3}, Links(transID).OrderBy(Function(t) t))
+        Assert.Equal({1, 1, 1}, {TableStatusOf(1), TableStatusOf(2), TableStatusOf(3)})
+        Assert.Equal(2, db.Query("Select * From HistoryOfMoveTable Where FrontFunctionID = 9").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub WebService_SplitCombinedTableFromTableID_FreesOneTableOfTheBill()
+        db.GrantPermission("MoveCombine_Table")
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.AddTable(2)
+        Assert.True(web.WebService_CombineTableFromTableID(1, {2}, Reason(""), resultID, resultText), resultText)
+
+        Assert.True(web.WebService_SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, {1}, Reason(""), resultID, resultText), resultText)
+
+        Assert.Equal({2}, Links(transID))
+        Assert.Equal({0, 1}, {TableStatusOf(1), TableStatusOf(2)})
+        Assert.Equal(2, CInt(Bill(transID)("TableID")))
+    End Sub
+
+    <Fact>
+    Public Sub WebService_MoveOrderToOtherTable_KeepsTheReasonSentWithoutAsking()
+        db.GrantPermission("MoveOrderBetweenTable", 206)
+        db.Execute("Update ProductLevel Set RequiredNoteMoveTableAndOrder = 1")
+        db.LoadFrontState()
+        Dim fromID As Integer = OpenTable(1, 50D, 2D)
+        AddOrder(fromID, 2, 20D, 1D, 0)
+        Dim toID As Integer = OpenTable(2, 30D)
+        Dim afterMove As New Data_TableDetail
+
+        Assert.True(web.WebService_MoveOrderToOtherTable(1, New List(Of Data_OrderAndAmount) From {New Data_OrderAndAmount With {.iOrderID = 1, .fAddAmount = 1}},
+                                                         2, Reason("Guests moved"), afterMove, resultID, resultText), resultText)
+
+        Assert.Equal(1, afterMove.iTableID)
+        Assert.Equal({"1:1", "2:1"}, Lines(fromID))
+        Assert.Equal({"1:1", "2:1"}, Lines(toID))
+        Dim history As DataRow = db.Query("Select * From HistoryOfMoveOrderDetail").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({fromID, 1, toID, 2}, {CInt(history("FromTransactionID")), CInt(history("FromOrderDetailID")), CInt(history("ToTransactionID")), CInt(history("ToOrderDetailID"))})
+        Assert.Equal("Guests moved", CStr(history("MoveReason")))
+    End Sub
+
+    <Fact>
+    Public Sub WebService_MoveOrderToOtherTable_RefusesAnItemOfAProductSet()
+        db.GrantPermission("MoveOrderBetweenTable", 206)
+        Dim fromID As Integer = OpenTable(1, 50D)
+        AddOrder(fromID, 2, 20D, 1D, -1)
+        Dim toID As Integer = OpenTable(2, 30D)
+        Dim afterMove As New Data_TableDetail
+
+        Assert.False(web.WebService_MoveOrderToOtherTable(1, New List(Of Data_OrderAndAmount) From {New Data_OrderAndAmount With {.iOrderID = 2, .fAddAmount = 1}},
+                                                          2, Reason(""), afterMove, resultID, resultText))
+
+        Assert.Equal(99, resultID)
+        Assert.Equal("Not allow to move item(s) in product set from iOrder.", resultText)
+        Assert.Equal({"1:1", "2:1"}, Lines(fromID))
+        Assert.Equal({"1:1"}, Lines(toID))
+    End Sub
+
+    <Fact>
+    Public Sub WebService_DeleteOrderInTransaction_VoidsTheSentOrder()
+        Dim transID As Integer = OpenTable(1, 50D)
+        Dim detail As Data_TransactionDetail = BillDetail(1)
+
+        Assert.True(web.WebService_DeleteOrderInTransaction({1}, Reason("Wrong dish"), detail, resultID, resultText), resultText)
+
+        Assert.Equal(0, resultID)
+        Dim row As DataRow = db.Query("Select * From OrderDetailFront Where TransactionID = @p0", transID).Rows(0)
+        Assert.Equal({3, FrontDatabase.StaffID}, {CInt(row("OrderStatusID")), CInt(row("VoidStaffID"))})
+        Assert.Equal(0D, detail.TransactionSummary.fSubTotalPrice)
+    End Sub
+
+    <Fact>
+    Public Sub WebService_DeleteOrderWithAmountInTransaction_VoidsPartOfTheOrder()
+        Dim transID As Integer = OpenTable(1, 50D, 3D)
+        Dim detail As Data_TransactionDetail = BillDetail(1)
+
+        Assert.True(web.WebService_DeleteOrderWithAmountInTransaction(1, 1D, Reason("Wrong dish"), detail, resultID, resultText), resultText)
+
+        Assert.Equal({"1:2", "2:1"}, Lines(transID))
+        Assert.Equal(3, CInt(db.Query("Select OrderStatusID From OrderDetailFront Where OrderDetailID = 2").Rows(0)(0)))
+        Assert.Equal(100D, detail.TransactionSummary.fSubTotalPrice)
+    End Sub
+
+    <Fact>
+    Public Sub WebService_DeleteOrderInTransaction_RefusesSentOrdersOnceTheBillDetailIsPrinted()
+        db.Execute("Update ProductLevel Set LockEditOrderAfterPrintBillDetail = 3")
+        db.LoadFrontState()
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.Execute("Update OrderTransactionFront Set NoPrintBillDetail = 1 Where TransactionID = @p0", transID)
+        Dim detail As Data_TransactionDetail = BillDetail(1)
+
+        Assert.False(web.WebService_DeleteOrderInTransaction({1}, Reason(""), detail, resultID, resultText))
+
+        Assert.Equal(99, resultID)
+        Assert.Equal(1, CInt(db.Query("Select OrderStatusID From OrderDetailFront").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub WebService_SetSeatNoAndOrderGroupNo_SetThemOnTheOrders()
+        Dim transID As Integer = OpenTable(1, 50D)
+        AddOrder(transID, 2, 20D, 1D, 0)
+        Dim detail As Data_TransactionDetail = BillDetail(1)
+
+        Assert.True(web.WebService_SetSeatNoToOrderData(3, {2}, detail, resultID, resultText), resultText)
+        Assert.True(web.WebService_SetOrderGroupNoToOrderData(4, {1, 2}, detail, resultID, resultText), resultText)
+
+        Dim rows = db.Query("Select SeatID, OrderGroupNo From OrderDetailFront Order By OrderDetailID").Rows.Cast(Of DataRow)()
+        Assert.Equal({"0:4", "3:4"}, rows.Select(Function(r) r(0).ToString() & ":" & r(1).ToString()).ToArray())
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    ''' <summary>A bill for two guests on table tableID with one sent order (ID 1) of product 10; returns its ID.</summary>
+    Private Function OpenTable(ByVal tableID As Integer, ByVal price As Decimal, Optional ByVal amount As Decimal = 1D) As Integer
+        db.AddTable(tableID)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Dim front = db.NewManager()
+        Assert.True(front.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        AddOrder(transID, 1, price, amount, 0)
+        db.Execute("Update TableNo Set CurrentAccessComputer = 0")
+        Return transID
+    End Function
+
+    Private Sub AddOrder(ByVal transID As Integer, ByVal orderID As Integer, ByVal price As Decimal, ByVal amount As Decimal, ByVal setType As Integer)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, ProductSetType, SaleMode, OrderTableID) " &
+                   "Select @p0, @p1, ComputerID, 10, @p2, @p3, @p3, 1, @p4, 1, TableID From OrderTransactionFront Where TransactionID = @p1", orderID, transID, amount, price, setType)
+        db.Execute("Update OrderTransactionFront Set HasOrder = 1 Where TransactionID = @p0", transID)
+    End Sub
+
+    Private Shared Function Reason(ByVal text As String) As Data_POSAuthorize
+        Return New Data_POSAuthorize With {.AuthorizeStaffID = FrontDatabase.StaffID, .ReasonText = text, .AllReasonText = text}
+    End Function
+
+    Private Function BillDetail(ByVal tableID As Integer) As Data_TransactionDetail
+        Dim transDetail As New Data_TransactionDetail
+        Assert.True(db.NewManager().RefreshTransactionDetail(tableID, transDetail, resultText), resultText)
+        Return transDetail
+    End Function
+
+    Private Function Bill(ByVal transID As Integer) As DataRow
+        Return db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows(0)
+    End Function
+
+    Private Function Links(ByVal transID As Integer) As Integer()
+        Return db.Query("Select TableNo From TableNoForOrder Where TransactionID = @p0 AND HistoryTrack = " &
+                        "(Select Max(HistoryTrack) From TableNoForOrder Where TransactionID = @p0) Order By InputID", transID).
+            Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+    End Function
+
+    Private Function TableStatusOf(ByVal tableID As Integer) As Integer
+        Return CInt(db.Query("Select Status From TableNo Where TableID = @p0", tableID).Rows(0)(0))
+    End Function
+
+    ''' <summary>The bill's order lines as "OrderDetailID:Amount".</summary>
+    Private Function Lines(ByVal transID As Integer) As String()
+        Return db.Query("Select OrderDetailID, Amount From OrderDetailFront Where TransactionID = @p0 Order By OrderDetailID", transID).Rows.Cast(Of DataRow)().
+            Select(Function(r) r(0).ToString() & ":" & CDec(r(1)).ToString("0.##")).ToArray()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        db.Dispose()
+    End Sub
+End Class
