@@ -61,8 +61,7 @@ Public Class WebServiceTableTests
         db.LoadFrontState()
         Dim transID As Integer = OpenTable(1, 50D)
         db.AddTable(2)
-        db.Execute("Update OrderTransactionFront Set NoPrintBillDetail = 1, TransactionStatusID = 11 Where TransactionID = @p0", transID)
-        db.Execute("Update TableNo Set Status = 2 Where TableID = 1")
+        db.Execute("Update OrderTransactionFront Set NoPrintBillDetail = 1 Where TransactionID = @p0", transID)
 
         Assert.False(web.WebService_MoveTableFromTableID(1, 2, Reason(""), resultID, resultText))
 
