@@ -1062,7 +1062,15 @@ Namespace POSManageOrderModule
         Public Function OtherIncome_AddOrUpdateOtherIncomeFromList(ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                                    ByVal addOtherIncomeList As List(Of POSTypeClass.Data_AddEditOtherIncome),
                                                                    ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Each item adds (IncomeID 0) or changes one other income; the bill's OtherIncome is then their sum.
+            For Each item As POSTypeClass.Data_AddEditOtherIncome In addOtherIncomeList
+                SaveOtherIncome(transDetail, item.IncomeID, item.IncomeName, item.IncomeAmount)
+            Next
+            StubSql.Execute(_conn, "Update OrderTransactionFront Set OtherIncome = (Select Coalesce(Sum(IncomeAmount), 0) From OtherIncomeDetailFront " & _
+                            "Where TransactionID = @p0 AND ComputerID = @p1) Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID)
+            LoadOtherIncome(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function OtherReceipt_ResetExcludeVATAndServiceCharge(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal skipCalculate As Integer, ByRef resultText As String) As Boolean

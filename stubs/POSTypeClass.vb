@@ -1404,7 +1404,11 @@ Namespace POSTypeClass
     ' Used only as parameter / list element types by src/.
     Public Class CRMActivateMember_Data
     End Class
+    ''' <summary>One other income to add (IncomeID 0) or change, as sent by the web service.</summary>
     Public Class Data_AddEditOtherIncome
+        Public IncomeID As Integer
+        Public IncomeName As String = ""
+        Public IncomeAmount As Decimal
     End Class
     Public Class Data_DiscountButtonForMobilePOS
     End Class

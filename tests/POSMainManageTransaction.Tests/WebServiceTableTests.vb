@@ -49,8 +49,9 @@ Public Class WebServiceTableTests
         Assert.False(web.WebService_MoveTableFromTableID(1, 2, Reason(""), resultID, resultText))
 
         Assert.Equal(99, resultID)
-        Assert.NotEqual("", resultText)
+        Assert.Equal("มีเครื่องอื่นใช้งานโต๊ะตัวนี้อยู่ ไม่อนุญาตให้ทำการเปลี่ยนแปลงรายการได้", resultText)
         Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(2, CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = 1").Rows(0)(0)))
         Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
     End Sub
 
@@ -186,6 +187,23 @@ Public Class WebServiceTableTests
 
         Dim rows = db.Query("Select SeatID, OrderGroupNo From OrderDetailFront Order By OrderDetailID").Rows.Cast(Of DataRow)()
         Assert.Equal({"0:4", "3:4"}, rows.Select(Function(r) r(0).ToString() & ":" & r(1).ToString()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub WebService_AddEditOtherIncomeForList_AddsAndChangesTheIncomesOfTheBill()
+        Dim transID As Integer = OpenTable(1, 50D)
+        db.Execute("Insert Into OtherIncomeDetailFront(TransactionID, ComputerID, IncomeName, IncomeAmount) Values(@p0, 1, 'Corkage', 10)", transID)
+        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim incomes As New List(Of Data_AddEditOtherIncome) From {
+            New Data_AddEditOtherIncome With {.IncomeID = 1, .IncomeName = "Corkage", .IncomeAmount = 15D},
+            New Data_AddEditOtherIncome With {.IncomeName = "Delivery", .IncomeAmount = 20D}}
+
+        Assert.True(web.WebService_AddEditOtherIncomeForList(detail, incomes, resultText), resultText)
+
+        Dim rows = db.Query("Select IncomeName, IncomeAmount From OtherIncomeDetailFront Where TransactionID = @p0 Order By IncomeID", transID).Rows.Cast(Of DataRow)()
+        Assert.Equal({"Corkage:15", "Delivery:20"}, rows.Select(Function(r) r(0).ToString() & ":" & CDec(r(1)).ToString("0.##")).ToArray())
+        Assert.Equal(35D, CDec(Bill(transID)("OtherIncome")))
+        Assert.Equal(35D, detail.TransactionSummary.fOtherIncomeSummary)
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
