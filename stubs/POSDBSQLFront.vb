@@ -242,7 +242,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionReceiptNo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As String
-            Throw New NotImplementedException()
+            ' The header, year, month and number of the bill's receipt; "" while it has none.
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select ot.ReceiptID, ot.ReceiptYear, ot.ReceiptMonth, (Select DocumentTypeHeader From DocumentType d Where d.DocumentTypeID = ot.DocType " & _
+                "AND d.LangID = 1 AND d.ShopID = 0 AND d.ComputerID In (ot.CloseComputerID, 0) Order By d.ComputerID Desc Limit 1) As Header From " & _
+                If(isFrontTable, "OrderTransactionFront", "OrderTransaction") & " ot Where ot.TransactionID = @p0 AND ot.ComputerID = @p1", transID, transComID)
+            If dt.Rows.Count = 0 OrElse IsDBNull(dt.Rows(0)("ReceiptID")) OrElse CInt(dt.Rows(0)("ReceiptID")) = 0 Then Return ""
+            Return pRoMiSeUtil.pRoMiSeUtil.GetReceiptHeader(dt.Rows(0)("Header").ToString(), CInt(dt.Rows(0)("ReceiptYear")), CInt(dt.Rows(0)("ReceiptMonth")), dt.Rows(0)("ReceiptID").ToString())
         End Function
 
         Public Shared Function GetTransactionSaleDate(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Date
@@ -283,27 +288,33 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function OrderFromWebAPI_DeleteRequestReference(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Delete From RequestReferenceForQROrdering Where TableID = @p0", tableID)
         End Function
 
         Public Shared Function OrderFromWebAPI_GetNumberOfRequestReference(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal saleDate As String, ByVal shopID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(objCnn, "Select Count(*) From RequestReferenceForQROrdering Where SaleDate = @p0 AND ShopID = @p1", StubSql.FromSqlLiteral(saleDate), shopID).Rows(0)(0))
         End Function
 
         Public Shared Function OrderFromWebAPI_GetOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal saleDate As String, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select OrderingCode From OrderingCodeForQROrdering Where TableID = @p0 AND SaleDate = @p1 AND ShopID = @p2", tableID, StubSql.FromSqlLiteral(saleDate), shopID)
         End Function
 
         Public Shared Function OrderFromWebAPI_GetRequestOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal saleDate As String, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' The day's requests, oldest first, with their table and zone.
+            Return StubSql.Query(objCnn, "Select r.TableID, t.TableName, Coalesce(t.ZoneID, 0) As ZoneID, z.ZoneName, r.RequestTime From RequestReferenceForQROrdering r " & _
+                "Left Join TableNo t On t.TableID = r.TableID Left Join TableZone z On z.ZoneID = t.ZoneID Where r.SaleDate = @p0 AND r.ShopID = @p1 Order By r.RequestTime, r.RequestID", _
+                StubSql.FromSqlLiteral(saleDate), shopID)
         End Function
 
         Public Shared Function OrderFromWebAPI_InsertOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal saleDate As String, ByVal shopID As Integer, ByVal orderingCode As String, ByVal insertDateTime As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into OrderingCodeForQROrdering(TableID, SaleDate, ShopID, OrderingCode, InsertDate) Values(@p0, @p1, @p2, @p3, @p4) " & _
+                "On Duplicate Key Update OrderingCode = @p3, InsertDate = @p4", tableID, StubSql.FromSqlLiteral(saleDate), shopID, orderingCode, StubSql.FromSqlLiteral(insertDateTime))
         End Function
 
         Public Shared Function OrderFromWebAPI_ListCurrentOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal saleDate As String, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select c.TableID, t.TableName, Coalesce(t.ZoneID, 0) As ZoneID, z.ZoneName, c.OrderingCode From OrderingCodeForQROrdering c " & _
+                "Left Join TableNo t On t.TableID = c.TableID Left Join TableZone z On z.ZoneID = t.ZoneID Where c.SaleDate = @p0 AND c.ShopID = @p1 Order By t.TableName, c.TableID", _
+                StubSql.FromSqlLiteral(saleDate), shopID)
         End Function
 
         Public Shared Function ProductionProgram_GetDocumentTypeForPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable

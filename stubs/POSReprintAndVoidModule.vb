@@ -99,7 +99,8 @@ Namespace POSReprintAndVoidModule
 
         Public Function RetrievePaymentDetailToPaidOrderDetailList(ByVal transactionID As Integer, ByVal computerID As Integer,
                                                                    ByVal isIncludePayment As Boolean) As List(Of POSTypeClass.Data_PaidOrderDetail)
-            Throw New NotImplementedException()
+            ' The bill's lines as shown once paid, with its payments only when asked for.
+            Return DisplayPaidOrderDetailList(transactionID, computerID).FindAll(Function(d) isIncludePayment OrElse Not d.bIsPayment)
         End Function
 
         ''' <summary>

@@ -1,0 +1,183 @@
+''' <summary>Web/API orders (read, search by reference, assign a table, acknowledge) and QR ordering requests, through the public class.</summary>
+Public Class OrderFromWebAPITests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+
+    <Fact>
+    Public Sub GetTransactionFromWebAPIDetail_ReadsTheWebOrderAndItsBill()
+        AddWebOrder(7, "W-100", "Malee")
+        Dim apiDetail As Data_TransactionFromWebAPIDetail = Nothing
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().OrderFromWebAPI_GetTransactionFromWebAPIDetail(7, FrontDatabase.ComputerID, apiDetail, resultText), resultText)
+
+        Assert.Equal("", resultText)
+        Assert.Equal(7, apiDetail.TransactionDetail.TransactionID)
+        Assert.Equal(CInt(POSMySQL.POSControl.OrderAPIStatusEnum.NewOrder), apiDetail.OrderAPIStatus)
+        Assert.Equal(2, apiDetail.APISaleType)
+        Assert.Equal("Malee", apiDetail.CustomerName)
+        Assert.Equal("0811111111", apiDetail.CustomerMobile)
+        Assert.Equal("", apiDetail.ReceiptNo)
+        Assert.Equal(New Date(2024, 1, 2, 11, 30, 0), apiDetail.PickupTime)
+    End Sub
+
+    <Fact>
+    Public Sub SearchTransactionFromWebAPIDetailFromReferenceNo_FindsTheDaysOrder()
+        AddWebOrder(7, "W-100", "Malee")
+        AddWebOrder(8, "W-200", "Somsri")
+        Dim apiDetail As Data_TransactionFromWebAPIDetail = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(db.NewManager().OrderFromWebAPI_SearchTransactionFromWebAPIDetailFromReferenceNo("W-200", apiDetail, resultText), resultText)
+
+        Assert.Equal(8, apiDetail.TransactionID)
+        Assert.Equal("Somsri", apiDetail.CustomerName)
+    End Sub
+
+    <Fact>
+    Public Sub SearchTransactionFromWebAPIDetailFromReferenceNo_UnknownReference_IsNotFound()
+        AddWebOrder(7, "W-100", "Malee")
+        Dim apiDetail As Data_TransactionFromWebAPIDetail = Nothing
+        Dim resultText As String = "x"
+
+        Assert.False(db.NewManager().OrderFromWebAPI_SearchTransactionFromWebAPIDetailFromReferenceNo("W-999", apiDetail, resultText))
+
+        Assert.Equal("", resultText)
+        Assert.Equal(-1, apiDetail.TransactionID)
+        Assert.Equal(-1, apiDetail.ComputerID)
+    End Sub
+
+    <Fact>
+    Public Sub AssignTableToTransactionDetail_PutsTheWebOrderOnTheTable()
+        AddWebOrder(7, "W-100", "Malee")
+        db.AddTable(5)
+        Dim detail As Data_TransactionDetail = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(db.NewManager().OrderFromWebAPI_AssignTableToTransactionDetail(7, FrontDatabase.ComputerID, 5, detail, resultText), resultText)
+
+        Assert.Equal(5, detail.TableID)
+        Assert.Equal(5, CInt(db.Query("Select TableID From OrderTransactionFront Where TransactionID = 7").Rows(0)(0)))
+        Assert.Equal(1, db.Query("Select * From TableNoForOrder Where TransactionID = 7 AND TableNo = 5").Rows.Count)
+        Assert.Equal(CInt(TableStatus.orderonhold_table), CInt(db.Query("Select Status From TableNo Where TableID = 5").Rows(0)(0)))
+        Assert.Equal(48, CInt(db.Query("Select FrontFunctionID From HistoryOfMoveTable Where FromTransactionID = 7 AND FromTableID = 0 AND ToTableID = 5").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub SetAcknowledgeTime_MarksTheNewOrderAcknowledgedByTheStaff()
+        AddWebOrder(7, "W-100", "Malee")
+        Dim manager = db.NewManager()
+        Dim apiDetail As Data_TransactionFromWebAPIDetail = Nothing
+        Dim resultText As String = ""
+        Assert.True(manager.OrderFromWebAPI_GetTransactionFromWebAPIDetail(7, FrontDatabase.ComputerID, apiDetail, resultText), resultText)
+
+        manager.OrderFromWebAPI_SetAcknowledgeTime(apiDetail)
+
+        Dim row As DataRow = db.Query("Select * From OrderTransactionOrderAPIFront Where TransactionID = 7").Rows(0)
+        Assert.Equal(CInt(POSMySQL.POSControl.OrderAPIStatusEnum.Acknowledge), CInt(row("OrderAPIStatus")))
+        Assert.Equal(FrontDatabase.StaffID, CInt(row("AcknowledgeStaffID")))
+        Assert.Equal(CDate(row("AcknowledgeTime")), apiDetail.AcknowledgeTime)
+    End Sub
+
+    <Fact>
+    Public Sub GetNumberRequestForQROrdering_CountsTodaysRequestsOfTheShop()
+        AddRequest(5, 0)
+        AddRequest(6, 0)
+        AddRequest(7, -1)
+
+        Assert.Equal(2, db.NewManager().OrderFromWebAPI_GetNumberRequestForQROrdering())
+    End Sub
+
+    <Fact>
+    Public Sub DisplayRequestForQROrderingDetail_GivesTheTableACodeAndListsItAsCurrent()
+        db.AddTable(5)
+        AddRequest(5, 0)
+        Dim requested, message, afterwards, current As String
+        requested = "" : message = "" : afterwards = "" : current = ""
+
+        Driving(Sub() db.NewManager().OrderFromWebAPI_DisplayRequestForQROrderingDetail(),
+                Tuple.Create(Of String, Action(Of Form))("frmDisplayRequestOrderingCode", Sub(f)
+                                                                                             requested = Rows(f)
+                                                                                             ClickCell(Find(Of XPTable.Models.Table)(f, "xptRequestOrderingCode"), 0, 3)
+                                                                                         End Sub),
+                Tuple.Create(Of String, Action(Of Form))("frmPOSMessage", Sub(f)
+                                                                             message = Find(Of Label)(f, "lblMessage").Text
+                                                                             Find(Of Button)(f, "btnOK").PerformClick()
+                                                                         End Sub),
+                Tuple.Create(Of String, Action(Of Form))("frmDisplayRequestOrderingCode", Sub(f)
+                                                                                             afterwards = Rows(f)
+                                                                                             Find(Of Button)(f, "xcmdDisplayCurrentOrderingCode").PerformClick()
+                                                                                         End Sub),
+                Tuple.Create(Of String, Action(Of Form))("frmDisplayCurrentOrderingCode", Sub(f)
+                                                                                             current = Rows(f)
+                                                                                             Find(Of Button)(f, "xcmdCancel").PerformClick()
+                                                                                         End Sub),
+                Tuple.Create(Of String, Action(Of Form))("frmDisplayRequestOrderingCode", Sub(f) Find(Of Button)(f, "xcmdCancel").PerformClick()))
+
+        Dim code As String = db.Query("Select OrderingCode From OrderingCodeForQROrdering Where TableID = 5 AND SaleDate = CurDate() AND ShopID = @p0", FrontDatabase.ShopID).Rows(0)(0).ToString()
+        Assert.Matches("^[0-9]{3}$", code)
+        Assert.StartsWith("T5|", requested)
+        Assert.EndsWith("T5 = " & code, message)
+        Assert.Equal("", afterwards)
+        Assert.Equal("T5|" & code, current)
+        Assert.Equal(0, db.Query("Select * From RequestReferenceForQROrdering").Rows.Count)
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    ''' <summary>A web order of today as the web system writes it: a bill with no table, its reference number and its API row.</summary>
+    Private Sub AddWebOrder(ByVal transID As Integer, ByVal referenceNo As String, ByVal customerName As String)
+        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, ShopID, SaleDate, SaleMode, TableID, TransactionStatusID, TransactionName, ReferenceNo, TransactionAdditionalType, OpenTime, OpenStaffID, NoCustomer) " &
+                   "Values(@p0, @p1, @p2, CurDate(), 1, 0, 1, @p3, @p4, @p5, Now(), @p6, 1)",
+                   transID, FrontDatabase.ComputerID, FrontDatabase.ShopID, customerName, referenceNo, CInt(POSMySQL.POSControl.TransactionAdditionalTypeEnum.WebAPI), FrontDatabase.StaffID)
+        db.Execute("Insert Into OrderTransactionOrderAPIFront(TransactionID, ComputerID, ShopID, SaleMode, APISaleType, OrderAPIStatus, InsertDate, PickupTime, CustomerName, CustomerMobile, Remark) " &
+                   "Values(@p0, @p1, @p2, 1, 2, @p3, Now(), '2024-01-02 11:30:00', @p4, '0811111111', '')",
+                   transID, FrontDatabase.ComputerID, FrontDatabase.ShopID, CInt(POSMySQL.POSControl.OrderAPIStatusEnum.NewOrder), customerName)
+    End Sub
+
+    Private Sub AddRequest(ByVal tableID As Integer, ByVal dayOffset As Integer)
+        db.Execute("Insert Into RequestReferenceForQROrdering(TableID, SaleDate, ShopID, RequestTime) Values(@p0, CurDate() + Interval @p1 Day, @p2, Now())", tableID, dayOffset, FrontDatabase.ShopID)
+    End Sub
+
+    ''' <summary>The rows of the dialog's list: the table name and the third column, rows joined by ";".</summary>
+    Private Shared Function Rows(ByVal f As Form) As String
+        Return String.Join(";", Find(Of XPTable.Models.Table)(f, "xptRequestOrderingCode").TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text & "|" & r.Cells(2).Text))
+    End Function
+
+    ''' <summary>Presses the button cell of a row the way a mouse click does (down and up over the cell).</summary>
+    Private Shared Sub ClickCell(ByVal table As XPTable.Models.Table, ByVal row As Integer, ByVal column As Integer)
+        Dim x As Integer = table.ColumnModel.Columns.Cast(Of XPTable.Models.Column)().Take(column).Sum(Function(c) c.Width) + table.ColumnModel.Columns(column).Width \ 2
+        Dim y As Integer = table.ColumnModel.HeaderHeight + row * table.TableModel.RowHeight + table.TableModel.RowHeight \ 2
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+        For Each handler As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(table, {e})
+        Next
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>Runs the call while a timer answers, in order, each named dialog once it is the top open form.</summary>
+    Private Shared Sub Driving(ByVal callWithDialogs As Action, ByVal ParamArray steps() As Tuple(Of String, Action(Of Form)))
+        Dim index As Integer = 0
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       If index >= steps.Length OrElse Application.OpenForms.Count = 0 Then Exit Sub
+                                       Dim top As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                                       If top.Name <> steps(index).Item1 OrElse Not top.Visible Then Exit Sub
+                                       Dim action As Action(Of Form) = steps(index).Item2
+                                       index += 1
+                                       top.BeginInvoke(New MethodInvoker(Sub() action(top)))
+                                   End Sub
+            timer.Start()
+            callWithDialogs()
+            Assert.Equal(steps.Length, index)
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        db.Dispose()
+    End Sub
+End Class
