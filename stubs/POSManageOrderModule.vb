@@ -992,7 +992,10 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function GetMemberPromotionPriceGroupID(ByVal currentDateTime As Date, ByVal memberGroupID As Integer, ByVal saleDate As Date) As Integer
-            Throw New NotImplementedException()
+            ' The price group of the member group's promotion on the sale date; 0 when it has none.
+            Dim dt As DataTable = StubSql.Query(_conn, "Select PriceGroupID From MemberGroupPromotion Where MemberGroupID = @p0 AND @p1 Between FromDate AND ToDate " & _
+                                                "Order By FromDate Desc Limit 1", memberGroupID, saleDate.Date)
+            Return If(dt.Rows.Count = 0, 0, CInt(dt.Rows(0)(0)))
         End Function
 
         Public Function ListCurrentMemberPromotion(ByVal memberGroupID As Integer, ByRef memberPromoList As List(Of POSTypeClass.Data_PromotionInfo), ByRef resultText As String) As Boolean

@@ -85,7 +85,27 @@ Namespace POSPaymentModule
                                                  ByRef prepaidCurrentAmount As Decimal,
                                                  ByRef paymentDetailList As List(Of POSTypeClass.PaymentDetail_Data),
                                                  ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Pays all that is due with the prepaid pay type (PayType.IsPrepaid) out of the member's balance (MemberPrepaid).
+            Dim due As Decimal
+            If Not AmountDue(transDetail, due, resultText) Then Return False
+            Dim payType As DataTable = StubSql.Query(_conn, "Select PayTypeID From PayType Where IsPrepaid = 1 Order By PayTypeID")
+            If payType.Rows.Count = 0 Then
+                resultText = "Payment Not Found"
+                Return False
+            End If
+            Dim balance As DataTable = StubSql.Query(_conn, "Select Balance From MemberPrepaid Where MemberID = @p0", memberID)
+            prepaidPreviousAmount = If(balance.Rows.Count = 0, 0D, CDec(balance.Rows(0)(0)))
+            If StubSql.Execute(_conn, "Update MemberPrepaid Set Balance = Balance - @p1 Where MemberID = @p0 AND Balance >= @p1", memberID, due) = 0 Then
+                prepaidCurrentAmount = prepaidPreviousAmount
+                resultText = "The prepaid balance is less than the amount due."
+                Return False
+            End If
+            prepaidCurrentAmount = CDec(StubSql.Query(_conn, "Select Balance From MemberPrepaid Where MemberID = @p0", memberID).Rows(0)(0))
+            Dim pay As New POSTypeClass.PaymentDetail_Data()
+            SetPayment(pay, CInt(payType.Rows(0)(0)), due, due)
+            paymentDetailList = New List(Of POSTypeClass.PaymentDetail_Data) From {pay}
+            resultText = ""
+            Return True
         End Function
 
         Public Function FinalizeTransaction(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal closeSessionID As Integer,

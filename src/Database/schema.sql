@@ -522,11 +522,28 @@ CREATE TABLE IF NOT EXISTS `MaxTransactionNo` (
   PRIMARY KEY (`ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- MemberGroupPromotion: the price group of a member group's promotion from FromDate to ToDate.
+CREATE TABLE IF NOT EXISTS `MemberGroupPromotion` (
+  `MemberGroupID` INT NOT NULL DEFAULT 0,
+  `PriceGroupID` INT NOT NULL DEFAULT 0,
+  `FromDate` DATE NOT NULL,
+  `ToDate` DATE NOT NULL,
+  PRIMARY KEY (`MemberGroupID`, `FromDate`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberPrepaid: a member's prepaid balance.
+CREATE TABLE IF NOT EXISTS `MemberPrepaid` (
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `Balance` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  PRIMARY KEY (`MemberID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Members` (
   `MemberID` INT NOT NULL DEFAULT 0,
   `MemberCode` VARCHAR(100) NULL,
   `MemberFirstName` VARCHAR(100) NULL,
   `MemberLastName` VARCHAR(100) NULL,
+  `MemberGroupID` INT NULL DEFAULT 0,
   PRIMARY KEY (`MemberID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -1135,13 +1152,14 @@ CREATE TABLE IF NOT EXISTS `PayDetailFront` (
 -- PayDetail: the paid bills' payment rows in the real tables (same columns as PayDetailFront).
 CREATE TABLE IF NOT EXISTS `PayDetail` LIKE `PayDetailFront`;
 
--- PayType: the pay types the pay dialog offers (IsStockOnly 1: those of the stock-only payment; 1 is cash);
+-- PayType: the pay types the pay dialog offers (IsStockOnly 1: those of the stock-only payment; IsPrepaid 1: paid from MemberPrepaid; 1 is cash);
 -- SaleDocumentTypeID / VoidDocumentTypeID set for the stock-document pay types of the production program.
 CREATE TABLE IF NOT EXISTS `PayType` (
   `PayTypeID` INT NOT NULL DEFAULT 0,
   `ProductLevelID` INT NOT NULL DEFAULT 0,
   `PayTypeName` VARCHAR(100) NULL,
   `IsStockOnly` TINYINT NULL DEFAULT 0,
+  `IsPrepaid` TINYINT NULL DEFAULT 0,
   `SaleDocumentTypeID` INT NULL,
   `VoidDocumentTypeID` INT NULL,
   PRIMARY KEY (`PayTypeID`, `ProductLevelID`)

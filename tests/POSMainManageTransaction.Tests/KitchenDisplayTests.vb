@@ -207,6 +207,62 @@ Public Class KitchenDisplayTests
         Assert.Equal(FrontDatabase.StaffID, CInt(db.Query("Select ClearStaffID From KDS_RedirectPrinterHistory Where ToPrinterID = 4").Rows(0)(0)))
     End Sub
 
+    <Fact>
+    Public Sub KDS_SubmitAndPayTransactionWithPrepaid_PaysTheBillFromTheMembersBalanceAndPutsItOnTheDisplay()
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = PrepaidBill(manager, 100D)
+        Dim previous, current As Decimal
+        Dim resultText As String = ""
+
+        Assert.True(manager.KDS_SubmitAndPayTransactionWithPrepaid(7, False, previous, current, detail, resultText), resultText)
+
+        Assert.Equal({100D, 50D}, {previous, current})
+        Assert.Equal(50D, CDec(db.Query("Select Balance From MemberPrepaid Where MemberID = 7").Rows(0)(0)))
+        Dim pay As DataRow = db.Query("Select * From PayDetailFront Where TransactionID = @p0 AND ComputerID = @p1", detail.TransactionID, detail.ComputerID).Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({3D, 50D}, {CDec(pay("PayTypeID")), CDec(pay("PayPrice"))})
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", detail.TransactionID, detail.ComputerID).Rows(0)
+        Assert.Equal(2, CInt(bill("TransactionStatusID")))
+        Assert.Equal(7, CInt(bill("MemberDiscountID")))
+        Assert.True(detail.IsPaymentComplete)
+        Dim kds As DataRow = db.Query("Select * From KDSTransactionDetailFront").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({detail.TransactionID, detail.ComputerID}, {CInt(kds("TransactionID")), CInt(kds("ComputerID"))})
+    End Sub
+
+    <Fact>
+    Public Sub KDS_SubmitAndPayTransactionWithPrepaid_RefusesABalanceBelowTheBill()
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = PrepaidBill(manager, 30D)
+        Dim previous, current As Decimal
+        Dim resultText As String = ""
+
+        Assert.False(manager.KDS_SubmitAndPayTransactionWithPrepaid(7, False, previous, current, detail, resultText))
+
+        Assert.NotEmpty(resultText)
+        Assert.Equal(30D, CDec(db.Query("Select Balance From MemberPrepaid Where MemberID = 7").Rows(0)(0)))
+        Assert.Equal(0, db.Query("Select * From PayDetailFront").Rows.Count)
+        Assert.Equal(CInt(TransactionStatus.Open), CInt(db.Query("Select TransactionStatusID From OrderTransactionFront").Rows(0)(0)))
+        Assert.Equal(0, db.Query("Select * From KDSTransactionDetailFront").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub KDSForWebService_AddTransactionAndOrder_WithAMemberCodeGivesTheBillTheMembersPriceGroupAndPaysFromPrepaid()
+        db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName, MemberGroupID) Values(7, 'M07', 'Ann', 'Lee', 2)")
+        db.Execute("Insert Into MemberGroupPromotion(MemberGroupID, PriceGroupID, FromDate, ToDate) Values(2, 4, CurDate() - Interval 9 Day, CurDate() - Interval 1 Day), " &
+                   "(2, 5, CurDate(), CurDate() + Interval 1 Day)")
+        db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, 200)")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsPrepaid) Values(1, 'Cash', 0), (3, 'Prepaid', 1)")
+        Dim kds As Data_KDSDetailForWebService = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(db.NewManager().KDSForWebService_AddTransactionAndOrder(1, 1, "M07", 1, Orders("F01", 2), kds, resultText), resultText)
+
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", kds.TransactionID, kds.ComputerID).Rows(0)
+        Assert.Equal({7, 5, 2}, {CInt(bill("MemberDiscountID")), CInt(bill("MemberPriceGroupID")), CInt(bill("TransactionStatusID"))})
+        Assert.Equal({7, 200, 100}, {kds.MemberID, CInt(kds.PreviousPrepaidAmount), CInt(kds.CurrentPrepaidAmount)})
+        Assert.Equal("Ann Lee", kds.MemberFirstName & " " & kds.MemberLastName)
+        Assert.Equal(1, db.Query("Select * From KDSTransactionDetailFront").Rows.Count)
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     Private Shared Function Orders(ByVal ParamArray codeAndAmount() As Object) As DataTable
@@ -227,6 +283,19 @@ Public Class KitchenDisplayTests
         Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
         Dim detail As New Data_TransactionDetail
         Assert.True(manager.RefreshTransactionDetail(transID, comID, detail, resultText), resultText)
+        Return detail
+    End Function
+
+    ''' <summary>Member 7 with the given prepaid balance, and an open bill on table 5 with 2 x 25 of fried rice, read back.</summary>
+    Private Function PrepaidBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal balance As Decimal) As Data_TransactionDetail
+        db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName) Values(7, 'M07', 'Ann', 'Lee')")
+        db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, @p0)", balance)
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsPrepaid) Values(1, 'Cash', 0), (3, 'Prepaid', 1)")
+        Dim detail As Data_TransactionDetail = OpenBill(manager)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                   "Values(1, @p0, @p1, 1, 2, 25, 25, 1, 1)", detail.TransactionID, detail.ComputerID)
+        Dim resultText As String = ""
+        Assert.True(manager.RefreshTransactionDetail(detail.TransactionID, detail.ComputerID, detail, resultText), resultText)
         Return detail
     End Function
 
