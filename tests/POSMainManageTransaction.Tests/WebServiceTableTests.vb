@@ -193,9 +193,10 @@ Public Class WebServiceTableTests
     Public Sub WebService_AddEditOtherIncomeForList_AddsAndChangesTheIncomesOfTheBill()
         Dim transID As Integer = OpenTable(1, 50D)
         db.Execute("Insert Into OtherIncomeDetailFront(TransactionID, ComputerID, IncomeName, IncomeAmount) Values(@p0, 1, 'Corkage', 10)", transID)
+        Dim incomeID As Integer = CInt(db.Query("Select IncomeID From OtherIncomeDetailFront Where TransactionID = @p0", transID).Rows(0)(0))
         Dim detail As Data_TransactionDetail = BillDetail(1)
         Dim incomes As New List(Of Data_AddEditOtherIncome) From {
-            New Data_AddEditOtherIncome With {.IncomeID = 1, .IncomeName = "Corkage", .IncomeAmount = 15D},
+            New Data_AddEditOtherIncome With {.IncomeID = incomeID, .IncomeName = "Corkage", .IncomeAmount = 15D},
             New Data_AddEditOtherIncome With {.IncomeName = "Delivery", .IncomeAmount = 20D}}
 
         Assert.True(web.WebService_AddEditOtherIncomeForList(detail, incomes, resultText), resultText)
