@@ -160,7 +160,17 @@ Namespace POSPaymentModule
         End Sub
 
         Public Function OrderWebAPI_CalculateAllDataForCloseTransaction(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' A web order paid on the web: its receipt totals and discount-detail rows as FinalizeTransaction writes them;
+            ' the payment is complete when its payment rows cover the grand total.
+            Dim due As Decimal
+            If Not AmountDue(transDetail, due, resultText) Then Return False
+            Dim paid As Decimal = CDec(StubSql.Query(_conn, "Select Coalesce(Sum(PayPrice), 0) From PayDetailFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                     transDetail.TransactionID, transDetail.ComputerID).Rows(0)(0))
+            StubSql.Execute(_conn, "Update OrderTransactionFront Set ReceiptTotalAmount = @p2, ReceiptPayPrice = @p3 Where TransactionID = @p0 AND ComputerID = @p1", _
+                            transDetail.TransactionID, transDetail.ComputerID, transDetail.TransactionSummary.fTotalProductAmount, due)
+            InsertOrderDiscountDetailForPaidTransaction(transDetail.TransactionID, transDetail.ComputerID, resultText)
+            transDetail.IsPaymentComplete = (paid >= due)
+            Return True
         End Function
 
         Private Const CashPayTypeID As Integer = 1

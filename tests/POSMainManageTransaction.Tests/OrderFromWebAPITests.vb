@@ -23,6 +23,26 @@ Public Class OrderFromWebAPITests
     End Sub
 
     <Fact>
+    Public Sub GetTransactionFromWebAPIDetail_PaidNewOrder_GetsItsCloseTotals()
+        AddWebOrder(7, "W-100", "Malee")
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                   "Values(1, 7, @p0, 10, 2, 60, 60, 1, 1)", FrontDatabase.ComputerID)
+        db.Execute("Insert Into PayDetailFront(TransactionID, ComputerID, PayDetailID, PayTypeID, PayPrice, CashChange, PaidBy) Values(7, @p0, 1, 1, 120, 0, '')", FrontDatabase.ComputerID)
+        db.Execute("Update OrderTransactionFront Set TransactionStatusID = 2 Where TransactionID = 7")
+        Dim apiDetail As Data_TransactionFromWebAPIDetail = Nothing
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().OrderFromWebAPI_GetTransactionFromWebAPIDetail(7, FrontDatabase.ComputerID, apiDetail, resultText), resultText)
+
+        Assert.True(apiDetail.TransactionDetail.IsPaymentComplete)
+        Dim row As DataRow = db.Query("Select ReceiptTotalAmount, ReceiptPayPrice From OrderTransactionFront Where TransactionID = 7").Rows(0)
+        Assert.Equal(2D, CDec(row("ReceiptTotalAmount")))
+        Assert.Equal(120D, CDec(row("ReceiptPayPrice")))
+        Assert.Equal(1, db.Query("Select * From OrderDiscountDetailFront Where TransactionID = 7 AND OrderDetailID = 1").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub SearchTransactionFromWebAPIDetailFromReferenceNo_FindsTheDaysOrder()
         AddWebOrder(7, "W-100", "Malee")
         AddWebOrder(8, "W-200", "Somsri")
