@@ -1101,7 +1101,12 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub SetNoCustomerByBuffetProductForBuffetShop(ByVal transactionID As Integer, ByVal computerID As Integer)
-            Throw New NotImplementedException()
+            ' The bill's guests are the amount of its live (status 1, 5) buffet product lines; a bill without them keeps its count.
+            Dim buffetAmount As Decimal = CDec(StubSql.Query(_conn, "Select IfNull(Sum(od.Amount), 0) From OrderDetailFront od Join ProductBuffetSetting p On p.ProductBuffetID = od.ProductID " & _
+                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID IN (1, 5)", transactionID, computerID).Rows(0)(0))
+            If buffetAmount > 0 Then
+                StubSql.Execute(_conn, "Update OrderTransactionFront Set NoCustomer = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID, CInt(buffetAmount))
+            End If
         End Sub
 
         Public Sub SetNoCustomerByBuffetProductForBuffetShop(ByRef transDetail As POSTypeClass.Data_TransactionDetail)

@@ -207,6 +207,26 @@ Public Class WebServiceTableTests
         Assert.Equal(35D, detail.TransactionSummary.fOtherIncomeSummary)
     End Sub
 
+    <Fact>
+    Public Sub WebService_Buffet_SetNoOfCustomerByBuffetProduct_SetsTheGuestsFromTheBuffetProductsWhenTheShopSavesThem()
+        Dim transID As Integer = OpenTable(1, 299D, 3D)
+        AddOrder(transID, 2, 20D, 2D, 0)
+        db.Execute("Update OrderDetailFront Set ProductID = 11 Where OrderDetailID = 2")
+        db.Execute("Insert Into ProductBuffetSetting(ProductBuffetID) Values(10)")
+        db.Execute("Update ProductLevel Set HasBuffetFeature = 1")
+        db.LoadFrontState()
+        Try
+            web.WebService_Buffet_SetNoOfCustomerByBuffetProduct(transID, FrontDatabase.ComputerID)
+            Assert.Equal(2, CInt(Bill(transID)("NoCustomer")))
+
+            clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType = 1
+            web.WebService_Buffet_SetNoOfCustomerByBuffetProduct(transID, FrontDatabase.ComputerID)
+            Assert.Equal(3, CInt(Bill(transID)("NoCustomer")))
+        Finally
+            clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType = 0
+        End Try
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     ''' <summary>A bill for two guests on table tableID with one sent order (ID 1) of product 10; returns its ID.</summary>
