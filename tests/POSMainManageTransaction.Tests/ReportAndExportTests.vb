@@ -1,0 +1,134 @@
+''' <summary>Front reports, the export of sale data (frmExportDataOption), the airport and AOT links, through the public class.</summary>
+Public Class ReportAndExportTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+    End Sub
+
+    <Fact>
+    Public Sub ExportFile_ExportSaleToTextFile_OffersUsageStockAndSaleInTheDialog()
+        UseAirport()
+        clsUtilData.CMCPMS_ExportUsageStockToTextFile = True
+        Dim manager As POSMainManageTransaction = db.NewManager()
+        Assert.True(manager.ExportFile_HasDisplayExportSaleToTextFileButton())
+
+        Dim shown As Boolean = False
+        AnsweringDialog("frmExportDataOption", Sub(f)
+                                                   shown = True
+                                                   Control(Of Button)(f, "xcmdExportTextFileToAirport").PerformClick()
+                                                   Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                               End Sub, Sub() manager.ExportFile_ExportSaleToTextFile())
+
+        Assert.True(shown)
+        Assert.Contains(LogLines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
+        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("PMSComanche_ManualExportUsageStock"))
+    End Sub
+
+    <Fact>
+    Public Sub ExportFile_ExportSaleToTextFile_NothingConfiguredNoButtonAndNoExport()
+        Dim manager As POSMainManageTransaction = db.NewManager()
+
+        Assert.False(manager.ExportFile_HasDisplayExportSaleToTextFileButton())
+        manager.ExportFile_ExportSaleToTextFile()
+
+        Assert.Empty(LogLines())
+    End Sub
+
+    <Fact>
+    Public Sub ExportFile_ExportSaleToTextFile_OneOptionRunsWithoutTheDialog()
+        clsUtilData.POSExportToOtherSystem.ExportForSystemType = ExportDataToOtherSystemType.AOT_Export
+        Dim manager As POSMainManageTransaction = db.NewManager()
+
+        Assert.True(manager.ExportFile_HasDisplayExportSaleToTextFileButton())
+        manager.ExportFile_ExportSaleToTextFile()
+
+        Assert.Contains(LogLines(), Function(l) l.Contains("AOT_SetConfigSetting"))
+    End Sub
+
+    <Fact>
+    Public Sub Airport_ExportSaleDataToTextFile_RunsOnlyWhenThePropertyIsOn()
+        Dim manager As POSMainManageTransaction = db.NewManager()
+        Assert.False(manager.Airport_HasExportSaleDataFeature())
+        manager.Airport_ExportSaleDataToTextFile()
+        Assert.Empty(LogLines())
+
+        UseAirport()
+        Assert.True(manager.Airport_HasExportSaleDataFeature())
+        manager.Airport_ExportSaleDataToTextFile()
+        Assert.Contains(LogLines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
+    End Sub
+
+    <Fact>
+    Public Sub AOT_LogInLogOutAndConfig_GoThroughTheAOTLink()
+        Dim manager As POSMainManageTransaction = db.NewManager()
+
+        Assert.True(manager.AOT_LogInToAOTSystem())
+        Assert.True(manager.AOT_LogOutToAOTSystem())
+        manager.AOT_SetShopAndComputerConfig()
+
+        Assert.Equal({"AOT_SendLogIn", "AOT_SendLogOut", "AOT_SetConfigSetting"}, LogLines().Select(Function(l) l.Split(ControlChars.Tab)(1).Split("."c).Last()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Reports_OpenEachReportForTheLoggedInStaff()
+        Dim manager As POSMainManageTransaction = db.NewManager()
+        Dim calls As New List(Of Action) From {
+            AddressOf manager.DisplayFrontReport, AddressOf manager.Report_HistoryOfOrder, AddressOf manager.Report_PrintBillDetail,
+            AddressOf manager.Report_FrontStock, AddressOf manager.Report_TelralixFrontStock, AddressOf manager.Report_CompleteSession,
+            AddressOf manager.Report_AllSessionInOneDay, AddressOf manager.Report_OrderBookRecord, AddressOf manager.Report_ReturnProduct,
+            AddressOf manager.Report_SumamrySaleByTimeRange, AddressOf manager.Report_SaleByProduct, AddressOf manager.Report_Philippines_POSXReading,
+            AddressOf manager.Report_Philippines_POSZReading, AddressOf manager.Deposit_DisplayProductFromDepositReport}
+
+        For Each c As Action In calls
+            c()
+        Next
+
+        Dim lines As String() = LogLines()
+        Assert.Equal(calls.Count, lines.Length)
+        Assert.All(lines, Sub(l) Assert.Contains("POSDisplayFrontReport.", l))
+        Assert.All(lines, Sub(l) Assert.EndsWith("iStaffID=" & FrontDatabase.StaffID, l))
+        Assert.Equal(calls.Count, lines.Select(Function(l) l.Split(ControlChars.Tab)(1)).Distinct().Count())
+    End Sub
+
+    Private Sub UseAirport()
+        db.Execute("Insert Into ProgramProperty(PropertyID, PropertyValue, PropertyTextValue) Values(@p0, 1, '')", CInt(POSProgramPropertyType.Using_Airport_PMS))
+        db.LoadFrontState()
+    End Sub
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms
+                                           If f.Name = formName Then
+                                               timer.Stop()
+                                               answer(f)
+                                               Exit For
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            callWithDialog()
+        End Using
+    End Sub
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Function LogLines() As String()
+        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        clsUtilData.CMCPMS_ExportUsageStockToTextFile = False
+        If File.Exists(logPath) Then File.Delete(logPath)
+        db.Dispose()
+    End Sub
+End Class
