@@ -28,8 +28,10 @@ Namespace POSInventoryAtFront
             Throw New NotImplementedException()
         End Function
 
+        ''' <summary>Stock counts (types 24, 30, 7 as in HasStockCountDocument) of this inventory still at status 1, not approved (2).</summary>
         Public Function GetNumberAlertNotApproveStockCountDocument() As Integer
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(_conn, "Select Count(*) From Document Where ProductLevelID = @p0 AND DocumentTypeID IN (24,30,7) AND DocumentStatus = 1",
+                                      FrontUtil.clsUtilData.POSInvID).Rows(0)(0))
         End Function
 
     End Class

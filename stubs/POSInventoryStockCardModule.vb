@@ -27,7 +27,20 @@ Namespace POSInventoryStockCardModule
                                                               ByVal returnType As ReturnLessThanMinimumStockType, ByVal staffID As Integer,
                                                               ByRef minimumStockList As List(Of MaterialForDisplayMinimumStock_Data),
                                                               ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            minimumStockList = New List(Of MaterialForDisplayMinimumStock_Data)
+            If returnType = ReturnLessThanMinimumStockType.NoCheckMinimumStock Then Return True
+            Dim limit As String = If(returnType = ReturnLessThanMinimumStockType.ReturnLessThanEqualMinimumSaleStock, "m.MinimumSaleStock", "m.MinimumStock")
+            Dim compare As String = If(returnType = ReturnLessThanMinimumStockType.ReturnLessThanMinimumStock, " < ", " <= ")
+            ' Current stock: the sum of the material's stock card rows in this inventory up to the stock date.
+            Dim dt As DataTable = StubSql.Query(conn, "Select m.MaterialID, m.MaterialCode, m.MaterialName, m.UnitName, " & limit & " As MinAmount, " &
+                " (Select IfNull(Sum(c.Amount), 0) From StockCard c Where c.MaterialID = m.MaterialID AND c.InventoryID = @p0 AND c.StockDate <= @p1) As CurrentAmount" &
+                " From Materials m Where m.Deleted = 0 Having CurrentAmount" & compare & "MinAmount Order By m.MaterialCode", inventoryID, stockDate.Date)
+            For Each r As DataRow In dt.Rows
+                minimumStockList.Add(New MaterialForDisplayMinimumStock_Data With {.MaterialID = CInt(r("MaterialID")), .MaterialCode = r("MaterialCode").ToString(),
+                    .MaterialName = r("MaterialName").ToString(), .MimimumStock_DisplayAmount = CDec(r("MinAmount")), .CurrentStock_DisplayAmount = CDec(r("CurrentAmount")),
+                    .UnitName = r("UnitName").ToString()})
+            Next
+            Return True
         End Function
 
     End Class
