@@ -434,7 +434,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function InsertFeatureOnComputerHistory(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal staffID As Integer, ByVal computerID As Integer, ByVal actionDateTime As Date, ByVal frontFunctionID As Integer, ByVal reasonText As String) As Integer
-            Throw New NotImplementedException()
+            ' A feature used on the computer itself, on no table (TableID 0).
+            Return InsertFeatureOnComputerHistory(dbUtil, objCnn, shopID, 0, staffID, computerID, actionDateTime, frontFunctionID, reasonText)
         End Function
 
         ''' <summary>Records that a front function (frontFunctionID) was used on a table by a staff at a computer.</summary>

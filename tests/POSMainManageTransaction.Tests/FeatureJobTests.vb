@@ -1,0 +1,83 @@
+''' <summary>Small features through the public class: the cash drawer, slips to the receipt printer, product search, buffet time and card reading.</summary>
+Public Class FeatureJobTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private resultText As String = ""
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+        db.Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffPassword, StaffRoleID) Values(2, 'S2', 'Manee', 'pw2', 2)")
+        manager = db.NewManager()
+    End Sub
+
+    <Fact>
+    Public Sub ManualOpenCashDrawer_OpensOnlyWhenAnotherStaffAuthorizesAndRecordsIt()
+        db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(5, 'Manual_OpenCashDrawer')")
+        db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
+
+        AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Sub() manager.ManualOpenCashDrawer())
+        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("OpenCashDrawer"))
+        Assert.Equal(0, db.Query("Select * From FeatureOnComputerHistory").Rows.Count)
+
+        AnsweringDialog("frmPOSAuthorize", Sub(f)
+                                               Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
+                                               Control(Of TextBox)(f, "txtPassword").Text = "pw2"
+                                               Control(Of TextBox)(f, "txtReason").Text = "change"
+                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                           End Sub, Sub() manager.ManualOpenCashDrawer())
+        Assert.Contains(LogLines(), Function(l) l.Contains("clsUtilData.OpenCashDrawer"))
+        Dim row As DataRow = db.Query("Select ShopID, TableID, StaffID, ComputerID, FrontFunctionID, ReasonText From FeatureOnComputerHistory").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal("1:0:2:1:19:change", String.Join(":", row.ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub Print_SlipsGoToTheReceiptPrinterWhichIsCreatedWhenMissing()
+        clsUtilData.POSReceiptPrinter = Nothing
+        Assert.True(manager.Print_PrintDataListToReceiptPrinter("P1", False, New List(Of PrintDataListToPrinter_Data), 42, resultText), resultText)
+        Assert.NotNull(clsUtilData.POSReceiptPrinter)
+        Assert.True(manager.PrintCouponBarCode(New List(Of String) From {"Head"}, "C001", New List(Of String), resultText), resultText)
+        Assert.True(manager.PrintActivateMemberPINCode(New CRMActivateMember_Data, resultText), resultText)
+        Dim lines As String() = LogLines()
+        Assert.Contains(lines, Function(l) l.Contains("PrintDataListToReceiptPrinter") AndAlso l.Contains("Printer=P1"))
+        Assert.Contains(lines, Function(l) l.Contains("PrintCouponBarCodeToPrinter") AndAlso l.Contains("CouponNo=C001"))
+        Assert.Contains(lines, Function(l) l.Contains("PrintCRMActivateMemberPrinter"))
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms
+                                           If f.Name = formName Then
+                                               timer.Stop()
+                                               answer(f)
+                                               Exit For
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            callWithDialog()
+        End Using
+    End Sub
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Function LogLines() As String()
+        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        clsUtilData.POSReceiptPrinter = Nothing
+        If File.Exists(logPath) Then File.Delete(logPath)
+        db.Dispose()
+    End Sub
+End Class
