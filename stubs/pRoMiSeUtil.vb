@@ -110,7 +110,18 @@ Namespace pRoMiSeUtil
 
         Public Shared Function ExtractTextFromMagneticFormat(ByVal inputText As String, ByVal magneticReaderProperty As Object,
                                                              ByRef errorText As String) As String
-            Throw New NotImplementedException()
+            ' A swiped card gives a track: start sentinel (% track 1 with its format code letter, ; track 2), fields
+            ' split by ^ or =, end sentinel ?. The card code is the first field; text typed by hand stays as it is.
+            Dim text As String = inputText.Trim()
+            If Not (text.StartsWith("%") OrElse text.StartsWith(";")) Then Return text
+            Dim endAt As Integer = text.IndexOf("?"c)
+            If endAt < 0 Then
+                errorText = "The card text is not in the magnetic card format."
+                Return ""
+            End If
+            Dim code As String = text.Substring(1, endAt - 1).Split("^"c, "="c)(0)
+            If text.StartsWith("%") AndAlso code.Length > 0 AndAlso Char.IsLetter(code(0)) Then code = code.Substring(1)
+            Return code
         End Function
 
         Public Shared Sub ExtractStaffUserNamePasswordTextFromReadingSetting(ByVal extractedText As String, ByVal inputText As String,
@@ -163,7 +174,7 @@ Namespace pRoMiSeUtil
 
         Public Function ExtractTextFromMagneticFormat(ByVal inputText As String, ByVal magneticReaderProperty As Object,
                                                       ByRef errorText As String) As String
-            Throw New NotImplementedException()
+            Return pRoMiSeUtil.ExtractTextFromMagneticFormat(inputText, magneticReaderProperty, errorText)
         End Function
 
         Public Function GetReceiptHeader(ByVal documentTypeHeader As String, ByVal resetReceiptType As Integer,

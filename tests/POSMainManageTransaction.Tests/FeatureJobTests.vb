@@ -47,6 +47,31 @@ Public Class FeatureJobTests
         Assert.Contains(lines, Function(l) l.Contains("PrintCRMActivateMemberPrinter"))
     End Sub
 
+    <Fact>
+    Public Sub ReadTextFromMagneticCardReader_GivesTheCardCodeOfASwipeOrTheTypedText()
+        Dim errorText As String = ""
+        Assert.Equal("12345", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader(";12345=2512?", errorText))
+        Assert.Equal("M001", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader("%BM001^SOMCHAI^?", errorText))
+        Assert.Equal("M002", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader(" M002 ", errorText))
+        Assert.Equal("", errorText)
+    End Sub
+
+    <Fact>
+    Public Sub ReadTextFromMagneticCardReader_ReportsASwipeWithoutItsEnd()
+        Dim errorText As String = ""
+        Assert.Equal("", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader(";12345", errorText))
+        Assert.NotEqual("", errorText)
+    End Sub
+
+    <Fact>
+    Public Sub RetrieveUserNamePasswordFromInputText_WithoutAStaffReaderSettingTheCardIsTheUserName()
+        Dim userName As String = "", password As String = "old"
+        clsUtilData.POSStaffBarCodeReaderSetting = Nothing
+        Global.POSMainManageTransaction.POSMainManageTransaction.RetrieveUserNamePasswordFromInputText(";S1=99?", userName, password)
+        Assert.Equal("S1", userName)
+        Assert.Equal("", password)
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
