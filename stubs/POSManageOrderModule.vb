@@ -1226,12 +1226,29 @@ Namespace POSManageOrderModule
 
         Public Function SearchProductBarCode(ByVal searchBarCode As String, ByVal saleMode As Integer, ByVal displayPrice As Boolean,
                                              ByRef searchProductList As List(Of POSTypeClass.Data_SearchProductDetail), ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The product whose bar code is the one read; its price is shown only when asked for.
+            Return SearchProducts("p.ProductBarCode = @p0", searchBarCode.Trim(), saleMode, displayPrice, searchProductList, resultText)
+        End Function
+
+        Private Function SearchProducts(ByVal condition As String, ByVal word As String, ByVal saleMode As Integer, ByVal displayPrice As Boolean,
+                                        ByRef searchProductList As List(Of POSTypeClass.Data_SearchProductDetail), ByRef resultText As String) As Boolean
+            ' Products not deleted, with their main price for the sale mode on the sale date.
+            Dim dt As DataTable = StubSql.Query(_conn, "Select p.ProductID, p.ProductCode, p.ProductName, pp.ProductPrice From Products p " & _
+                "Left Join ProductPrice pp On pp.ProductID = p.ProductID AND pp.SaleMode = @p1 AND pp.MainPrice = 1 AND pp.FromDate <= @p2 AND pp.ToDate >= @p2 " & _
+                "Where p.Deleted = 0 AND " & condition & " Order By p.ProductCode", word, saleMode, FrontUtil.clsUtilData.POSCurrentDate.Date)
+            searchProductList = New List(Of POSTypeClass.Data_SearchProductDetail)
+            For Each row As DataRow In dt.Rows
+                searchProductList.Add(New POSTypeClass.Data_SearchProductDetail With {.ProductID = CInt(row("ProductID")), .ProductCode = row("ProductCode").ToString(),
+                    .ProductName = row("ProductName").ToString(), .ProductPrice = If(displayPrice AndAlso Not IsDBNull(row("ProductPrice")), CDec(row("ProductPrice")), 0D)})
+            Next
+            resultText = If(dt.Rows.Count = 0, "ไม่พบสินค้า " & word, "")
+            Return dt.Rows.Count > 0
         End Function
 
         Public Function SearchProductFromCodeAndName(ByVal searchWord As String, ByVal saleMode As Integer,
                                                      ByRef searchProductList As List(Of POSTypeClass.Data_SearchProductDetail), ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' Products whose code or name holds the word, with their prices.
+            Return SearchProducts("(p.ProductCode Like Concat('%', @p0, '%') OR p.ProductName Like Concat('%', @p0, '%'))", searchWord.Trim(), saleMode, True, searchProductList, resultText)
         End Function
 
 #End Region

@@ -1446,6 +1446,10 @@ Namespace POSTypeClass
         Public PrinterName As String = ""
     End Class
     Public Class Data_SearchProductDetail
+        Public ProductID As Integer
+        Public ProductCode As String = ""
+        Public ProductName As String = ""
+        Public ProductPrice As Decimal
     End Class
     ''' <summary>One SessionBankAccount row: the takings of a closed session.</summary>
     Public Class Data_SessionAccountInfo

@@ -1295,6 +1295,7 @@ CREATE TABLE IF NOT EXISTS `Products` (
   `IsOutOfStock` TINYINT NULL DEFAULT 0,
   `PrinterID` VARCHAR(100) NULL,
   `ProductActivate` TINYINT NULL DEFAULT 0,
+  `ProductBarCode` VARCHAR(50) NULL,
   `ProductCode` VARCHAR(100) NULL,
   `ProductDeptID` INT NULL DEFAULT 0,
   `ProductExpireDateTime` DATETIME NULL,

@@ -72,6 +72,25 @@ Public Class FeatureJobTests
         Assert.Equal("", password)
     End Sub
 
+    <Fact>
+    Public Sub SearchProduct_FindsByBarCodeAndByCodeOrNameWithTheSaleModePrice()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductBarCode) Values(11, 'P11', 'Green curry', '885001'), " &
+                   "(12, 'P12', 'Red curry', '885002'), (13, 'P13', 'Old curry', '885003')")
+        db.Execute("Update Products Set Deleted = 1 Where ProductID = 13")
+        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) Values(11, 1, 1, 60, '2000-01-01', '2100-01-01'), " &
+                   "(12, 1, 1, 70, '2000-01-01', '2100-01-01')")
+        Dim found As New List(Of Data_SearchProductDetail)
+
+        Assert.True(manager.SearchProduct_GetProductFromBarCode("885002", 1, True, found, resultText), resultText)
+        Assert.Equal("12:P12:Red curry:70", String.Join(";", found.Select(Function(p) p.ProductID & ":" & p.ProductCode & ":" & p.ProductName & ":" & CInt(p.ProductPrice))))
+        Assert.True(manager.SearchProduct_SearchProductFromNameAndCode("curry", 1, found, resultText), resultText)
+        Assert.Equal("P11:60;P12:70", String.Join(";", found.Select(Function(p) p.ProductCode & ":" & CInt(p.ProductPrice))))
+
+        Assert.False(manager.SearchProduct_GetProductFromBarCode("885003", 1, True, found, resultText))
+        Assert.Empty(found)
+        Assert.NotEqual("", resultText)
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
