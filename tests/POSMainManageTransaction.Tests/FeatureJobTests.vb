@@ -1,0 +1,127 @@
+''' <summary>Small features through the public class: the cash drawer, slips to the receipt printer, product search, buffet time and card reading.</summary>
+Public Class FeatureJobTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private resultText As String = ""
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+        db.Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffPassword, StaffRoleID) Values(2, 'S2', 'Manee', 'pw2', 2)")
+        manager = db.NewManager()
+    End Sub
+
+    <Fact>
+    Public Sub ManualOpenCashDrawer_OpensOnlyWhenAnotherStaffAuthorizesAndRecordsIt()
+        db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(5, 'Manual_OpenCashDrawer')")
+        db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
+
+        AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Sub() manager.ManualOpenCashDrawer())
+        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("OpenCashDrawer"))
+        Assert.Equal(0, db.Query("Select * From FeatureOnComputerHistory").Rows.Count)
+
+        AnsweringDialog("frmPOSAuthorize", Sub(f)
+                                               Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
+                                               Control(Of TextBox)(f, "txtPassword").Text = "pw2"
+                                               Control(Of TextBox)(f, "txtReason").Text = "change"
+                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                           End Sub, Sub() manager.ManualOpenCashDrawer())
+        Assert.Contains(LogLines(), Function(l) l.Contains("clsUtilData.OpenCashDrawer"))
+        Dim row As DataRow = db.Query("Select ShopID, TableID, StaffID, ComputerID, FrontFunctionID, ReasonText From FeatureOnComputerHistory").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal("1:0:2:1:19:change", String.Join(":", row.ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub Print_SlipsGoToTheReceiptPrinterWhichIsCreatedWhenMissing()
+        clsUtilData.POSReceiptPrinter = Nothing
+        Assert.True(manager.Print_PrintDataListToReceiptPrinter("P1", False, New List(Of PrintDataListToPrinter_Data), 42, resultText), resultText)
+        Assert.NotNull(clsUtilData.POSReceiptPrinter)
+        Assert.True(manager.PrintCouponBarCode(New List(Of String) From {"Head"}, "C001", New List(Of String), resultText), resultText)
+        Assert.True(manager.PrintActivateMemberPINCode(New CRMActivateMember_Data, resultText), resultText)
+        Dim lines As String() = LogLines()
+        Assert.Contains(lines, Function(l) l.Contains("PrintDataListToReceiptPrinter") AndAlso l.Contains("Printer=P1"))
+        Assert.Contains(lines, Function(l) l.Contains("PrintCouponBarCodeToPrinter") AndAlso l.Contains("CouponNo=C001"))
+        Assert.Contains(lines, Function(l) l.Contains("PrintCRMActivateMemberPrinter"))
+    End Sub
+
+    <Fact>
+    Public Sub ReadTextFromMagneticCardReader_GivesTheCardCodeOfASwipeOrTheTypedText()
+        Dim errorText As String = ""
+        Assert.Equal("12345", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader(";12345=2512?", errorText))
+        Assert.Equal("M001", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader("%BM001^SOMCHAI^?", errorText))
+        Assert.Equal("M002", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader(" M002 ", errorText))
+        Assert.Equal("", errorText)
+    End Sub
+
+    <Fact>
+    Public Sub ReadTextFromMagneticCardReader_ReportsASwipeWithoutItsEnd()
+        Dim errorText As String = ""
+        Assert.Equal("", Global.POSMainManageTransaction.POSMainManageTransaction.ReadTextFromMagneticCardReader(";12345", errorText))
+        Assert.NotEqual("", errorText)
+    End Sub
+
+    <Fact>
+    Public Sub RetrieveUserNamePasswordFromInputText_WithoutAStaffReaderSettingTheCardIsTheUserName()
+        Dim userName As String = "", password As String = "old"
+        clsUtilData.POSStaffBarCodeReaderSetting = Nothing
+        Global.POSMainManageTransaction.POSMainManageTransaction.RetrieveUserNamePasswordFromInputText(";S1=99?", userName, password)
+        Assert.Equal("S1", userName)
+        Assert.Equal("", password)
+    End Sub
+
+    <Fact>
+    Public Sub SearchProduct_FindsByBarCodeAndByCodeOrNameWithTheSaleModePrice()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductBarCode) Values(11, 'P11', 'Green curry', '885001'), " &
+                   "(12, 'P12', 'Red curry', '885002'), (13, 'P13', 'Old curry', '885003')")
+        db.Execute("Update Products Set Deleted = 1 Where ProductID = 13")
+        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) Values(11, 1, 1, 60, '2000-01-01', '2100-01-01'), " &
+                   "(12, 1, 1, 70, '2000-01-01', '2100-01-01')")
+        Dim found As New List(Of Data_SearchProductDetail)
+
+        Assert.True(manager.SearchProduct_GetProductFromBarCode("885002", 1, True, found, resultText), resultText)
+        Assert.Equal("12:P12:Red curry:70", String.Join(";", found.Select(Function(p) p.ProductID & ":" & p.ProductCode & ":" & p.ProductName & ":" & CInt(p.ProductPrice))))
+        Assert.True(manager.SearchProduct_SearchProductFromNameAndCode("curry", 1, found, resultText), resultText)
+        Assert.Equal("P11:60;P12:70", String.Join(";", found.Select(Function(p) p.ProductCode & ":" & CInt(p.ProductPrice))))
+
+        Assert.False(manager.SearchProduct_GetProductFromBarCode("885003", 1, True, found, resultText))
+        Assert.Empty(found)
+        Assert.NotEqual("", resultText)
+    End Sub
+
+    '---- helpers ----------------------------------------------------------------------------
+
+    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
+    Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms
+                                           If f.Name = formName Then
+                                               timer.Stop()
+                                               answer(f)
+                                               Exit For
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            callWithDialog()
+        End Using
+    End Sub
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Function LogLines() As String()
+        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        clsUtilData.POSReceiptPrinter = Nothing
+        If File.Exists(logPath) Then File.Delete(logPath)
+        db.Dispose()
+    End Sub
+End Class
