@@ -169,7 +169,8 @@ Namespace pRoMiSeUtil
         Public Function GetReceiptHeader(ByVal documentTypeHeader As String, ByVal resetReceiptType As Integer,
                                          ByVal receiptYear As Integer, ByVal receiptMonth As Integer,
                                          ByVal receiptID As Integer) As String
-            Throw New NotImplementedException()
+            ' The same receipt number as the shared form; no caller here tells the reset types apart.
+            Return pRoMiSeUtil.GetReceiptHeader(documentTypeHeader, receiptYear, receiptMonth, CStr(receiptID))
         End Function
 
     End Module
