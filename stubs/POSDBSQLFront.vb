@@ -166,7 +166,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetDepositTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal depositTransID As Integer, ByVal depositComID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From DepositTransaction Where TransactionID = @p0 AND ComputerID = @p1", depositTransID, depositComID)
         End Function
 
         Public Shared Function GetGroupOfTransactionOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transIDList() As Integer, ByVal transComIDList() As Integer, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable, ByVal posComputerID As Integer) As DataTable

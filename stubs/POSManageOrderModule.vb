@@ -899,7 +899,25 @@ Namespace POSManageOrderModule
 
         Public Function RefreshDepositTransactionOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal splitNo As Integer,
                                                        ByRef orderList As List(Of POSTypeClass.Data_OrderDetail)) As Boolean
-            Throw New NotImplementedException()
+            ' The deposit's lines (DepositOrderDetail); a line without a product keeps its own name.
+            orderList = New List(Of POSTypeClass.Data_OrderDetail)()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select od.*, p.ProductCode, p.ProductName From DepositOrderDetail od " & _
+                                                "Left Join Products p On p.ProductID = od.ProductID " & _
+                                                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 Order By od.DepositOrderID", transactionID, computerID)
+            For Each row As DataRow In dt.Rows
+                Dim order As New POSTypeClass.Data_OrderDetail()
+                order.iOrderID = CInt(row("DepositOrderID"))
+                order.iProductID = CInt(row("ProductID"))
+                order.szProductCode = row("ProductCode").ToString()
+                order.szProductName = If(IsDBNull(row("ProductName")), row("OtherProductName").ToString(), row("ProductName").ToString())
+                order.iProductSetType = CInt(row("ProductSetType"))
+                order.fAmount = CDec(row("Amount"))
+                order.fPricePerUnit = CDec(row("Price"))
+                order.fRetailPricePerUnit = If(order.fAmount = 0, 0D, CDec(row("TotalRetailPrice")) / order.fAmount)
+                order.fTotalPrice = CDec(row("TotalPrice"))
+                orderList.Add(order)
+            Next
+            Return True
         End Function
 
         Public Function GetDisplaySummaryPriceList(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal isFullList As Boolean) As List(Of POSTypeClass.Data_DisplayColumnAndValue)

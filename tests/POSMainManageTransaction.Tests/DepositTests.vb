@@ -54,6 +54,64 @@ Public Class DepositTests
         Assert.True(manager.Deposit_PrintListDepositByProductToPrinter(products, resultText), resultText)
     End Sub
 
+    <Fact>
+    Public Sub GetDepositTransactionDetail_GivesTheDepositAndItsLines()
+        AddDeposit(10, 2, 1)
+        Dim detail As Data_DepositTransactionDetail = Nothing
+        Dim lines As New List(Of Data_OrderDetail)
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().Deposit_GetDepositTransactionDetail(10, 1, detail, lines, resultText), resultText)
+
+        Assert.Equal("", resultText)
+        Assert.Equal(100D, detail.fDepositPrice)
+        Assert.Equal("No nuts", detail.szDepositNote)
+        Assert.Equal("1 Main Rd", detail.CustomerAddressDetail.szCustomerAddress1)
+        Assert.StartsWith("DP", detail.szReceiptNo)
+        Assert.Equal({"Cake:2:500"}, lines.Select(Function(l) l.szProductName & ":" & CInt(l.fAmount) & ":" & CInt(l.fTotalPrice)))
+        Assert.False(db.NewManager().Deposit_GetDepositTransactionDetail(99, 1, detail, resultText))
+        Assert.Equal(0, detail.iTransactionID)
+    End Sub
+
+    <Fact>
+    Public Sub CreateNewTransactionFromDeposit_OpensAPickupBillWithTheDepositLines()
+        AddDeposit(10, 0, 1)
+        Dim trans As Data_TransactionDetail = Nothing
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().Deposit_CreateNewTransactionFromDeposit(10, 1, 1, trans, resultText), resultText)
+
+        Assert.Equal("", resultText)
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
+        Assert.Equal({trans.TransactionID, 10, 1, 1}, {CInt(bill("TransactionID")), CInt(bill("FromDepositTransactionID")), CInt(bill("FromDepositComputerID")), CInt(bill("TransactionStatusID"))})
+        Assert.Equal("Birthday", bill("TransactionName"))
+        Assert.Equal({"1:2:250"}, db.Query("Select ProductID, Amount, Price From OrderDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1)) & ":" & CInt(r(2))))
+    End Sub
+
+    <Fact>
+    Public Sub CreateNewTransactionFromDeposit_RefusesAVoidedOrFinishedDepositAndReopensAPickedUpOne()
+        AddDeposit(10, 0, 4)
+        AddDeposit(11, 0, 2)
+        AddDeposit(12, 0, 1)
+        Dim manager = db.NewManager()
+        Dim trans As Data_TransactionDetail = Nothing
+        Dim resultText As String = ""
+
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(10, 1, 1, trans, resultText))
+        Assert.Contains("ยกเลิก", resultText)
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(11, 1, 1, trans, resultText))
+        Assert.Contains("เรียบร้อย", resultText)
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(99, 1, 1, trans, resultText))
+        Assert.Equal(0, db.Query("Select * From OrderTransactionFront").Rows.Count)
+
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(12, 1, 1, trans, resultText), resultText)
+        db.Execute("Update DepositTransaction Set DepositStatus = 3 Where TransactionID = 12")
+        Dim again As Data_TransactionDetail = Nothing
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(12, 1, 1, again, resultText), resultText)
+        Assert.Equal(trans.TransactionID, again.TransactionID)
+        Assert.Equal(1, db.Query("Select * From OrderTransactionFront").Rows.Count)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         db.Dispose()
     End Sub
