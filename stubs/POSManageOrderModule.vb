@@ -166,7 +166,20 @@ Namespace POSManageOrderModule
 
         Public Function Deposit_AddOrUpdateDepositToProductOrder(ByVal orderID As Integer, ByVal amount As Decimal, ByVal depositPrice As Decimal,
                                                                  ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The pickup bill's credit line for the deposit paid (product DepositToProductID, price -depositPrice): added when orderID is 0, else rewritten.
+            If orderID = 0 Then
+                StubSql.Execute(_conn, "Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, OrderStatusID, SaleMode, Amount, Price, RetailPrice, " & _
+                                "OrderStaffID, OrderComputerID) Select Coalesce(Max(OrderDetailID), 0) + 1, @p0, @p1, @p2, 1, @p3, @p4, -@p5, -@p5, @p6, @p7 " & _
+                                "From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID, _
+                                FrontUtil.clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID, transDetail.SaleMode, amount, depositPrice, _
+                                FrontUtil.clsUtilData.POSStaffData.iStaffID, FrontUtil.clsUtilData.POSComputerID)
+            Else
+                StubSql.Execute(_conn, "Update OrderDetailFront Set OrderStatusID = 1, Amount = @p3, Price = -@p4, RetailPrice = -@p4 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                transDetail.TransactionID, transDetail.ComputerID, orderID, amount, depositPrice)
+            End If
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function CloneOrderFromOtherTransaction(ByVal fromTransactionID As Integer, ByVal fromComputerID As Integer, ByVal isBackSale As Boolean,

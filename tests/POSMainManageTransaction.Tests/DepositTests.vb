@@ -8,7 +8,8 @@ Public Class DepositTests
     Private ReadOnly db As New FrontDatabase()
 
     Public Sub New()
-        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, Deleted) Values(1, 'C01', 'Cake', 1, 0)")
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, Deleted) Values(1, 'C01', 'Cake', 1, 0), (2, 'DP1', 'Deposit paid', 1, 0)")
+        clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID = 2
         db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 1, 0, 'DP')")
     End Sub
 
@@ -85,7 +86,7 @@ Public Class DepositTests
         Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
         Assert.Equal({trans.TransactionID, 10, 1, 1}, {CInt(bill("TransactionID")), CInt(bill("FromDepositTransactionID")), CInt(bill("FromDepositComputerID")), CInt(bill("TransactionStatusID"))})
         Assert.Equal("Birthday", bill("TransactionName"))
-        Assert.Equal({"1:2:250"}, db.Query("Select ProductID, Amount, Price From OrderDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1)) & ":" & CInt(r(2))))
+        Assert.Equal({"1:2:250", "2:1:-100"}, db.Query("Select ProductID, Amount, Price From OrderDetailFront Order By OrderDetailID").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1)) & ":" & CInt(r(2))))
     End Sub
 
     <Fact>
@@ -113,6 +114,7 @@ Public Class DepositTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID = 0
         db.Dispose()
     End Sub
 End Class
