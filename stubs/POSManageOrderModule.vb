@@ -166,7 +166,20 @@ Namespace POSManageOrderModule
 
         Public Function Deposit_AddOrUpdateDepositToProductOrder(ByVal orderID As Integer, ByVal amount As Decimal, ByVal depositPrice As Decimal,
                                                                  ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The pickup bill's credit line for the deposit paid (product DepositToProductID, price -depositPrice): added when orderID is 0, else rewritten.
+            If orderID = 0 Then
+                StubSql.Execute(_conn, "Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, OrderStatusID, SaleMode, Amount, Price, RetailPrice, " & _
+                                "OrderStaffID, OrderComputerID) Select Coalesce(Max(OrderDetailID), 0) + 1, @p0, @p1, @p2, 1, @p3, @p4, -@p5, -@p5, @p6, @p7 " & _
+                                "From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID, _
+                                FrontUtil.clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID, transDetail.SaleMode, amount, depositPrice, _
+                                FrontUtil.clsUtilData.POSStaffData.iStaffID, FrontUtil.clsUtilData.POSComputerID)
+            Else
+                StubSql.Execute(_conn, "Update OrderDetailFront Set OrderStatusID = 1, Amount = @p3, Price = -@p4, RetailPrice = -@p4 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                transDetail.TransactionID, transDetail.ComputerID, orderID, amount, depositPrice)
+            End If
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function CloneOrderFromOtherTransaction(ByVal fromTransactionID As Integer, ByVal fromComputerID As Integer, ByVal isBackSale As Boolean,
@@ -899,7 +912,25 @@ Namespace POSManageOrderModule
 
         Public Function RefreshDepositTransactionOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal splitNo As Integer,
                                                        ByRef orderList As List(Of POSTypeClass.Data_OrderDetail)) As Boolean
-            Throw New NotImplementedException()
+            ' The deposit's lines (DepositOrderDetail); a line without a product keeps its own name.
+            orderList = New List(Of POSTypeClass.Data_OrderDetail)()
+            Dim dt As DataTable = StubSql.Query(_conn, "Select od.*, p.ProductCode, p.ProductName From DepositOrderDetail od " & _
+                                                "Left Join Products p On p.ProductID = od.ProductID " & _
+                                                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 Order By od.DepositOrderID", transactionID, computerID)
+            For Each row As DataRow In dt.Rows
+                Dim order As New POSTypeClass.Data_OrderDetail()
+                order.iOrderID = CInt(row("DepositOrderID"))
+                order.iProductID = CInt(row("ProductID"))
+                order.szProductCode = row("ProductCode").ToString()
+                order.szProductName = If(IsDBNull(row("ProductName")), row("OtherProductName").ToString(), row("ProductName").ToString())
+                order.iProductSetType = CInt(row("ProductSetType"))
+                order.fAmount = CDec(row("Amount"))
+                order.fPricePerUnit = CDec(row("Price"))
+                order.fRetailPricePerUnit = If(order.fAmount = 0, 0D, CDec(row("TotalRetailPrice")) / order.fAmount)
+                order.fTotalPrice = CDec(row("TotalPrice"))
+                orderList.Add(order)
+            Next
+            Return True
         End Function
 
         Public Function GetDisplaySummaryPriceList(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal isFullList As Boolean) As List(Of POSTypeClass.Data_DisplayColumnAndValue)

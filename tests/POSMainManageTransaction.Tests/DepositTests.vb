@@ -1,0 +1,120 @@
+''' <summary>
+''' Deposits (paid receipts kept for a later pickup): counts, lists and product summaries by pickup and deposit date,
+''' detail, and the pickup sale made from a deposit. Deposit receipts are written straight into the real tables.
+''' </summary>
+Public Class DepositTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+
+    Public Sub New()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, Deleted) Values(1, 'C01', 'Cake', 1, 0), (2, 'DP1', 'Deposit paid', 1, 0)")
+        clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID = 2
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 1, 0, 'DP')")
+    End Sub
+
+    ''' <summary>A paid deposit receipt (transID, computer 1) with one line of 2 cakes, picked up daysAhead days after today.</summary>
+    Private Sub AddDeposit(ByVal transID As Integer, ByVal daysAhead As Integer, ByVal status As Integer)
+        db.Execute("Insert Into OrderTransaction(TransactionID, ComputerID, ShopID, DocType, ReceiptYear, ReceiptMonth, ReceiptID, TransactionStatusID, " &
+                   "SaleDate, PaidStaffID, MemberDiscountID, NoCustomer) Values(@p0, 1, 1, 8, Year(CurDate()), Month(CurDate()), @p0, 2, CurDate(), 1, 0, 1)", transID)
+        db.Execute("Insert Into DepositTransaction(TransactionID, ComputerID, ShopID, DepositDate, PickupDate, DepositStatus, DepositPrice, TransactionName, TransactionNote) " &
+                   "Values(@p0, 1, 1, CurDate(), CurDate() + Interval @p1 Day, @p2, 100, 'Birthday', 'No nuts')", transID, daysAhead, status)
+        db.Execute("Insert Into OrderTransactionDeliveryDetail(TransactionID, ComputerID, DeliveryAddress1) Values(@p0, 1, '1 Main Rd')", transID)
+        db.Execute("Insert Into DepositOrderDetail(DepositOrderID, TransactionID, ComputerID, ProductID, Amount, Price, SalePrice, TotalPrice, TotalRetailPrice) " &
+                   "Values(1, @p0, 1, 1, 2, 250, 500, 500, 500)", transID)
+    End Sub
+
+    <Fact>
+    Public Sub CountsListsAndSummaries_ByPickupAndDepositDate()
+        AddDeposit(10, 0, 1)
+        AddDeposit(11, 3, 1)
+        AddDeposit(12, 0, 4)
+        Dim manager = db.NewManager()
+        Dim today As Date = clsUtilData.POSCurrentDate
+        Dim list As New List(Of Data_DepositTransactionDetail)
+        Dim products As New List(Of Data_DepositProductDetailByDate)
+        Dim resultText As String = "x"
+
+        Assert.Equal(1, manager.Deposit_GetNumberOfCurrentDepositByPickupDate(1, "1"))
+        Assert.Equal(2, manager.Deposit_GetNumberOfCurrentDepositByDepositDate(1, "1"))
+        Assert.Equal(3, manager.Deposit_GetNumberOfCurrentDepositByDepositDate(1, "1, 4"))
+
+        Assert.True(manager.Deposit_ListDepositByPickupDate(1, "1", today.AddDays(1), today.AddDays(5), list, resultText), resultText)
+        Assert.Equal({11}, list.Select(Function(d) d.iTransactionID))
+        Assert.Equal("Birthday", list(0).szDepositName)
+        Assert.Equal(today.AddDays(3), list(0).dPickUpDate)
+        Assert.True(manager.Deposit_ListDepositByDepositDate(1, "1", today, today, list, resultText), resultText)
+        Assert.Equal({10, 11}, list.Select(Function(d) d.iTransactionID))
+
+        Assert.True(manager.Deposit_ListSummaryDepositProductByPickupDate(1, "1", today, today.AddDays(5), products, resultText), resultText)
+        Assert.Equal({"C01:2:" & today.ToShortDateString(), "C01:2:" & today.AddDays(3).ToShortDateString()},
+                     products.Select(Function(p) p.szProductCode & ":" & CInt(p.fAmount) & ":" & p.dViewDate.ToShortDateString()))
+        Assert.True(manager.Deposit_ListSummaryDepositProductByDepositDate(1, "1", today, today, products, resultText), resultText)
+        Assert.Equal({4}, products.Select(Function(p) CInt(p.fAmount)))
+        Assert.False(products(0).bViewByPickupDate)
+        Assert.True(manager.Deposit_PrintListDepositByProductToPrinter(products, resultText), resultText)
+    End Sub
+
+    <Fact>
+    Public Sub GetDepositTransactionDetail_GivesTheDepositAndItsLines()
+        AddDeposit(10, 2, 1)
+        Dim detail As Data_DepositTransactionDetail = Nothing
+        Dim lines As New List(Of Data_OrderDetail)
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().Deposit_GetDepositTransactionDetail(10, 1, detail, lines, resultText), resultText)
+
+        Assert.Equal("", resultText)
+        Assert.Equal(100D, detail.fDepositPrice)
+        Assert.Equal("No nuts", detail.szDepositNote)
+        Assert.Equal("1 Main Rd", detail.CustomerAddressDetail.szCustomerAddress1)
+        Assert.StartsWith("DP", detail.szReceiptNo)
+        Assert.Equal({"Cake:2:500"}, lines.Select(Function(l) l.szProductName & ":" & CInt(l.fAmount) & ":" & CInt(l.fTotalPrice)))
+        Assert.False(db.NewManager().Deposit_GetDepositTransactionDetail(99, 1, detail, resultText))
+        Assert.Equal(0, detail.iTransactionID)
+    End Sub
+
+    <Fact>
+    Public Sub CreateNewTransactionFromDeposit_OpensAPickupBillWithTheDepositLines()
+        AddDeposit(10, 0, 1)
+        Dim trans As Data_TransactionDetail = Nothing
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().Deposit_CreateNewTransactionFromDeposit(10, 1, 1, trans, resultText), resultText)
+
+        Assert.Equal("", resultText)
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
+        Assert.Equal({trans.TransactionID, 10, 1, 1}, {CInt(bill("TransactionID")), CInt(bill("FromDepositTransactionID")), CInt(bill("FromDepositComputerID")), CInt(bill("TransactionStatusID"))})
+        Assert.Equal("Birthday", bill("TransactionName"))
+        Assert.Equal({"1:2:250", "2:1:-100"}, db.Query("Select ProductID, Amount, Price From OrderDetailFront Order By OrderDetailID").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1)) & ":" & CInt(r(2))))
+    End Sub
+
+    <Fact>
+    Public Sub CreateNewTransactionFromDeposit_RefusesAVoidedOrFinishedDepositAndReopensAPickedUpOne()
+        AddDeposit(10, 0, 4)
+        AddDeposit(11, 0, 2)
+        AddDeposit(12, 0, 1)
+        Dim manager = db.NewManager()
+        Dim trans As Data_TransactionDetail = Nothing
+        Dim resultText As String = ""
+
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(10, 1, 1, trans, resultText))
+        Assert.Contains("ยกเลิก", resultText)
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(11, 1, 1, trans, resultText))
+        Assert.Contains("เรียบร้อย", resultText)
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(99, 1, 1, trans, resultText))
+        Assert.Equal(0, db.Query("Select * From OrderTransactionFront").Rows.Count)
+
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(12, 1, 1, trans, resultText), resultText)
+        db.Execute("Update DepositTransaction Set DepositStatus = 3 Where TransactionID = 12")
+        Dim again As Data_TransactionDetail = Nothing
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(12, 1, 1, again, resultText), resultText)
+        Assert.Equal(trans.TransactionID, again.TransactionID)
+        Assert.Equal(1, db.Query("Select * From OrderTransactionFront").Rows.Count)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID = 0
+        db.Dispose()
+    End Sub
+End Class
