@@ -964,15 +964,21 @@ Namespace POSManageOrderModule
 
         Public Function DiscountDialog(ByVal discountType As POSTypeClass.DiscountType, ByVal priceGroupID As Integer,
                                        ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.DiscountDialog", "DiscountType=" & discountType.ToString(), "PriceGroupID=" & priceGroupID, "TransactionID=" & transDetail.TransactionID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function FastDiscountDialog(ByVal priceGroupID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.FastDiscountDialog", "PriceGroupID=" & priceGroupID, "TransactionID=" & transDetail.TransactionID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function ManageTransactionDiscount(ByVal priceGroupID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.ManageTransactionDiscount", "PriceGroupID=" & priceGroupID, "TransactionID=" & transDetail.TransactionID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function GetFastDiscountButtonAndAppliedPromotionForWebService(ByVal transactionID As Integer, ByVal computerID As Integer,
@@ -988,7 +994,7 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function GetMemberPromotionPriceGroupID(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal memberGroupID As Integer, ByVal saleDate As Date) As Integer
-            Throw New NotImplementedException()
+            Return GetMemberPromotionPriceGroupID(Date.Now, memberGroupID, saleDate)
         End Function
 
         Public Function GetMemberPromotionPriceGroupID(ByVal currentDateTime As Date, ByVal memberGroupID As Integer, ByVal saleDate As Date) As Integer

@@ -10,7 +10,7 @@ Namespace POSRedeemPoint
         End Function
 
         Public Shared Function MemberTotalRewardPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As Decimal
-            Throw New NotImplementedException()
+            Return CDec(StubSql.Query(conn, "Select IfNull(Sum(RewardPoint), 0) From MemberRewardPoint Where MemberID = @p0", memberID).Rows(0)(0))
         End Function
 
         ''' <summary>Redeem dialog; memberID 0 opens it with no member.</summary>

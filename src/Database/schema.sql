@@ -538,6 +538,18 @@ CREATE TABLE IF NOT EXISTS `MemberPrepaid` (
   PRIMARY KEY (`MemberID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- MemberRewardPoint: a member's reward points, one row per earn (positive) or redeem (negative).
+CREATE TABLE IF NOT EXISTS `MemberRewardPoint` (
+  `RewardPointID` INT NOT NULL AUTO_INCREMENT,
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `RewardPoint` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  PRIMARY KEY (`RewardPointID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Members` (
   `MemberID` INT NOT NULL DEFAULT 0,
   `MemberCode` VARCHAR(100) NULL,

@@ -1,0 +1,76 @@
+''' <summary>Members, their reward points and the discount dialogs, through the public class.</summary>
+Public Class MemberAndDiscountTests
+    Implements IDisposable
+
+    Private ReadOnly db As New FrontDatabase()
+    Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+        db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName, MemberGroupID) Values(7, 'M007', 'Ann', 'Lee', 3)")
+    End Sub
+
+    <Fact>
+    Public Sub GetMemberTotalRewardPoint_AddsTheMembersEarnedAndRedeemedPoints()
+        db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 120), (7, -20), (8, 50)")
+
+        Assert.Equal(100D, manager.GetMemberTotalRewardPoint(7))
+        Assert.Equal(100D, manager.Member_TotalRewardPoint(7))
+    End Sub
+
+    <Fact>
+    Public Sub Member_SetMemberToTransaction_WritesTheMemberAndItsPromotionPriceGroup()
+        db.Execute("Insert Into MemberGroupPromotion(MemberGroupID, FromDate, ToDate, PriceGroupID) Values(3, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day, 4)")
+        Dim detail = OpenBill()
+        Dim resultText As String = ""
+
+        Assert.True(manager.Member_SetMemberToTransaction(7, detail, resultText), resultText)
+
+        Dim row = db.Query("Select TransactionName, MemberDiscountID, MemberPriceGroupID From OrderTransactionFront").Rows(0)
+        Assert.Equal("Ann  Lee", CStr(row("TransactionName")))
+        Assert.Equal(7, CInt(row("MemberDiscountID")))
+        Assert.Equal(4, CInt(row("MemberPriceGroupID")))
+        Assert.Equal("M007", detail.CustomerDetail.szMemberCode)
+        Assert.Equal(7, detail.CustomerDetail.iMemberID)
+    End Sub
+
+    <Fact>
+    Public Sub Discount_Dialogs_OpenWithTheBill()
+        Dim detail = OpenBill()
+        Dim resultText As String = ""
+
+        Assert.True(manager.Discount_Member(detail, resultText), resultText)
+        Assert.True(manager.Discount_Staff(detail, resultText), resultText)
+        Assert.True(manager.Discount_Coupon(detail, resultText), resultText)
+        Assert.True(manager.Discount_Voucher(detail, resultText), resultText)
+        Assert.True(manager.Discount_VoucherCoupon(detail, resultText), resultText)
+        Assert.True(manager.Discount_Other(detail, resultText), resultText)
+        Assert.True(manager.Discount_Fast(detail, resultText), resultText)
+        Assert.True(manager.Discount_ManageDiscountDialog(detail, resultText), resultText)
+
+        Dim log = File.ReadAllText(logPath)
+        Assert.Equal(6, System.Text.RegularExpressions.Regex.Matches(log, "POSManageOrderModule.DiscountDialog").Count)
+        Assert.Contains("DiscountType=Member_Discount", log)
+        Assert.Contains("POSManageOrderModule.FastDiscountDialog", log)
+        Assert.Contains("POSManageOrderModule.ManageTransactionDiscount", log)
+    End Sub
+
+    Private Function OpenBill() As Data_TransactionDetail
+        db.AddTable(5)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Dim resultText As String = ""
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Dim detail As New Data_TransactionDetail
+        Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
+        Return detail
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        If File.Exists(logPath) Then File.Delete(logPath)
+        db.Dispose()
+    End Sub
+End Class
