@@ -541,11 +541,13 @@ Namespace POSDBSQLFront
     Public Class POSSyncAndActionDataSQL
 
         Public Shared Function ActionData_InsertMemberAction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal objTrans As MySqlTransaction, ByVal actionType As Integer, ByVal memberID As Integer, ByVal actionNote As String, ByVal actionDateTime As String, ByVal shopID As Integer, ByVal staffID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into MemberActionLog(ActionType, MemberID, ActionNote, ActionDateTime, ShopID, StaffID) Values(@p0, @p1, @p2, @p3, @p4, @p5)",
+                                   actionType, memberID, actionNote, StubSql.FromSqlLiteral(actionDateTime), shopID, staffID)
         End Function
 
         Public Shared Function SynctData_InsertActivateOrUpdateMember(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal objTrans As MySqlTransaction, ByVal shopID As Integer, ByVal saleDate As String, ByVal memberID As Integer, ByVal syncDataType As Integer, ByVal note As String, ByVal insertDateTime As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Insert Into MemberSyncData(ShopID, SaleDate, MemberID, SyncDataType, Note, InsertDateTime, AlreadySyncData) Values(@p0, @p1, @p2, @p3, @p4, @p5, 0)",
+                                   shopID, StubSql.FromSqlLiteral(saleDate), memberID, syncDataType, note, StubSql.FromSqlLiteral(insertDateTime))
         End Function
 
     End Class

@@ -522,6 +522,18 @@ CREATE TABLE IF NOT EXISTS `MaxTransactionNo` (
   PRIMARY KEY (`ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- MemberActionLog: what the front end did to a member (CRM action log).
+CREATE TABLE IF NOT EXISTS `MemberActionLog` (
+  `ActionID` INT NOT NULL AUTO_INCREMENT,
+  `ActionType` INT NULL DEFAULT 0,
+  `MemberID` INT NULL DEFAULT 0,
+  `ActionNote` TEXT NULL,
+  `ActionDateTime` DATETIME NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ActionID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 -- MemberGroupPromotion: the price group of a member group's promotion from FromDate to ToDate.
 CREATE TABLE IF NOT EXISTS `MemberGroupPromotion` (
   `MemberGroupID` INT NOT NULL DEFAULT 0,
@@ -557,6 +569,19 @@ CREATE TABLE IF NOT EXISTS `Members` (
   `MemberLastName` VARCHAR(100) NULL,
   `MemberGroupID` INT NULL DEFAULT 0,
   PRIMARY KEY (`MemberID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberSyncData: member rows waiting to be sent to the CRM server (AlreadySyncData 0).
+CREATE TABLE IF NOT EXISTS `MemberSyncData` (
+  `SyncID` INT NOT NULL AUTO_INCREMENT,
+  `ShopID` INT NULL DEFAULT 0,
+  `SaleDate` DATETIME NULL,
+  `MemberID` INT NULL DEFAULT 0,
+  `SyncDataType` INT NULL DEFAULT 0,
+  `Note` TEXT NULL,
+  `InsertDateTime` DATETIME NULL,
+  `AlreadySyncData` TINYINT NULL DEFAULT 0,
+  PRIMARY KEY (`SyncID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- MainProperty: the head-office property row the front state reads (FrontUtil.clsUtilData.POSMainProperty).

@@ -57,6 +57,34 @@ Public Class MemberAndDiscountTests
         Assert.Contains("POSManageOrderModule.ManageTransactionDiscount", log)
     End Sub
 
+    <Fact>
+    Public Sub CRMFeature_SaveSyncAndActionLog_LogsEachActionAndSyncsTheActivatedMember()
+        clsUtilData.POSCRMFeature = True
+        Dim resultText As String = ""
+
+        Assert.True(manager.CRMFeature_ActivateMember_SaveSyncAndActionLog(7, "activate", 2, resultText), resultText)
+        Assert.True(manager.CRMFeature_AddNewMember_SaveSyncAndActionLog(7, "add", 2, resultText), resultText)
+        Assert.True(manager.CRMFeature_UpdateMember_SaveSyncAndActionLog(7, "update", 2, resultText), resultText)
+        Assert.True(manager.CRMFeature_DeleteMember_SaveSyDcAndActionLog(7, "delete", 2, resultText), resultText)
+
+        Dim actions = db.Query("Select ActionType, ActionNote From MemberActionLog Where MemberID = 7 And StaffID = 2 Order By ActionID")
+        Assert.Equal({3, 1, 2, 4}, actions.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("ActionType"))).ToArray())
+        Assert.Equal("activate", CStr(actions.Rows(0)("ActionNote")))
+        ' Only sync type 1 (activate) is a member sync type; type 2 writes no sync row.
+        Dim sync = db.Query("Select SyncDataType, Note From MemberSyncData Where MemberID = 7")
+        Assert.Equal(1, sync.Rows.Count)
+        Assert.Equal(1, CInt(sync.Rows(0)("SyncDataType")))
+    End Sub
+
+    <Fact>
+    Public Sub CRMFeature_SaveSyncAndActionLog_WritesNothingWithoutTheCRMFeature()
+        Dim resultText As String = ""
+
+        Assert.True(manager.CRMFeature_AddNewMember_SaveSyncAndActionLog(7, "add", 2, resultText), resultText)
+
+        Assert.Equal(0, db.Query("Select * From MemberActionLog").Rows.Count)
+    End Sub
+
     Private Function OpenBill() As Data_TransactionDetail
         db.AddTable(5)
         Dim transID, comID As Integer
@@ -70,6 +98,7 @@ Public Class MemberAndDiscountTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        clsUtilData.POSCRMFeature = False
         If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
