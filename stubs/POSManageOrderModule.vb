@@ -1005,7 +1005,14 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function ListCurrentMemberPromotion(ByVal memberGroupID As Integer, ByRef memberPromoList As List(Of POSTypeClass.Data_PromotionInfo), ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The member group's promotions running on the current sale date.
+            memberPromoList = New List(Of POSTypeClass.Data_PromotionInfo)
+            For Each r As DataRow In StubSql.Query(_conn, "Select PriceGroupID, FromDate, ToDate From MemberGroupPromotion Where MemberGroupID = @p0 AND @p1 Between FromDate AND ToDate " & _
+                                                   "Order By FromDate", memberGroupID, FrontUtil.clsUtilData.POSCurrentDate.Date).Rows
+                memberPromoList.Add(New POSTypeClass.Data_PromotionInfo With {.PriceGroupID = CInt(r("PriceGroupID")), .FromDate = CDate(r("FromDate")), .ToDate = CDate(r("ToDate"))})
+            Next
+            resultText = ""
+            Return True
         End Function
 
         Public Sub ResetMemberDiscount(ByRef transDetail As POSTypeClass.Data_TransactionDetail)

@@ -1438,7 +1438,11 @@ Namespace POSTypeClass
         Public fReceiptPayPrice As Decimal
         Public dtPaidTime As Date
     End Class
+    ''' <summary>A member group's promotion (MemberGroupPromotion row).</summary>
     Public Class Data_PromotionInfo
+        Public PriceGroupID As Integer
+        Public FromDate As Date
+        Public ToDate As Date
     End Class
     ''' <summary>The printer the kitchen display's jobs are redirected to.</summary>
     Public Class Data_RedirectPrinterTo

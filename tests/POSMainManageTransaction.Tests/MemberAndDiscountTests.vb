@@ -37,6 +37,19 @@ Public Class MemberAndDiscountTests
     End Sub
 
     <Fact>
+    Public Sub ListPromotion_MemberPromotion_ListsTheGroupsPromotionsRunningToday()
+        db.Execute("Insert Into MemberGroupPromotion(MemberGroupID, FromDate, ToDate, PriceGroupID) Values" &
+                   "(3, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day, 4), (3, CurDate() - Interval 9 Day, CurDate() - Interval 5 Day, 5), " &
+                   "(2, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day, 6)")
+        Dim promos As List(Of Data_PromotionInfo) = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(manager.ListPromotion_MemberPromotion(3, promos, resultText), resultText)
+
+        Assert.Equal({4}, promos.Select(Function(p) p.PriceGroupID).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Discount_Dialogs_OpenWithTheBill()
         Dim detail = OpenBill()
         Dim resultText As String = ""
