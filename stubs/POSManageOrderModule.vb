@@ -995,15 +995,21 @@ Namespace POSManageOrderModule
 
         Public Function DiscountDialog(ByVal discountType As POSTypeClass.DiscountType, ByVal priceGroupID As Integer,
                                        ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.DiscountDialog", "DiscountType=" & discountType.ToString(), "PriceGroupID=" & priceGroupID, "TransactionID=" & transDetail.TransactionID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function FastDiscountDialog(ByVal priceGroupID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.FastDiscountDialog", "PriceGroupID=" & priceGroupID, "TransactionID=" & transDetail.TransactionID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function ManageTransactionDiscount(ByVal priceGroupID As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.ManageTransactionDiscount", "PriceGroupID=" & priceGroupID, "TransactionID=" & transDetail.TransactionID)
+            resultText = ""
+            Return True
         End Function
 
         Public Function GetFastDiscountButtonAndAppliedPromotionForWebService(ByVal transactionID As Integer, ByVal computerID As Integer,
@@ -1019,7 +1025,7 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function GetMemberPromotionPriceGroupID(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal memberGroupID As Integer, ByVal saleDate As Date) As Integer
-            Throw New NotImplementedException()
+            Return GetMemberPromotionPriceGroupID(Date.Now, memberGroupID, saleDate)
         End Function
 
         Public Function GetMemberPromotionPriceGroupID(ByVal currentDateTime As Date, ByVal memberGroupID As Integer, ByVal saleDate As Date) As Integer
@@ -1030,7 +1036,14 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function ListCurrentMemberPromotion(ByVal memberGroupID As Integer, ByRef memberPromoList As List(Of POSTypeClass.Data_PromotionInfo), ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The member group's promotions running on the current sale date.
+            memberPromoList = New List(Of POSTypeClass.Data_PromotionInfo)
+            For Each r As DataRow In StubSql.Query(_conn, "Select PriceGroupID, FromDate, ToDate From MemberGroupPromotion Where MemberGroupID = @p0 AND @p1 Between FromDate AND ToDate " & _
+                                                   "Order By FromDate", memberGroupID, FrontUtil.clsUtilData.POSCurrentDate.Date).Rows
+                memberPromoList.Add(New POSTypeClass.Data_PromotionInfo With {.PriceGroupID = CInt(r("PriceGroupID")), .FromDate = CDate(r("FromDate")), .ToDate = CDate(r("ToDate"))})
+            Next
+            resultText = ""
+            Return True
         End Function
 
         Public Sub ResetMemberDiscount(ByRef transDetail As POSTypeClass.Data_TransactionDetail)

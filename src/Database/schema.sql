@@ -533,6 +533,18 @@ CREATE TABLE IF NOT EXISTS `MaxTransactionNo` (
   PRIMARY KEY (`ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- MemberActionLog: what the front end did to a member (CRM action log).
+CREATE TABLE IF NOT EXISTS `MemberActionLog` (
+  `ActionID` INT NOT NULL AUTO_INCREMENT,
+  `ActionType` INT NULL DEFAULT 0,
+  `MemberID` INT NULL DEFAULT 0,
+  `ActionNote` TEXT NULL,
+  `ActionDateTime` DATETIME NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  PRIMARY KEY (`ActionID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 -- MemberGroupPromotion: the price group of a member group's promotion from FromDate to ToDate.
 CREATE TABLE IF NOT EXISTS `MemberGroupPromotion` (
   `MemberGroupID` INT NOT NULL DEFAULT 0,
@@ -549,6 +561,18 @@ CREATE TABLE IF NOT EXISTS `MemberPrepaid` (
   PRIMARY KEY (`MemberID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- MemberRewardPoint: a member's reward points, one row per earn (positive) or redeem (negative).
+CREATE TABLE IF NOT EXISTS `MemberRewardPoint` (
+  `RewardPointID` INT NOT NULL AUTO_INCREMENT,
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `RewardPoint` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `ShopID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `UpdateDate` DATETIME NULL,
+  PRIMARY KEY (`RewardPointID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Members` (
   `MemberID` INT NOT NULL DEFAULT 0,
   `MemberCode` VARCHAR(100) NULL,
@@ -556,6 +580,19 @@ CREATE TABLE IF NOT EXISTS `Members` (
   `MemberLastName` VARCHAR(100) NULL,
   `MemberGroupID` INT NULL DEFAULT 0,
   PRIMARY KEY (`MemberID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberSyncData: member rows waiting to be sent to the CRM server (AlreadySyncData 0).
+CREATE TABLE IF NOT EXISTS `MemberSyncData` (
+  `SyncID` INT NOT NULL AUTO_INCREMENT,
+  `ShopID` INT NULL DEFAULT 0,
+  `SaleDate` DATETIME NULL,
+  `MemberID` INT NULL DEFAULT 0,
+  `SyncDataType` INT NULL DEFAULT 0,
+  `Note` TEXT NULL,
+  `InsertDateTime` DATETIME NULL,
+  `AlreadySyncData` TINYINT NULL DEFAULT 0,
+  PRIMARY KEY (`SyncID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- MainProperty: the head-office property row the front state reads (FrontUtil.clsUtilData.POSMainProperty).
