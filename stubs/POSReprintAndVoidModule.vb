@@ -46,12 +46,22 @@ Namespace POSReprintAndVoidModule
                              "AuthorizeStaffID=" & authorizeData.AuthorizeStaffID)
         End Sub
 
+        ''' <summary>Voids a deposit: its receipt gets status 5 (void staff and time, to be exported again) and the
+        ''' deposit status 4 (voided), under the current staff; prints the void slip.</summary>
         Public Sub VoidDepositTransaction(ByVal voidDeposit As POSTypeClass.Data_DepositTransactionDetail)
-            Throw New NotImplementedException()
+            Dim staffID As Integer = FrontUtil.clsUtilData.POSStaffData.iStaffID
+            StubSql.Execute(_conn, "Update OrderTransaction Set TransactionStatusID = @p2, VoidStaffID = @p3, VoidTime = Now(), UpdateDate = Now(), AlreadyExportToHQ = 0 " &
+                            "Where TransactionID = @p0 AND ComputerID = @p1", voidDeposit.iTransactionID, voidDeposit.iComputerID, VoidedStatus, staffID)
+            StubSql.Execute(_conn, "Update DepositTransaction Set DepositStatus = 4, UpdateStaffID = @p2, UpdateDate = Now() Where TransactionID = @p0 AND ComputerID = @p1",
+                            voidDeposit.iTransactionID, voidDeposit.iComputerID, staffID)
+            StandInLog.Write("POSReprintAndVoid.PrintVoidDepositReceipt", "TransactionID=" & voidDeposit.iTransactionID, "ComputerID=" & voidDeposit.iComputerID)
         End Sub
 
+        ''' <summary>Prints the deposit receipt again, recorded as a receipt print (HistoryOfPrintBillDetail) under the current staff.</summary>
         Public Sub ReprintDepositTransaction(ByVal reprintDeposit As POSTypeClass.Data_DepositTransactionDetail)
-            Throw New NotImplementedException()
+            StandInLog.Write("POSReprintAndVoid.ReprintDepositTransaction", "TransactionID=" & reprintDeposit.iTransactionID, "ComputerID=" & reprintDeposit.iComputerID)
+            POSDBSQLFront.POSManageTransactionHistory.InsertPrintBillHistory(_dbUtil, _conn, reprintDeposit.iTransactionID, reprintDeposit.iComputerID, FrontUtil.clsUtilData.POSStaffData.iStaffID,
+                FrontUtil.clsUtilData.POSComputerID, POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(_dbUtil, _conn), POSMySQL.POSControl.FrontFunctionEnum.PrintReceipt, "")
         End Sub
 
         ''' <summary>Lets staff pick a voided receipt whose orders the open bill takes (CloneOrderFromOtherTransaction):

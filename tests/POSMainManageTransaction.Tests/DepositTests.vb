@@ -113,6 +113,70 @@ Public Class DepositTests
         Assert.Equal(1, db.Query("Select * From OrderTransactionFront").Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub PickupBillsFromDeposits_AreCountedAndListed()
+        AddDeposit(10, 0, 1)
+        AddDeposit(11, 2, 1)
+        Dim manager = db.NewManager()
+        Dim trans As Data_TransactionDetail = Nothing
+        Dim resultText As String = "x"
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(10, 1, 4, trans, resultText), resultText)
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(11, 1, 4, trans, resultText), resultText)
+        Dim list As New List(Of Data_HoldTransaction)
+
+        Assert.Equal(2, manager.Deposit_GetNumberOfTransactionFromDepositTransaction(1))
+        Assert.True(manager.Deposit_ListOfTransactionFromDepositTransaction("", 1, list, resultText), resultText)
+        Assert.Equal(2, list.Count)
+        Assert.Equal(0, manager.Deposit_GetNumberOfTransactionFromDepositTransaction(2))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteTransactionFromDeposit_ReopensTheDepositAndDropsThePickupBill_OnlyBeforeThePickupDate()
+        AddDeposit(10, 2, 1)
+        AddDeposit(11, 0, 1)
+        Dim manager = db.NewManager()
+        Dim later As Data_TransactionDetail = Nothing
+        Dim today As Data_TransactionDetail = Nothing
+        Dim resultText As String = "x"
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(10, 1, 4, later, resultText), resultText)
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(11, 1, 4, today, resultText), resultText)
+
+        Assert.True(manager.Deposit_DeleteTransactionFromDepositAndResetStatus(later, resultText), resultText)
+        Assert.False(manager.Deposit_DeleteTransactionFromDepositAndResetStatus(today, resultText))
+
+        Assert.NotEqual("", resultText)
+        Assert.Equal({"10:1:0", "11:3:" & today.TransactionID},
+                     db.Query("Select TransactionID, DepositStatus, DepositToTransactionID From DepositTransaction Order By TransactionID").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & ":" & r(1) & ":" & r(2)))
+        Assert.Equal({today.TransactionID}, db.Query("Select TransactionID From OrderTransactionFront").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
+        Assert.Equal(0, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", later.TransactionID).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub VoidDepositTransaction_VoidsTheReceiptAndTheDeposit_WhichThenCannotBePickedUp()
+        AddDeposit(10, 0, 1)
+        Dim manager = db.NewManager()
+        Dim resultText As String = "x"
+
+        Assert.True(manager.Deposit_VoidDepositTransaction(10, 1, resultText), resultText)
+
+        Assert.Equal(5, CInt(db.Query("Select TransactionStatusID From OrderTransaction Where TransactionID = 10").Rows(0)(0)))
+        Assert.Equal(4, CInt(db.Query("Select DepositStatus From DepositTransaction Where TransactionID = 10").Rows(0)(0)))
+        Dim trans As Data_TransactionDetail = Nothing
+        Assert.False(manager.Deposit_CreateNewTransactionFromDeposit(10, 1, 4, trans, resultText))
+        Assert.Contains("ยกเลิก", resultText)
+        Assert.False(manager.Deposit_VoidDepositTransaction(99, 1, resultText))
+    End Sub
+
+    <Fact>
+    Public Sub ReprintDepositTransaction_RecordsAReceiptPrint()
+        AddDeposit(10, 0, 1)
+        Dim resultText As String = "x"
+
+        Assert.True(db.NewManager().Deposit_ReprintDepositTransaction(10, 1, resultText), resultText)
+
+        Assert.Equal({"10:1:4"}, db.Query("Select TransactionID, ComputerID, FrontFunctionID From HistoryOfPrintBillDetail").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & ":" & r(1) & ":" & r(2)))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID = 0
         db.Dispose()
