@@ -191,7 +191,13 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetMinBuffetTimeInEachBuffetProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal buffetPromotionList As String, ByVal defaultBuffetTime As Integer, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' The shortest BuffetTime of the bill's buffet lines whose status is in the list; the shop's default when none has one.
+            Dim statuses As String() = buffetPromotionList.Split(","c).Select(Function(x) x.Trim()).ToArray()
+            Dim marks As String = String.Join(", ", Enumerable.Range(2, statuses.Length).Select(Function(i) "@p" & i))
+            Dim v As Object = StubSql.Query(objCnn, "Select Min(p.BuffetTime) From " & If(isFrontTable, "OrderDetailFront", "OrderDetail") & " od Join ProductBuffetSetting p On p.ProductBuffetID = od.ProductID " & _
+                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND p.BuffetTime > 0 AND od.OrderStatusID IN (" & marks & ")", _
+                New Object() {transID, transComID}.Concat(statuses.Select(Function(x) CObj(CInt(x)))).ToArray()).Rows(0)(0)
+            Return If(IsDBNull(v), defaultBuffetTime, CInt(v))
         End Function
 
         Public Shared Function GetNewTransactionID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal computerID As Integer) As Integer

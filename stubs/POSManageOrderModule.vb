@@ -1129,7 +1129,15 @@ Namespace POSManageOrderModule
 #Region "Buffet"
 
         Public Function Buffet_SetEndTimeAndCalculateExtentFee(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal buffetTime As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The end is buffetTime minutes after the begin (kept even when already past); a bill whose buffet has not begun has none.
+            If transDetail.BeginTime = Date.MinValue Then
+                resultText = "Buffet time has not begun"
+                Return False
+            End If
+            transDetail.EndTime = transDetail.BeginTime.AddMinutes(buffetTime)
+            StubSql.Execute(_conn, "Update OrderTransactionFront Set EndTime = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID, transDetail.EndTime)
+            resultText = ""
+            Return True
         End Function
 
         Public Sub Buffet_ManageOrderDataAfterPaidTransaction(ByVal transactionID As Integer, ByVal computerID As Integer, ByRef resultText As String)
@@ -1154,7 +1162,8 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Sub SetNoCustomerByBuffetProductForBuffetShop(ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            SetNoCustomerByBuffetProductForBuffetShop(transDetail.TransactionID, transDetail.ComputerID)
+            transDetail.NoCustomer = CInt(StubSql.Query(_conn, "Select IfNull(NoCustomer, 0) From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID).Rows(0)(0))
         End Sub
 
 #End Region

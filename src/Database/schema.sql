@@ -1301,6 +1301,7 @@ CREATE TABLE IF NOT EXISTS `ProgramProperty` (
 
 CREATE TABLE IF NOT EXISTS `ProductBuffetSetting` (
   `ProductBuffetID` INT NOT NULL DEFAULT 0,
+  `BuffetTime` INT NULL DEFAULT 0,
   PRIMARY KEY (`ProductBuffetID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
