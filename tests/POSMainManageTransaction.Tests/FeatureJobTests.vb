@@ -93,6 +93,45 @@ Public Class FeatureJobTests
 
     '---- helpers ----------------------------------------------------------------------------
 
+    <Fact>
+    Public Sub Buffet_GetTransactionBuffetTime_SetsTheGuestsFromTheBuffetLinesAndGivesTheirShortestTime()
+        db.Execute("Update ProductLevel Set HasBuffetFeature = 1, BuffetTime = 150 Where ProductLevelID = @p0", FrontDatabase.ShopID)
+        db.LoadFrontState()
+        clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType = 1
+        Dim detail As Data_TransactionDetail = BuffetBill(Date.MinValue)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderStatusID) Values(3, 1, 1, 30, 4, 3)")
+        db.Execute("Insert Into ProductBuffetSetting(ProductBuffetID, BuffetTime) Values(30, 60)")
+        Try
+            Assert.Equal(90, manager.Buffet_GetTransactionBuffetTime(detail))
+        Finally
+            clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType = 0
+        End Try
+        Assert.Equal(3, detail.NoCustomer)
+        Assert.Equal(3, CInt(db.Query("Select NoCustomer From OrderTransactionFront Where TransactionID = 1").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Buffet_SetEndTimeAndCalculateExtentFee_EndsTheBuffetTimeAfterItsBeginEvenWhenPast()
+        Dim begin As Date = Date.Today.AddHours(Date.Now.Hour).AddHours(-3)
+        Dim detail As Data_TransactionDetail = BuffetBill(begin)
+        Assert.True(manager.Buffet_SetEndTimeAndCalculateExtentFee(detail, resultText), resultText)
+        Assert.Equal(begin.AddMinutes(90), detail.EndTime)
+        Assert.Equal(begin.AddMinutes(90), CDate(db.Query("Select EndTime From OrderTransactionFront Where TransactionID = 1").Rows(0)(0)))
+
+        detail.BeginTime = Date.MinValue
+        Assert.False(manager.Buffet_SetEndTimeAndCalculateExtentFee(detail, resultText))
+        Assert.Equal("Buffet time has not begun", resultText)
+    End Sub
+
+    ''' <summary>Bill 1 with buffet lines of products 10 (90 minutes, 2 guests) and 20 (120 minutes, 1 guest).</summary>
+    Private Function BuffetBill(ByVal beginTime As Date) As Data_TransactionDetail
+        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, ShopID, SaleDate, OpenTime, SaleMode, TransactionStatusID, TableID, NoCustomer) " &
+                   "Values(1, 1, @p0, @p1, Now(), 1, 1, 0, 1)", FrontDatabase.ShopID, clsUtilData.POSCurrentDate)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderStatusID) Values(1, 1, 1, 10, 2, 1), (2, 1, 1, 20, 1, 5)")
+        db.Execute("Insert Into ProductBuffetSetting(ProductBuffetID, BuffetTime) Values(10, 90), (20, 120)")
+        Return New Data_TransactionDetail With {.TransactionID = 1, .ComputerID = 1, .NoCustomer = 1, .BeginTime = beginTime}
+    End Function
+
     ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
     Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
         Using timer As New Timer With {.Interval = 100}
