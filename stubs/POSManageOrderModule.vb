@@ -1129,11 +1129,7 @@ Namespace POSManageOrderModule
 #Region "Buffet"
 
         Public Function Buffet_SetEndTimeAndCalculateExtentFee(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal buffetTime As Integer, ByRef resultText As String) As Boolean
-            ' The end is buffetTime minutes after the begin (kept even when already past); a bill whose buffet has not begun has none.
-            If transDetail.BeginTime = Date.MinValue Then
-                resultText = "Buffet time has not begun"
-                Return False
-            End If
+            ' The end is buffetTime minutes after the begin (kept even when already past).
             transDetail.EndTime = transDetail.BeginTime.AddMinutes(buffetTime)
             StubSql.Execute(_conn, "Update OrderTransactionFront Set EndTime = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID, transDetail.EndTime)
             resultText = ""
