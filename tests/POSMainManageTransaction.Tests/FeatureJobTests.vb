@@ -117,7 +117,6 @@ Public Class FeatureJobTests
         Assert.True(manager.Buffet_SetEndTimeAndCalculateExtentFee(detail, resultText), resultText)
         Assert.Equal(begin.AddMinutes(90), detail.EndTime)
         Assert.Equal(begin.AddMinutes(90), CDate(db.Query("Select EndTime From OrderTransactionFront Where TransactionID = 1").Rows(0)(0)))
-
     End Sub
 
     ''' <summary>Bill 1 with buffet lines of products 10 (90 minutes, 2 guests) and 20 (120 minutes, 1 guest).</summary>
