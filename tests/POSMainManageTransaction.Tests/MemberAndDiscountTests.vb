@@ -98,6 +98,64 @@ Public Class MemberAndDiscountTests
         Assert.Equal(0, db.Query("Select * From MemberActionLog").Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub MemberRedeemPoint_WritesTheRedeemedPointsAsANegativeRow()
+        db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 120)")
+        Dim typed As String = Nothing
+
+        Answering("frmRedeemPoint", Sub(f)
+                                        typed = Control(Of TextBox)(f, "txtMemberCode").Text
+                                        Control(Of TextBox)(f, "txtRedeemPoint").Text = "30"
+                                        Control(Of Button)(f, "btnOK").PerformClick()
+                                    End Sub, Sub() manager.MemberRedeemPoint(7))
+        Answering("frmRedeemPoint", Sub(f)
+                                        Control(Of TextBox)(f, "txtMemberCode").Text = "M007"
+                                        Control(Of TextBox)(f, "txtRedeemPoint").Text = "50"
+                                        Control(Of Button)(f, "btnOK").PerformClick()
+                                    End Sub, Sub() manager.MemberRedeemPoint())
+
+        Assert.Equal("M007", typed)
+        Dim rows = db.Query("Select RewardPoint, ComputerID, StaffID From MemberRewardPoint Where RewardPoint < 0 Order By RewardPointID")
+        Assert.Equal({-30D, -50D}, rows.Rows.Cast(Of DataRow)().Select(Function(r) CDec(r("RewardPoint"))).ToArray())
+        Assert.Equal(FrontDatabase.StaffID, CInt(rows.Rows(0)("StaffID")))
+        Assert.Equal(40D, manager.GetMemberTotalRewardPoint(7))
+    End Sub
+
+    <Fact>
+    Public Sub MemberRedeemPoint_CannotRedeemMorePointsThanTheMemberHas()
+        db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 20)")
+        Dim detail As New Data_TransactionDetail
+        detail.TransactionDiscountDetail.MemberDiscountID = 7
+        Dim refresh As Boolean = True
+        Dim message As String = Nothing
+
+        Answering("frmRedeemPoint", Sub(f)
+                                        Control(Of TextBox)(f, "txtRedeemPoint").Text = "21"
+                                        Control(Of Button)(f, "btnOK").PerformClick()
+                                        message = Control(Of Label)(f, "lblMessage").Text
+                                        Control(Of Button)(f, "btnCancel").PerformClick()
+                                    End Sub, Sub() manager.MemberRedeemPoint(detail, refresh))
+
+        Assert.Equal("Not enough reward point", message)
+        Assert.False(refresh)
+        Assert.Equal(1, db.Query("Select * From MemberRewardPoint").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Prepaid_ViewInfo_ShowsTheMembersPrepaidBalance()
+        db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, 250.5)")
+        Dim shown As String = Nothing
+
+        Answering("frmPrepaidInfo", Sub(f)
+                                        Control(Of TextBox)(f, "txtMemberCode").Text = "M007"
+                                        Control(Of Button)(f, "btnSearch").PerformClick()
+                                        shown = Control(Of Label)(f, "lblBalance").Text
+                                        Control(Of Button)(f, "btnClose").PerformClick()
+                                    End Sub, Sub() manager.Prepaid_ViewInfo())
+
+        Assert.Equal("250.50", shown)
+    End Sub
+
     Private Function OpenBill() As Data_TransactionDetail
         db.AddTable(5)
         Dim transID, comID As Integer
@@ -107,6 +165,26 @@ Public Class MemberAndDiscountTests
         Dim detail As New Data_TransactionDetail
         Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
         Return detail
+    End Function
+
+    Private Shared Sub Answering(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms
+                                           If f.Name = formName Then
+                                               timer.Stop()
+                                               answer(f)
+                                               Exit For
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            callWithDialog()
+        End Using
+    End Sub
+
+    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
