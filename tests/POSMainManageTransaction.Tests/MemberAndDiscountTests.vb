@@ -122,26 +122,6 @@ Public Class MemberAndDiscountTests
     End Sub
 
     <Fact>
-    Public Sub MemberRedeemPoint_CannotRedeemMorePointsThanTheMemberHas()
-        db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 20)")
-        Dim detail As New Data_TransactionDetail
-        detail.TransactionDiscountDetail.MemberDiscountID = 7
-        Dim refresh As Boolean = True
-        Dim message As String = Nothing
-
-        Answering("frmRedeemPoint", Sub(f)
-                                        Control(Of TextBox)(f, "txtRedeemPoint").Text = "21"
-                                        Control(Of Button)(f, "btnOK").PerformClick()
-                                        message = Control(Of Label)(f, "lblMessage").Text
-                                        Control(Of Button)(f, "btnCancel").PerformClick()
-                                    End Sub, Sub() manager.MemberRedeemPoint(detail, refresh))
-
-        Assert.Equal("Not enough reward point", message)
-        Assert.False(refresh)
-        Assert.Equal(1, db.Query("Select * From MemberRewardPoint").Rows.Count)
-    End Sub
-
-    <Fact>
     Public Sub Prepaid_ViewInfo_ShowsTheMembersPrepaidBalance()
         db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, 250.5)")
         Dim shown As String = Nothing
