@@ -399,7 +399,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetMemberActivateReNewSetting(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal settingFor As Integer, ByVal memberGroupID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(objCnn, "Select * From MemberActivateRenewSetting Where SettingFor = @p0 And MemberGroupID = @p1", settingFor, memberGroupID)
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer) As DataTable

@@ -39,7 +39,23 @@ Namespace POSRedeemPoint
                                                                     ByVal updateDateTime As String, ByVal computerID As Integer,
                                                                     ByVal rewardPoint As Decimal, ByRef returnRewardPoint As Decimal,
                                                                     ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            Try
+                returnRewardPoint = rewardPoint
+                If returnRewardPoint = 0 Then
+                    Dim t As DataTable = StubSql.Query(conn, "Select s.RewardPoint From Members m Join MemberActivateRenewSetting s On s.SettingFor = 1 And s.MemberGroupID In (m.MemberGroupID, -99) " &
+                                                       "Where m.MemberID = @p0 Order By s.MemberGroupID = -99", memberID)
+                    If t.Rows.Count > 0 Then returnRewardPoint = CDec(t.Rows(0)(0))
+                End If
+                If returnRewardPoint <> 0 Then
+                    StubSql.Execute(conn, "Insert Into MemberRewardPoint (MemberID, RewardPoint, ShopID, ComputerID, StaffID, UpdateDate) Values (@p0, @p1, @p2, @p3, @p4, @p5)",
+                                    memberID, returnRewardPoint, shopID, computerID, updateStaffID, StubSql.FromSqlLiteral(updateDateTime))
+                End If
+                resultText = ""
+                Return True
+            Catch ex As Exception
+                resultText = ex.Message
+                Return False
+            End Try
         End Function
 
         Public Shared Sub VoidHoldPaymentByRedeemWhenEndDay(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,

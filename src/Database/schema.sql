@@ -522,6 +522,15 @@ CREATE TABLE IF NOT EXISTS `Materials` (
   PRIMARY KEY (`MaterialID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- MaxMemberCode: the last member code given for a member group at a shop.
+CREATE TABLE IF NOT EXISTS `MaxMemberCode` (
+  `MemberGroupID` INT NOT NULL DEFAULT 0,
+  `ShopID` INT NOT NULL DEFAULT 0,
+  `MaxMemberCode` VARCHAR(100) NULL,
+  `SaleDate` DATE NULL,
+  PRIMARY KEY (`MemberGroupID`, `ShopID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `MaxRecordOrderTransactionID` (
   `MaxRecordID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -543,6 +552,38 @@ CREATE TABLE IF NOT EXISTS `MemberActionLog` (
   `ShopID` INT NULL DEFAULT 0,
   `StaffID` INT NULL DEFAULT 0,
   PRIMARY KEY (`ActionID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberActivateRenewSetting: expiry and reward points when a member is activated (1), added (2), renewed (3); group -99 is the default.
+CREATE TABLE IF NOT EXISTS `MemberActivateRenewSetting` (
+  `SettingFor` INT NOT NULL DEFAULT 0,
+  `MemberGroupID` INT NOT NULL DEFAULT 0,
+  `MemberExpireDateType` INT NULL DEFAULT 0,
+  `NumberOfExpireDate` INT NULL DEFAULT 0,
+  `IsAtEndOfMonthYear` INT NULL DEFAULT 0,
+  `RewardPoint` DECIMAL(18,4) NULL DEFAULT 0,
+  PRIMARY KEY (`SettingFor`, `MemberGroupID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberCodeSetting: how member codes are made (one row).
+CREATE TABLE IF NOT EXISTS `MemberCodeSetting` (
+  `Prefix` VARCHAR(20) NULL,
+  `CodeLength` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberFrontAddData: the fields of the front end's add-member form.
+CREATE TABLE IF NOT EXISTS `MemberFrontAddData` (
+  `FieldOrder` INT NOT NULL DEFAULT 0,
+  `FieldName` VARCHAR(100) NULL,
+  `IsRequire` INT NULL DEFAULT 0,
+  PRIMARY KEY (`FieldOrder`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- MemberGroup: member groups.
+CREATE TABLE IF NOT EXISTS `MemberGroup` (
+  `MemberGroupID` INT NOT NULL DEFAULT 0,
+  `MemberGroupName` VARCHAR(100) NULL,
+  PRIMARY KEY (`MemberGroupID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- MemberGroupPromotion: the price group of a member group's promotion from FromDate to ToDate.
