@@ -142,11 +142,11 @@ Public Class ReserveCallTests
     Public Sub ConfirmReserve_SetsConfirmedOnlyWhenTheUserSaysYes()
         Dim data As Data_ReserveDetail = Reservation(AddReservation(3, 12))
 
-        Assert.False(Answering({"frmPOSMessage:btnNo"}, Function() manager.ReserveTable_ConfirmReserve(data, resultText)))
+        Assert.False(Answering({"frmPOSConfirm:btnNo"}, Function() manager.ReserveTable_ConfirmReserve(data, resultText)))
         Assert.Equal("", resultText)
         Assert.Equal(3, Status(data.ReserveID))
 
-        Assert.True(Answering({"frmPOSMessage:btnYes"}, Function() manager.ReserveTable_ConfirmReserve(data, resultText)), resultText)
+        Assert.True(Answering({"frmPOSConfirm:btnYes"}, Function() manager.ReserveTable_ConfirmReserve(data, resultText)), resultText)
         Assert.Equal(10, Status(data.ReserveID))
     End Sub
 
@@ -154,7 +154,7 @@ Public Class ReserveCallTests
     Public Sub CancelReserve_WritesTheReasonAndCancelStaff()
         Dim data As Data_ReserveDetail = Reservation(AddReservation(3, 12))
 
-        Assert.True(Answering({"frmPOSMessage:btnYes", "frmPOSAuthorize:no show"}, Function() manager.ReserveTable_CancelReserve(data, resultText)), resultText)
+        Assert.True(Answering({"frmPOSConfirm:btnYes", "frmPOSAuthorize:no show"}, Function() manager.ReserveTable_CancelReserve(data, resultText)), resultText)
 
         Dim row As DataRow = db.Query("Select * From ReserveDetail Where ReserveID = @p0", data.ReserveID).Rows(0)
         Assert.Equal(4, CInt(row("ReserveStatusID")))
@@ -167,7 +167,7 @@ Public Class ReserveCallTests
     Public Sub CancelReserve_WithoutAReasonKeepsTheReservation()
         Dim data As Data_ReserveDetail = Reservation(AddReservation(3, 12))
 
-        Assert.False(Answering({"frmPOSMessage:btnYes", "frmPOSAuthorize:"}, Function() manager.ReserveTable_CancelReserve(data, resultText)))
+        Assert.False(Answering({"frmPOSConfirm:btnYes", "frmPOSAuthorize:"}, Function() manager.ReserveTable_CancelReserve(data, resultText)))
 
         Assert.Equal("กรุณาใส่เหตุผลในการยกเลิกการจองก่อน", resultText)
         Assert.Equal(3, Status(data.ReserveID))
