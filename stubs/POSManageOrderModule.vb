@@ -978,13 +978,18 @@ Namespace POSManageOrderModule
         Public Function GetFastDiscountButtonAndAppliedPromotionForWebService(ByVal transactionID As Integer, ByVal computerID As Integer,
                                                                               ByRef discountButtonList As List(Of POSTypeClass.Data_DiscountButtonForMobilePOS),
                                                                               ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The promotion engine is a stand-in: it offers no buttons.
+            StandInLog.Write("POSManageOrder.GetFastDiscountButtonAndAppliedPromotionForWebService", "TransactionID=" & transactionID, "ComputerID=" & computerID)
+            discountButtonList = New List(Of POSTypeClass.Data_DiscountButtonForMobilePOS)
+            Return True
         End Function
 
         Public Function AppliedDiscountForTransactionSummaryForWebService(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal promotionID() As Integer,
                                                                           ByVal referenceNo() As String, ByVal isClearPromotionAfterApplied As Boolean,
                                                                           ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrder.AppliedDiscountForTransactionSummaryForWebService", StandInLog.Fields(transDetail, "TransactionID", "ComputerID"),
+                             "PromotionID=" & String.Join(",", promotionID), "ReferenceNo=" & String.Join(",", referenceNo), "Clear=" & isClearPromotionAfterApplied)
+            Return True
         End Function
 
         Public Function GetMemberPromotionPriceGroupID(ByVal transDetail As POSTypeClass.Data_TransactionDetail, ByVal memberGroupID As Integer, ByVal saleDate As Date) As Integer
@@ -1196,12 +1201,25 @@ Namespace POSManageOrderModule
         Public Function GetTransactionOrderAndProcessList(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal isClosed As Boolean,
                                                           ByVal tableID As Integer, ByVal isListAllProcessDataInThisTable As Boolean,
                                                           ByRef orderAndProcessList As List(Of POSTypeClass.Data_OrderAndProcessDetail)) As Boolean
-            Throw New NotImplementedException()
+            ' The callers pass True when the bill is still in the front tables (see GetLastTransactionFromTableID).
+            Dim suffix As String = If(isClosed, "Front", "")
+            Dim sql As String = "Select od.ProductID, od.Amount, od.SeatID, IfNull(op.ProcessStatus, 0) As ProcessStatus From OrderDetail" & suffix & " od " &
+                "Left Join OrderProcessDetailFront op On op.TransactionID = od.TransactionID AND op.ComputerID = od.ComputerID AND op.OrderDetailID = od.OrderDetailID " &
+                "Where (od.TransactionID = @p0 AND od.ComputerID = @p1) OR (@p2 = 1 AND op.TableID = @p3) Order By od.OrderDetailID"
+            orderAndProcessList = New List(Of POSTypeClass.Data_OrderAndProcessDetail)
+            For Each row As DataRow In StubSql.Query(_conn, sql, transactionID, computerID, If(isListAllProcessDataInThisTable, 1, 0), tableID).Rows
+                orderAndProcessList.Add(New POSTypeClass.Data_OrderAndProcessDetail With {.iProductID = CInt(row("ProductID")), .fAmount = CDec(row("Amount")),
+                                        .iSeatID = CInt(row("SeatID")), .iProcessStatus = CInt(row("ProcessStatus"))})
+            Next
+            Return True
         End Function
 
         Public Function GetCurrentNoProcessOrderForTableBarCodeID(ByVal transactionID As Integer, ByVal computerID As Integer,
                                                                   ByVal tableBarCodeID As Integer, ByVal isOnlyNotProcess As Boolean) As Integer
-            Throw New NotImplementedException()
+            ' Orders of a table barcode carry its ID as their seat.
+            Dim orders As New List(Of POSTypeClass.Data_OrderAndProcessDetail)
+            GetTransactionOrderAndProcessList(transactionID, computerID, True, 0, False, orders)
+            Return CInt(orders.Where(Function(o) o.iSeatID = tableBarCodeID AndAlso (Not isOnlyNotProcess OrElse o.iProcessStatus = 0)).Sum(Function(o) o.fAmount))
         End Function
 
 #End Region

@@ -703,10 +703,19 @@ Namespace POSTypeClass
         Public iSeatID As Integer
     End Class
 
+    ''' <summary>The amount of a product (0: all products) still waiting to be processed, against its maximum.</summary>
     Public Class Data_NoProcessForProduct
+        Public iProductID As Integer
+        Public fNoProcessAmount As Decimal
+        Public iMaximumNoOfProcessOrder As Integer
         Public Shared Sub UpdateNoProcessForProductInList(ByRef noProcessList As List(Of Data_NoProcessForProduct), ByVal productID As Integer, _
                                                           ByVal amount As Decimal, ByVal maximumNoOfProcessOrder As Integer)
-            Throw New NotImplementedException()
+            Dim item As Data_NoProcessForProduct = noProcessList.Find(Function(p) p.iProductID = productID)
+            If item Is Nothing Then
+                item = New Data_NoProcessForProduct With {.iProductID = productID, .iMaximumNoOfProcessOrder = maximumNoOfProcessOrder}
+                noProcessList.Add(item)
+            End If
+            item.fNoProcessAmount += amount
         End Sub
     End Class
 

@@ -770,7 +770,8 @@ CREATE TABLE IF NOT EXISTS `OrderProcessDetailFront` (
   `OrderDetailID` INT NOT NULL DEFAULT 0,
   `ShopID` INT NULL DEFAULT 0,
   `TableID` INT NULL DEFAULT 0,
-  `FinishDateTime` DATETIME NULL
+  `FinishDateTime` DATETIME NULL,
+  `ProcessStatus` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetailFront` (
