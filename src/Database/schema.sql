@@ -1252,11 +1252,14 @@ CREATE TABLE IF NOT EXISTS `PayDetailFront` (
 CREATE TABLE IF NOT EXISTS `PayDetail` LIKE `PayDetailFront`;
 
 -- PayType: the pay types the pay dialog offers (IsStockOnly 1: those of the stock-only payment; IsPrepaid 1: paid from MemberPrepaid; 1 is cash);
--- SaleDocumentTypeID / VoidDocumentTypeID set for the stock-document pay types of the production program.
+-- SaleDocumentTypeID / VoidDocumentTypeID set for the stock-document pay types of the production program;
+-- the web payment takes card details for pay type 2, one converted to 2 or one with an EDCType.
 CREATE TABLE IF NOT EXISTS `PayType` (
   `PayTypeID` INT NOT NULL DEFAULT 0,
   `ProductLevelID` INT NOT NULL DEFAULT 0,
   `PayTypeName` VARCHAR(100) NULL,
+  `ConvertPayTypeTo` INT NOT NULL DEFAULT 0,
+  `EDCType` INT NOT NULL DEFAULT 0,
   `IsStockOnly` TINYINT NULL DEFAULT 0,
   `IsPrepaid` TINYINT NULL DEFAULT 0,
   `SaleDocumentTypeID` INT NULL,

@@ -38,6 +38,7 @@ Public Class FrontDatabase
         clsUtilData.POSShopID = ShopID
         clsUtilData.POSComputerID = ComputerID
         clsUtilData.POSCurrentDate = CDate(Query("Select CurDate()").Rows(0)(0))
+        clsUtilData.POSCurrentSessionID = 0
         clsUtilData.POSProgramPropertyList = Query("Select PropertyID, PropertyValue, PropertyTextValue From ProgramProperty")
         clsUtilData.SetPOSMainProperty(DbUtil, Conn)
         clsUtilData.SetShopPropertyAndOperateTimeVAT(DbUtil, Conn, ShopID, ComputerID)
