@@ -3,9 +3,8 @@
 ' callers in src/.
 ' The web-service calls of POSCACFeature are PLAIN STAND-INS: nothing is sent or fetched; each appends one
 ' line to the stand-in log (StandInLog, stubs/POSPrintReceiptModule.vb), returns True and leaves its ByRef
-' results as the caller gave them. The GARLARIA_* data classes are real. CACSQL (the project's own SQL on
-' the counter-service and privilege tables) and the JSON test parser are not written yet and throw
-' NotImplementedException.
+' results as the caller gave them. The GARLARIA_* data classes, the JSON reader of the counter-service
+' texts (JavaScriptSerializer) and CACSQL (the SQL on the GARLARIA_ tables of src/Database/schema.sql) are real.
 
 Namespace POSCAsianFeature
 
@@ -112,7 +111,10 @@ Namespace POSCAsianFeature
 
         ''' <summary>Fills invoiceDetail from the invoice and invoice-order JSON texts of the test boxes.</summary>
         Public Shared Sub SendCounterServiceTextToJSon(ByVal invoiceJsonText As String, ByVal invoiceOrderJsonText As String, ByRef invoiceDetail As GARLARIA_InvoiceDetail)
-            Throw New NotImplementedException()
+            ' The invoice is one JSON object and its lines a JSON array, their keys named as the fields of the two classes.
+            Dim json As New System.Web.Script.Serialization.JavaScriptSerializer()
+            If invoiceJsonText.Trim() <> "" Then invoiceDetail = json.Deserialize(Of GARLARIA_InvoiceDetail)(invoiceJsonText)
+            invoiceDetail.InvoiceOrderList = json.Deserialize(Of List(Of GARLARIA_InvoiceOrderDetail))(invoiceOrderJsonText)
         End Sub
 
         ''' <summary>Stand-in: sends nothing; returns True with errorText as the caller gave it.</summary>
@@ -143,12 +145,13 @@ Namespace POSCAsianFeature
 
         ''' <summary>The POS products mapped to counter-service invoices (ProductID, ProductCode, ProductName, ProductName1, VATType ...).</summary>
         Public Shared Function GetMappingInvoiceProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection) As DataTable
-            Throw New NotImplementedException()
+            Return StubSql.Query(conn, "Select p.* From GARLARIA_CounterService_MappingProduct m Join Products p On p.ProductID = m.ProductID Order By m.ProductID")
         End Function
 
         Public Shared Function GetNewCounterServiceID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                       ByVal sqlTrans As MySqlTransaction, ByVal invoiceProductLevelID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(conn, "Select IfNull(Max(InvoiceID), 0) + 1 From GARLARIA_CounterService_InvoiceDetail Where InvoiceProductLevelID = @p0",
+                                      invoiceProductLevelID).Rows(0)(0))
         End Function
 
         Public Shared Sub AddCounterServiceInvoiceDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal sqlTrans As MySqlTransaction,
@@ -159,7 +162,12 @@ Namespace POSCAsianFeature
                                                          ByVal taxID As String, ByVal contactEMail As String, ByVal contactTelephone As String,
                                                          ByVal invoiceDate As String, ByVal netPrice As Decimal, ByVal paidStaffID As Integer,
                                                          ByVal invoicePayDate As String)
-            Throw New NotImplementedException()
+            StubSql.Execute(conn, "Insert Into GARLARIA_CounterService_InvoiceDetail(InvoiceID, InvoiceProductLevelID, TransactionID, ComputerID, SessionID, SessionComputerID, " &
+                            "SaleDate, InvoiceNo, CustomerName, BusinessPlace, TaxID, ContactEMail, ContactTelephone, InvoiceDate, NetPrice, PaidStaffID, InvoicePayDate) " &
+                            "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16)",
+                            invoiceID, invoiceProductLevelID, transactionID, computerID, sessionID, sessionComputerID, StubSql.FromSqlLiteral(saleDate),
+                            invoiceNo, customerName, businessPlace, taxID, contactEMail, contactTelephone, StubSql.FromSqlLiteral(invoiceDate), netPrice,
+                            paidStaffID, StubSql.FromSqlLiteral(invoicePayDate))
         End Sub
 
         Public Shared Sub AddCounterServiceInvoiceOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal sqlTrans As MySqlTransaction,
@@ -168,12 +176,15 @@ Namespace POSCAsianFeature
                                                               ByVal serviceType As String, ByVal paymentDetail As String, ByVal amount As Decimal,
                                                               ByVal pricePerUnit As Decimal, ByVal subTotal As Decimal, ByVal discount As Decimal,
                                                               ByVal totalPrice As Decimal, ByVal isPrintInReceipt As Boolean)
-            Throw New NotImplementedException()
+            StubSql.Execute(conn, "Insert Into GARLARIA_CounterService_InvoiceOrderDetail(InvoiceID, InvoiceProductLevelID, OrderID, ServiceType, PaymentDetail, " &
+                            "Amount, PricePerUnit, SubTotal, Discount, TotalPrice, IsPrintInReceipt) Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10)",
+                            invoiceID, invoiceProductLevelID, orderID, serviceType, paymentDetail, amount, pricePerUnit, subTotal, discount, totalPrice, isPrintInReceipt)
         End Sub
 
         Public Shared Sub DeleteCounterServiceInvoiceDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                             ByVal invoiceID As Integer, ByVal invoiceProductLevelID As Integer)
-            Throw New NotImplementedException()
+            StubSql.Execute(conn, "Delete From GARLARIA_CounterService_InvoiceOrderDetail Where InvoiceID = @p0 AND InvoiceProductLevelID = @p1", invoiceID, invoiceProductLevelID)
+            StubSql.Execute(conn, "Delete From GARLARIA_CounterService_InvoiceDetail Where InvoiceID = @p0 AND InvoiceProductLevelID = @p1", invoiceID, invoiceProductLevelID)
         End Sub
 
         Public Shared Sub AddMemberPrivilegeUseDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal sqlTrans As MySqlTransaction,
@@ -183,12 +194,19 @@ Namespace POSCAsianFeature
                                                       ByVal privilegeName As String, ByVal saleDate As String, ByVal shopID As Integer,
                                                       ByVal referenceNo As String, ByVal useAmount As Integer, ByVal remainAmount As Integer,
                                                       ByVal expireDate As String, ByVal staffID As Integer, ByVal insertDateTime As String)
-            Throw New NotImplementedException()
+            StubSql.Execute(conn, "Insert Into GARLARIA_MemberPrivilegeUseDetail(TransactionID, ComputerID, OrderID, SessionID, SessionComputerID, MemberID, MemberCode, " &
+                            "PrivilegeRequestID, PrivilegeID, PrivilegeName, SaleDate, ShopID, ReferenceNo, UseAmount, RemainAmount, ExpireDate, StaffID, InsertDateTime) " &
+                            "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17)",
+                            transactionID, computerID, orderID, sessionID, sessionComputerID, memberID, memberCode, privilegeRequestID, privilegeID, privilegeName,
+                            StubSql.FromSqlLiteral(saleDate), shopID, referenceNo, useAmount, remainAmount, StubSql.FromSqlLiteral(expireDate), staffID,
+                            StubSql.FromSqlLiteral(insertDateTime))
         End Sub
 
+        ''' <summary>Deletes the privilege uses of the order, or of the whole bill when orderID is 0.</summary>
         Public Shared Sub DeleteMemberPrivilegeUseDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                          ByVal transactionID As Integer, ByVal computerID As Integer, ByVal orderID As Integer)
-            Throw New NotImplementedException()
+            StubSql.Execute(conn, "Delete From GARLARIA_MemberPrivilegeUseDetail Where TransactionID = @p0 AND ComputerID = @p1 AND (@p2 = 0 OR OrderID = @p2)",
+                            transactionID, computerID, orderID)
         End Sub
 
     End Class

@@ -17,7 +17,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTableInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String) As DataTable
-            Throw New NotImplementedException()
+            ' The table's columns, one row a column as Show Columns gives them.
+            Return StubSql.Query(objCnn, "Show Columns From `" & tableName.Replace("`", "") & "`")
         End Function
 
         Public Shared Function InsertErrorDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal errorText As String) As Integer

@@ -156,7 +156,11 @@ Namespace POSManageOrderModule
                                                  ByVal productName1 As String, ByVal vatType As Integer, ByVal amount As Decimal,
                                                  ByVal price As Decimal, ByRef transDetail As POSTypeClass.Data_TransactionDetail,
                                                  ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' One line of the invoice or privilege at the given amount and price, named productName on the bill.
+            InsertNewOrder(productID, 0, productName, transDetail.SaleMode, amount, price, vatType, 0, 0, "", 0, 0, transDetail)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function Deposit_AddDepositProductOrder(ByVal amount As Decimal, ByVal depositPrice As Decimal,

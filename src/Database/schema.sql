@@ -352,6 +352,72 @@ CREATE TABLE IF NOT EXISTS `FeatureOnComputerHistory` (
   `ReasonText` TEXT NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- GARLARIA counter service: the POS product an invoice is sold as (the first row is used), each paid invoice
+-- (the bill it was paid in) and its lines.
+CREATE TABLE IF NOT EXISTS `GARLARIA_CounterService_MappingProduct` (
+  `ProductID` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `GARLARIA_CounterService_InvoiceDetail` (
+  `InvoiceID` INT NOT NULL DEFAULT 0,
+  `InvoiceProductLevelID` INT NOT NULL DEFAULT 0,
+  `TransactionID` INT NULL DEFAULT 0,
+  `ComputerID` INT NULL DEFAULT 0,
+  `SessionID` INT NULL DEFAULT 0,
+  `SessionComputerID` INT NULL DEFAULT 0,
+  `SaleDate` DATE NULL,
+  `InvoiceNo` VARCHAR(50) NULL,
+  `CustomerName` VARCHAR(200) NULL,
+  `BusinessPlace` VARCHAR(200) NULL,
+  `TaxID` VARCHAR(50) NULL,
+  `ContactEMail` VARCHAR(100) NULL,
+  `ContactTelephone` VARCHAR(50) NULL,
+  `InvoiceDate` DATE NULL,
+  `NetPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `PaidStaffID` INT NULL DEFAULT 0,
+  `InvoicePayDate` DATETIME NULL,
+  PRIMARY KEY (`InvoiceID`, `InvoiceProductLevelID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `GARLARIA_CounterService_InvoiceOrderDetail` (
+  `InvoiceID` INT NOT NULL DEFAULT 0,
+  `InvoiceProductLevelID` INT NOT NULL DEFAULT 0,
+  `OrderID` INT NOT NULL DEFAULT 0,
+  `ServiceType` VARCHAR(100) NULL,
+  `PaymentDetail` VARCHAR(255) NULL,
+  `Amount` DECIMAL(18,4) NULL DEFAULT 0,
+  `PricePerUnit` DECIMAL(18,4) NULL DEFAULT 0,
+  `SubTotal` DECIMAL(18,4) NULL DEFAULT 0,
+  `Discount` DECIMAL(18,4) NULL DEFAULT 0,
+  `TotalPrice` DECIMAL(18,4) NULL DEFAULT 0,
+  `IsPrintInReceipt` TINYINT NULL DEFAULT 0,
+  PRIMARY KEY (`InvoiceID`, `InvoiceProductLevelID`, `OrderID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- GARLARIA member privileges: each privilege used, as an order of the bill it was sold in.
+CREATE TABLE IF NOT EXISTS `GARLARIA_MemberPrivilegeUseDetail` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `OrderID` INT NOT NULL DEFAULT 0,
+  `PrivilegeID` VARCHAR(50) NOT NULL DEFAULT '',
+  `SessionID` INT NULL DEFAULT 0,
+  `SessionComputerID` INT NULL DEFAULT 0,
+  `MemberID` INT NULL DEFAULT 0,
+  `MemberCode` VARCHAR(50) NULL,
+  `PrivilegeRequestID` VARCHAR(50) NULL,
+  `PrivilegeName` VARCHAR(200) NULL,
+  `SaleDate` DATE NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `ReferenceNo` VARCHAR(50) NULL,
+  `UseAmount` INT NULL DEFAULT 0,
+  `RemainAmount` INT NULL DEFAULT 0,
+  `ExpireDate` DATE NULL,
+  `StaffID` INT NULL DEFAULT 0,
+  `InsertDateTime` DATETIME NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`, `OrderID`, `PrivilegeID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `HistoryOfChangeDetailSubmitOrder` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,

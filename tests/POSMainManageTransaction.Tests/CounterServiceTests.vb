@@ -45,6 +45,40 @@ Public Class CounterServiceTests
     End Sub
 
     <Fact>
+    Public Sub GARLARIA_CounterServiceFeature_PaysTheInvoiceAsOneSaleOfItsMappedProduct()
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(20, 'Counter service', 1)")
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(50, 'CS', 'Invoice payment', 1)")
+        db.Execute("Insert Into GARLARIA_CounterService_MappingProduct(ProductID) Values(50)")
+        Dim shownLines As Integer
+        OnForm("frmCounterService", Sub(f)
+                                        Control(Of TextBox)(f, "txtTestJSonInvoice").Text = "{""InvoiceNo"":""INV-7"",""CustomerName"":""Malee"",""TaxID"":""0105"",""InvoiceDate"":""2026-12-01"",""NetPrice"":150}"
+                                        Control(Of TextBox)(f, "txtTestJsonInvoiceOrder").Text = "[{""OrderID"":1,""ServiceType"":""Water"",""Amount"":1,""PricePerUnit"":100,""TotalPrice"":100}," &
+                                                                                                 "{""OrderID"":2,""ServiceType"":""Power"",""Amount"":1,""PricePerUnit"":50,""TotalPrice"":50}]"
+                                        ' The form's hidden test button fills the invoice from the two texts, as the web service would.
+                                        Control(Of Button)(f, "cmdTestJSon").Visible = True
+                                        Control(Of Button)(f, "cmdTestJSon").PerformClick()
+                                        shownLines = Control(Of ListView)(f, "lvwInvoiceOrderDetail").Items.Count
+                                        OnForm("frmPOSPayment", Sub(p) Control(Of Button)(p, "btnPay").PerformClick())
+                                        Control(Of Button)(f, "xcmdPayInvoice").PerformClick()
+                                        Control(Of Button)(f, "cmdClose").PerformClick()
+                                    End Sub)
+
+        db.NewManager().GARLARIA_CounterServiceFeature()
+
+        Assert.Equal(2, shownLines)
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
+        Assert.Equal({2, 1}, {CInt(bill("TransactionStatusID")), CInt(bill("ReceiptID"))})
+        Assert.Equal({"50:1.0000:150.0000:Invoice payment"}, db.Query("Select Concat(ProductID, ':', Amount, ':', Price, ':', OtherFoodName) From OrderDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+        Assert.Equal({"20:150.0000"}, db.Query("Select Concat(PayTypeID, ':', PayPrice) From PayDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+        Dim invoice As DataRow = db.Query("Select * From GARLARIA_CounterService_InvoiceDetail").Rows(0)
+        Assert.Equal({"INV-7", "Malee", "0105"}, {invoice("InvoiceNo"), invoice("CustomerName"), invoice("TaxID")})
+        Assert.Equal({CInt(bill("TransactionID")), 150}, {CInt(invoice("TransactionID")), CInt(invoice("NetPrice"))})
+        Assert.Equal(New Date(2026, 12, 1), CDate(invoice("InvoiceDate")))
+        Assert.Equal({"1:Water:100.0000", "2:Power:50.0000"}, db.Query("Select Concat(OrderID, ':', ServiceType, ':', TotalPrice) From GARLARIA_CounterService_InvoiceOrderDetail Order By OrderID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub GARLARIA_MemberUsePrivilege_RefusesToSaveWithNoPrivilegePicked()
         Dim message As String = Nothing
         OnForm("frmGARLARIAUsePrivilege", Sub(f)
