@@ -165,7 +165,11 @@ Namespace POSManageOrderModule
 
         Public Function Deposit_AddDepositProductOrder(ByVal amount As Decimal, ByVal depositPrice As Decimal,
                                                        ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The deposit bill's line for what is paid now (product DepositProductID at depositPrice), sold in place of the goods.
+            InsertNewOrder(FrontUtil.clsUtilData.DepositSaleMode_ConfigSetting.DepositProductID, 0, DBNull.Value, transDetail.SaleMode, amount, depositPrice, 0, 0, 0, "", 0, 0, transDetail)
+            RefreshTransactionOrderAndDiscountDetail(transDetail)
+            resultText = ""
+            Return True
         End Function
 
         Public Function Deposit_AddOrUpdateDepositToProductOrder(ByVal orderID As Integer, ByVal amount As Decimal, ByVal depositPrice As Decimal,

@@ -51,7 +51,20 @@ Namespace TransferTransAndGenSaleDoc
         Public Shared Sub TransferNormalTranactionToDepositTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                  ByVal sqlTrans As MySqlTransaction, ByVal transactionID As Integer,
                                                                  ByVal computerID As Integer, ByVal updateDateTime As String, ByRef resultText As String)
-            Throw New NotImplementedException()
+            ' The goods of a deposit bill (its orders set aside with a negative status) and their comments are kept in the
+            ' deposit tables, from which the pickup bill is made; the front rows stay.
+            StubSql.Execute(conn, "Delete From DepositOrderDetail Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+            StubSql.Execute(conn, "Insert Into DepositOrderDetail(DepositOrderID, TransactionID, ComputerID, Amount, HasServiceCharge, OtherProductName, Price, ProductID, " & _
+                            "ProductSetType, PromotionNPriceID, PromotionPriceID, SalePrice, TotalPrice, TotalRetailPrice, VATType, VoidStaffID) " & _
+                            "Select OrderDetailID, TransactionID, ComputerID, Amount, HasServiceCharge, OtherFoodName, Price, ProductID, ProductSetType, PromotionNPriceID, " & _
+                            "PromotionPriceID, Amount * Price, Amount * Price, Amount * RetailPrice, VATType, VoidStaffID From OrderDetailFront " & _
+                            "Where TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID < 0", transactionID, computerID)
+            StubSql.Execute(conn, "Delete From DepositOrderCommentDetailLink Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+            StubSql.Execute(conn, "Insert Into DepositOrderCommentDetailLink(TransactionID, ComputerID, Amount, CommentForOrderID, OrderDetailID, ProductCode, ProductID, " & _
+                            "ProductSetType, ShopID) Select c.TransactionID, c.ComputerID, c.Amount, c.CommentForOrderID, c.OrderDetailID, c.ProductCode, c.ProductID, " & _
+                            "c.ProductSetType, c.ShopID From OrderCommentLinkFront c Join OrderDetailFront od On od.TransactionID = c.TransactionID AND " & _
+                            "od.ComputerID = c.ComputerID AND od.OrderDetailID = c.OrderDetailID Where c.TransactionID = @p0 AND c.ComputerID = @p1 AND od.OrderStatusID < 0", _
+                            transactionID, computerID)
         End Sub
 
         Public Shared Sub TransferDeliveryTransferOutFromFrontToRealTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,

@@ -90,6 +90,38 @@ Public Class DepositTests
     End Sub
 
     <Fact>
+    Public Sub PayingABillInTheDepositSaleMode_KeepsItsGoodsAsADepositToPickUp()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, Deleted) Values(3, 'DP0', 'Deposit', 1, 0)")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        Dim manager = db.NewManager()
+        Dim bill As New Data_TransactionDetail
+        Dim resultText As String = ""
+        Dim paid As New Data_PaymentResult
+        Dim payComplete As Boolean
+        Assert.True(manager.FastFood_NewTransaction(1, "Birthday", 0, 4, bill, resultText), resultText)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                   "Values(1, @p0, @p1, 1, 2, 250, 250, 1, 4)", bill.TransactionID, bill.ComputerID)
+        db.Execute("Update OrderTransactionFront Set HasOrder = 1")
+        Assert.True(manager.RefreshTransactionDetail(bill.TransactionID, bill.ComputerID, bill, resultText), resultText)
+
+        Assert.False(manager.FastPayTransaction(bill, 500D, paid, payComplete, resultText))
+        Assert.Contains("มัดจำ", resultText)
+
+        clsUtilData.DepositSaleMode_ConfigSetting.DepositProductID = 3
+        Assert.True(manager.FastPayTransaction(bill, 500D, paid, payComplete, resultText), resultText)
+
+        Dim deposit As DataRow = db.Query("Select * From DepositTransaction").Rows(0)
+        Assert.Equal({bill.TransactionID, 1, 500}, {CInt(deposit("TransactionID")), CInt(deposit("DepositStatus")), CInt(deposit("DepositPrice"))})
+        Assert.Equal({"1:2:250"}, db.Query("Select ProductID, Amount, Price From DepositOrderDetail").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1)) & ":" & CInt(r(2))))
+        Assert.Equal({"3:500"}, db.Query("Select ProductID, Price From OrderDetailFront Where OrderStatusID > 0").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1))))
+
+        Assert.True(manager.MoveCompleteTransaction(bill.TransactionID, bill.ComputerID, resultText), resultText)
+        Dim pickup As Data_TransactionDetail = Nothing
+        Assert.True(manager.Deposit_CreateNewTransactionFromDeposit(bill.TransactionID, bill.ComputerID, 1, pickup, resultText), resultText)
+        Assert.Equal({"1:2:250", "2:1:-500"}, db.Query("Select ProductID, Amount, Price From OrderDetailFront Where TransactionID = @p0", pickup.TransactionID).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1)) & ":" & CInt(r(2))))
+    End Sub
+
+    <Fact>
     Public Sub CreateNewTransactionFromDeposit_RefusesAVoidedOrFinishedDepositAndReopensAPickedUpOne()
         AddDeposit(10, 0, 4)
         AddDeposit(11, 0, 2)
@@ -179,6 +211,7 @@ Public Class DepositTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         clsUtilData.DepositSaleMode_ConfigSetting.DepositToProductID = 0
+        clsUtilData.DepositSaleMode_ConfigSetting.DepositProductID = 0
         db.Dispose()
     End Sub
 End Class
