@@ -28,17 +28,18 @@ Public Class CounterServiceTests
     <Fact>
     Public Sub GARLARIA_CounterServiceFeature_AsksForTheInvoiceNumberBeforeSearching()
         Dim message As String = Nothing
-        OnForm("frmCounterService", Sub(f)
-                                        OnForm("frmPOSMessage", Sub(m)
-                                                                    message = Control(Of Label)(m, "lblMessage").Text
-                                                                    Control(Of Button)(m, "btnOK").PerformClick()
-                                                                End Sub)
-                                        Control(Of TextBox)(f, "txtInvoiceNo").Text = ""
-                                        Control(Of Button)(f, "xcmdSearchInvoice").PerformClick()
-                                        Control(Of Button)(f, "cmdClose").PerformClick()
-                                    End Sub)
+        Dim manager = db.NewManager()
 
-        db.NewManager().GARLARIA_CounterServiceFeature()
+        Answering(Sub() manager.GARLARIA_CounterServiceFeature(),
+                  Answer("frmCounterService", Sub(f)
+                                                  Control(Of TextBox)(f, "txtInvoiceNo").Text = ""
+                                                  Control(Of Button)(f, "xcmdSearchInvoice").PerformClick()
+                                                  Control(Of Button)(f, "cmdClose").PerformClick()
+                                              End Sub),
+                  Answer("frmPOSMessage", Sub(m)
+                                              message = Control(Of Label)(m, "lblMessage").Text
+                                              Control(Of Button)(m, "btnOK").PerformClick()
+                                          End Sub))
 
         Assert.Equal("กรุณาใส่หมายเลข Invoice No. ก่อน", message)
         Assert.Empty(LogLines())
@@ -51,20 +52,21 @@ Public Class CounterServiceTests
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(50, 'CS', 'Invoice payment', 1)")
         db.Execute("Insert Into GARLARIA_CounterService_MappingProduct(ProductID) Values(50)")
         Dim shownLines As Integer
-        OnForm("frmCounterService", Sub(f)
-                                        Control(Of TextBox)(f, "txtTestJSonInvoice").Text = "{""InvoiceNo"":""INV-7"",""CustomerName"":""Malee"",""TaxID"":""0105"",""InvoiceDate"":""2026-12-01"",""NetPrice"":150}"
-                                        Control(Of TextBox)(f, "txtTestJsonInvoiceOrder").Text = "[{""OrderID"":1,""ServiceType"":""Water"",""Amount"":1,""PricePerUnit"":100,""TotalPrice"":100}," &
-                                                                                                 "{""OrderID"":2,""ServiceType"":""Power"",""Amount"":1,""PricePerUnit"":50,""TotalPrice"":50}]"
-                                        ' The form's hidden test button fills the invoice from the two texts, as the web service would.
-                                        Control(Of Button)(f, "cmdTestJSon").Visible = True
-                                        Control(Of Button)(f, "cmdTestJSon").PerformClick()
-                                        shownLines = Control(Of ListView)(f, "lvwInvoiceOrderDetail").Items.Count
-                                        OnForm("frmPOSPayment", Sub(p) Control(Of Button)(p, "btnPay").PerformClick())
-                                        Control(Of Button)(f, "xcmdPayInvoice").PerformClick()
-                                        Control(Of Button)(f, "cmdClose").PerformClick()
-                                    End Sub)
+        Dim manager = db.NewManager()
 
-        db.NewManager().GARLARIA_CounterServiceFeature()
+        Answering(Sub() manager.GARLARIA_CounterServiceFeature(),
+                  Answer("frmCounterService", Sub(f)
+                                                  Control(Of TextBox)(f, "txtTestJSonInvoice").Text = "{""InvoiceNo"":""INV-7"",""CustomerName"":""Malee"",""TaxID"":""0105"",""InvoiceDate"":""2026-12-01"",""NetPrice"":150}"
+                                                  Control(Of TextBox)(f, "txtTestJsonInvoiceOrder").Text = "[{""OrderID"":1,""ServiceType"":""Water"",""Amount"":1,""PricePerUnit"":100,""TotalPrice"":100}," &
+                                                                                                           "{""OrderID"":2,""ServiceType"":""Power"",""Amount"":1,""PricePerUnit"":50,""TotalPrice"":50}]"
+                                                  ' The form's hidden test button fills the invoice from the two texts, as the web service would.
+                                                  Control(Of Button)(f, "cmdTestJSon").Visible = True
+                                                  Control(Of Button)(f, "cmdTestJSon").PerformClick()
+                                                  shownLines = Control(Of ListView)(f, "lvwInvoiceOrderDetail").Items.Count
+                                                  Control(Of Button)(f, "xcmdPayInvoice").PerformClick()
+                                                  Control(Of Button)(f, "cmdClose").PerformClick()
+                                              End Sub),
+                  Press("frmPOSPayment", "btnPay"))
 
         Assert.Equal(2, shownLines)
         Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
@@ -81,50 +83,27 @@ Public Class CounterServiceTests
     <Fact>
     Public Sub GARLARIA_MemberUsePrivilege_RefusesToSaveWithNoPrivilegePicked()
         Dim message As String = Nothing
-        OnForm("frmGARLARIAUsePrivilege", Sub(f)
-                                              OnForm("frmPOSMessage", Sub(m)
-                                                                          message = Control(Of Label)(m, "lblMessage").Text
-                                                                          Control(Of Button)(m, "btnOK").PerformClick()
-                                                                      End Sub)
-                                              Control(Of Button)(f, "xcmdUsePrivilege").PerformClick()
-                                              Control(Of Button)(f, "xcmdClose").PerformClick()
-                                          End Sub)
+        Dim manager = db.NewManager()
 
-        db.NewManager().GARLARIA_MemberUsePrivilege()
+        Answering(Sub() manager.GARLARIA_MemberUsePrivilege(),
+                  Answer("frmGARLARIAUsePrivilege", Sub(f)
+                                                        Control(Of Button)(f, "xcmdUsePrivilege").PerformClick()
+                                                        Control(Of Button)(f, "xcmdClose").PerformClick()
+                                                    End Sub),
+                  Answer("frmPOSMessage", Sub(m)
+                                              message = Control(Of Label)(m, "lblMessage").Text
+                                              Control(Of Button)(m, "btnOK").PerformClick()
+                                          End Sub))
 
         Assert.Contains("คุณยังไม่ได้ใส่รายการที่ใช้", message)
         Assert.Equal(0L, CLng(db.Query("Select Count(*) From OrderTransactionFront").Rows(0)(0)))
     End Sub
-
-    Private ReadOnly timers As New List(Of Timer)
-
-    Private Sub OnForm(ByVal formName As String, ByVal answer As Action(Of Form))
-        Dim timer As New Timer With {.Interval = 100}
-        timers.Add(timer)
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.Name = formName Then
-                                           timer.Stop()
-                                           answer(f)
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-    End Sub
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
 
     Private Function LogLines() As String()
         Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each t In timers
-            t.Dispose()
-        Next
         Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
         If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
