@@ -108,7 +108,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCloneFromTransactionDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' The receipt the bill was copied from (HistoryOfCreateTransactionFromVoid), with its SaleDate and ShopID.
+            Return StubSql.Query(objCnn, "Select ot.* From HistoryOfCreateTransactionFromVoid h Join OrderTransaction ot On ot.TransactionID = h.FromTransactionID " & _
+                                 "AND ot.ComputerID = h.FromComputerID Where h.TransactionID = @p0 AND h.ComputerID = @p1 Order By h.CreateDateTime Desc Limit 1", transID, transComID)
         End Function
 
         Public Shared Function GetCurrentOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal orderIDList As String, ByVal posComputerID As Integer, ByVal displayOrderAtEndOfList As Boolean, ByVal langID As Integer, ByVal langIDIn2dScreen As Integer, ByVal dtProductField As DataTable) As DataTable

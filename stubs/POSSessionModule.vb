@@ -65,12 +65,13 @@ Namespace POSSessionModule
             Return True
         End Function
 
-        ''' <summary>Marks the shop's day ended (SessionEndDayDetail.IsEndDay) and prints the end-day slip.</summary>
+        ''' <summary>Marks the shop's day ended (SessionEndDayDetail.IsEndDay) with its receipt totals and prints the end-day slip.</summary>
         Public Sub EndCurrentDaySession(ByVal sessionDate As Date, ByVal shopID As Integer, ByVal computerID As Integer,
                                         ByVal staffData As POSTypeClass.Data_StaffDetail, ByVal isAutoClose As Boolean, ByVal closedSessionID As Integer)
             StubSql.Execute(_conn, "Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, EndDayComputerID, EndDayDateTime, EndDayStaffID, IsEndDay) " & _
                             "Values(@p0, @p1, @p2, Now(), @p3, 1) On Duplicate Key Update EndDayComputerID = @p2, EndDayDateTime = Now(), EndDayStaffID = @p3, IsEndDay = 1",
                             sessionDate.Date, shopID, computerID, staffData.iStaffID)
+            ReCalculateTotalReceiptAndSalePriceInSessionEndDay(sessionDate, shopID, False)
             StandInLog.Write("POSSessionModule.PrintEndDay", "SessionDate=" & sessionDate.ToString("yyyy-MM-dd"), "ShopID=" & shopID,
                              "ClosedSessionID=" & closedSessionID, "IsAutoClose=" & isAutoClose)
         End Sub
@@ -129,8 +130,12 @@ Namespace POSSessionModule
             Throw New NotImplementedException()
         End Sub
 
+        ''' <summary>The day's number of paid receipts and their total (front and real bills, each once) in its SessionEndDayDetail row.</summary>
         Public Sub ReCalculateTotalReceiptAndSalePriceInSessionEndDay(ByVal saleDate As Date, ByVal shopID As Integer, ByVal isRecalculate As Boolean)
-            Throw New NotImplementedException()
+            StubSql.Execute(_conn, "Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, TotalReceipt, TotalSalePrice) Select @p0, @p1, Count(*), IfNull(Sum(ReceiptPayPrice), 0) " & _
+                            "From (Select TransactionID, ComputerID, ReceiptPayPrice From OrderTransactionFront Where SaleDate = @p0 AND ShopID = @p1 AND TransactionStatusID = 2 " & _
+                            "Union Select TransactionID, ComputerID, ReceiptPayPrice From OrderTransaction Where SaleDate = @p0 AND ShopID = @p1 AND TransactionStatusID = 2) paid " & _
+                            "On Duplicate Key Update TotalReceipt = Values(TotalReceipt), TotalSalePrice = Values(TotalSalePrice)", saleDate.Date, shopID)
         End Sub
 
         Public Sub DisplayCurrentSaleInSession(ByVal sessionID As Integer, ByVal computerID As Integer, ByVal staffData As POSTypeClass.Data_StaffDetail,

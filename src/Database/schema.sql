@@ -1771,6 +1771,8 @@ CREATE TABLE IF NOT EXISTS `SessionEndDayDetail` (
   `EndDayDateTime` DATETIME NULL,
   `EndDayStaffID` INT NULL DEFAULT 0,
   `IsEndDay` TINYINT NULL DEFAULT 0,
+  `TotalReceipt` INT NULL DEFAULT 0,
+  `TotalSalePrice` DECIMAL(18,4) NULL DEFAULT 0,
   PRIMARY KEY (`SessionDate`, `ProductLevelID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
