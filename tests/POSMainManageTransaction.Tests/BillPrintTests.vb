@@ -79,10 +79,11 @@ Public Class BillPrintTests
         Dim detail As Data_TransactionDetail = BillWithOrders(5)
         Dim shownText As String = Nothing
 
-        Assert.False(AnsweringDialog("frmPOSMessage", Sub(f)
-                                                          shownText = Control(Of Label)(f, "lblMessage").Text
-                                                          Control(Of Button)(f, "btnOK").PerformClick()
-                                                      End Sub, Function() manager.PrintBillDetail(detail, resultText)))
+        Assert.False(Answering(Function() manager.PrintBillDetail(detail, resultText),
+                               Answer("frmPOSMessage", Sub(f)
+                                                           shownText = Control(Of Label)(f, "lblMessage").Text
+                                                           Control(Of Button)(f, "btnOK").PerformClick()
+                                                       End Sub)))
 
         Assert.Equal("คุณไม่มีสิทธิ์ในการรับชำระเงิน", shownText)
         Assert.Empty(History())
@@ -98,16 +99,17 @@ Public Class BillPrintTests
         Dim detail As Data_TransactionDetail = BillWithOrders(5)
         Assert.True(manager.PrintBillDetail(detail, resultText), resultText)
 
-        Assert.False(AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Function() manager.PrintBillDetail(detail, resultText)))
+        Assert.False(Answering(Function() manager.PrintBillDetail(detail, resultText), Press("frmPOSAuthorize", "btnCancel")))
         Assert.Equal("", resultText)
         Assert.Equal(1, detail.NoPrintBillDetail)
 
-        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f)
-                                                           Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
-                                                           Control(Of TextBox)(f, "txtPassword").Text = "pw2"
-                                                           Control(Of TextBox)(f, "txtReason").Text = "Customer lost it"
-                                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                                       End Sub, Function() manager.PrintBillDetail(detail, resultText)), resultText)
+        Assert.True(Answering(Function() manager.PrintBillDetail(detail, resultText),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                            Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
+                                                            Control(Of TextBox)(f, "txtPassword").Text = "pw2"
+                                                            Control(Of TextBox)(f, "txtReason").Text = "Customer lost it"
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub)), resultText)
 
         Assert.Equal(2, CInt(db.Query("Select NoPrintBillDetail From OrderTransactionFront").Rows(0)(0)))
         Assert.Equal({"3:1:1:", "3:2:1:Customer lost it"}, History())
@@ -234,14 +236,15 @@ Public Class BillPrintTests
         db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(5, 'FullTaxInvoice_System')")
         db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
 
-        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Function() manager.FullTaxInvoice(resultText)))
+        Assert.True(Answering(Function() manager.FullTaxInvoice(resultText), Press("frmPOSAuthorize", "btnCancel")))
         Assert.DoesNotContain(LogLines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
 
-        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f)
-                                                           Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
-                                                           Control(Of TextBox)(f, "txtPassword").Text = "pw2"
-                                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                                       End Sub, Function() manager.FullTaxInvoice(resultText)), resultText)
+        Assert.True(Answering(Function() manager.FullTaxInvoice(resultText),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                            Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
+                                                            Control(Of TextBox)(f, "txtPassword").Text = "pw2"
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub)), resultText)
 
         Assert.Contains(LogLines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
         Assert.Equal(FrontDatabase.StaffID, clsUtilData.POSStaffData.iStaffID)
@@ -300,27 +303,6 @@ Public Class BillPrintTests
     Private Function History() As String()
         Return db.Query("Select FrontFunctionID, PrintStaffID, PrintComputerID, PrintReason From HistoryOfPrintBillDetail").Rows.Cast(Of DataRow)() _
             .Select(Function(r) String.Join(":", r.ItemArray)).ToArray()
-    End Function
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            Return callWithDialog()
-        End Using
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Private Function LogLines() As String()

@@ -269,7 +269,7 @@ Public Class CommentAndKitchenTests
         detail = Refresh(manager, 5)
         Dim resultText As String = ""
 
-        Assert.True(AnsweringConfirm("btnYes", Function() manager.ConfirmOrder(detail, resultText)), resultText)
+        Assert.True(Answering(Function() manager.ConfirmOrder(detail, resultText), Press("frmPOSConfirm", "btnYes")), resultText)
 
         Assert.Equal(1, CInt(db.Query("Select OrderStatusID From OrderDetailFront").Rows(0)(0)))
         Assert.Equal(1, detail.OrderList(0).iOrderStatus)
@@ -286,7 +286,7 @@ Public Class CommentAndKitchenTests
         detail = Refresh(manager, 5)
         Dim resultText As String = ""
 
-        Assert.False(AnsweringConfirm("btnNo", Function() manager.ConfirmOrder(detail, resultText)))
+        Assert.False(Answering(Function() manager.ConfirmOrder(detail, resultText), Press("frmPOSConfirm", "btnNo")))
 
         Assert.Equal(2, CInt(db.Query("Select OrderStatusID From OrderDetailFront").Rows(0)(0)))
     End Sub
@@ -318,14 +318,15 @@ Public Class CommentAndKitchenTests
         detail = Refresh(manager, 5)
         Dim resultText As String = "x"
 
-        Assert.False(AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Function() manager.ReprintOrder(detail, resultText)))
+        Assert.False(Answering(Function() manager.ReprintOrder(detail, resultText), Press("frmPOSAuthorize", "btnCancel")))
         Assert.DoesNotContain(LogLines(), Function(l) l.Contains("ReprintOrder"))
 
-        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f)
-                                                           Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
-                                                           Control(Of TextBox)(f, "txtPassword").Text = "pw"
-                                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                                       End Sub, Function() manager.ReprintOrder(detail, resultText)))
+        Assert.True(Answering(Function() manager.ReprintOrder(detail, resultText),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                            Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
+                                                            Control(Of TextBox)(f, "txtPassword").Text = "pw"
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub)))
         Assert.Contains(LogLines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
     End Sub
 
@@ -337,11 +338,12 @@ Public Class CommentAndKitchenTests
         detail = Refresh(manager, 5)
         Dim resultText As String = ""
 
-        Assert.True(AnsweringDialog("frmReturnProduct", Sub(f)
-                                                            Control(Of ListBox)(f, "lstOrder").SelectedIndex = 0
-                                                            Control(Of NumericUpDown)(f, "nudAmount").Value = 1
-                                                            Control(Of Button)(f, "btnOK").PerformClick()
-                                                        End Sub, Function() manager.ReturnProduct(detail, resultText)), resultText)
+        Assert.True(Answering(Function() manager.ReturnProduct(detail, resultText),
+                              Answer("frmReturnProduct", Sub(f)
+                                                             Control(Of ListBox)(f, "lstOrder").SelectedIndex = 0
+                                                             Control(Of NumericUpDown)(f, "nudAmount").Value = 1
+                                                             Control(Of Button)(f, "btnOK").PerformClick()
+                                                         End Sub)), resultText)
 
         Dim line As DataRow = db.Query("Select * From OrderDetailFront Where TransactionID = @p0 AND OrderDetailID = 2", detail.TransactionID).Rows(0)
         Assert.Equal(1, CInt(line("ProductID")))
@@ -388,32 +390,6 @@ Public Class CommentAndKitchenTests
 
     Private Shared Function NewComment(ByVal productID As Integer, ByVal name As String, ByVal setType As Integer, Optional ByVal price As Decimal = 0) As Data_CommentForOrder
         Return Data_CommentForOrder.NewCommentForOrderProduct(productID, name, 0, price, setType, 1, 2, 0)
-    End Function
-
-    ''' <summary>Runs the call while a timer presses the named button of the confirm dialog it opens.</summary>
-    Private Shared Function AnsweringConfirm(ByVal buttonName As String, ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Return AnsweringDialog("frmPOSConfirm", Sub(f) Control(Of Button)(f, buttonName).PerformClick(), callWithDialog)
-    End Function
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            Return callWithDialog()
-        End Using
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Private Function LogLines() As String()

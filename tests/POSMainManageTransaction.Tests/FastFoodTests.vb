@@ -123,7 +123,7 @@ Public Class FastFoodTests
         AddOrder(detail)
         db.Execute("Update OrderTransactionFront Set TransactionStatusID = 2, PaidTime = Now()")
 
-        Assert.False(AnsweringDialog("frmPOSConfirm", "btnYes", Function() manager.FastFood_SelectHoldTransaction(detail.TransactionID, detail.ComputerID, detail, resultText)))
+        Assert.False(Answering(Function() manager.FastFood_SelectHoldTransaction(detail.TransactionID, detail.ComputerID, detail, resultText), Press("frmPOSConfirm", "btnYes")))
 
         Assert.Equal("", resultText)
         Assert.Equal(2, CInt(db.Query("Select TransactionStatusID From OrderTransaction Where TransactionID = @p0", detail.TransactionID).Rows(0)(0)))
@@ -279,20 +279,6 @@ Public Class FastFoodTests
         Dim fresh As New Data_TransactionDetail
         Assert.True(manager.RefreshTransactionDetail(detail.TransactionID, detail.ComputerID, fresh, resultText), resultText)
         Return fresh
-    End Function
-
-    ''' <summary>Runs the call while a timer presses the button of the named dialog it opens.</summary>
-    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal buttonName As String, ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = formName)
-                                       If f Is Nothing Then Return
-                                       timer.Stop()
-                                       DirectCast(f.Controls.Find(buttonName, True)(0), Button).PerformClick()
-                                   End Sub
-            timer.Start()
-            Return callWithDialog()
-        End Using
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -19,16 +19,17 @@ Public Class FeatureJobTests
         db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(5, 'Manual_OpenCashDrawer')")
         db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
 
-        AnsweringDialog("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Sub() manager.ManualOpenCashDrawer())
+        Answering(Sub() manager.ManualOpenCashDrawer(), Press("frmPOSAuthorize", "btnCancel"))
         Assert.DoesNotContain(LogLines(), Function(l) l.Contains("OpenCashDrawer"))
         Assert.Equal(0, db.Query("Select * From FeatureOnComputerHistory").Rows.Count)
 
-        AnsweringDialog("frmPOSAuthorize", Sub(f)
-                                               Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
-                                               Control(Of TextBox)(f, "txtPassword").Text = "pw2"
-                                               Control(Of TextBox)(f, "txtReason").Text = "change"
-                                               Control(Of Button)(f, "btnOK").PerformClick()
-                                           End Sub, Sub() manager.ManualOpenCashDrawer())
+        Answering(Sub() manager.ManualOpenCashDrawer(),
+                  Answer("frmPOSAuthorize", Sub(f)
+                                                Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
+                                                Control(Of TextBox)(f, "txtPassword").Text = "pw2"
+                                                Control(Of TextBox)(f, "txtReason").Text = "change"
+                                                Control(Of Button)(f, "btnOK").PerformClick()
+                                            End Sub))
         Assert.Contains(LogLines(), Function(l) l.Contains("clsUtilData.OpenCashDrawer"))
         Dim row As DataRow = db.Query("Select ShopID, TableID, StaffID, ComputerID, FrontFunctionID, ReasonText From FeatureOnComputerHistory").Rows.Cast(Of DataRow)().Single()
         Assert.Equal("1:0:2:1:19:change", String.Join(":", row.ItemArray))
@@ -126,27 +127,6 @@ Public Class FeatureJobTests
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderStatusID) Values(1, 1, 1, 10, 2, 1), (2, 1, 1, 20, 1, 5)")
         db.Execute("Insert Into ProductBuffetSetting(ProductBuffetID, BuffetTime) Values(10, 90), (20, 120)")
         Return New Data_TransactionDetail With {.TransactionID = 1, .ComputerID = 1, .NoCustomer = 1, .BeginTime = beginTime}
-    End Function
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            callWithDialog()
-        End Using
-    End Sub
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Private Function LogLines() As String()

@@ -140,7 +140,7 @@ Public Class IncomeCashAndSearchTests
         Dim resultText As String = "x"
 
         Assert.True(Answering(Function() db.NewManager().CashInOut_ManageCashIn(resultText),
-                              Answer("frmPOSAuthorize", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick())))
+                              Press("frmPOSAuthorize", "btnCancel")))
 
         Assert.Equal("", resultText)
         Assert.Equal(0, db.Query("Select * From CashInOutDetail").Rows.Count)
@@ -379,38 +379,13 @@ Public Class IncomeCashAndSearchTests
     End Sub
 
     ''' <summary>Adds one entry (amount, note) in the cash-in/out dialog and closes it.</summary>
-    Private Shared Function AddingCash(ByVal amount As String, ByVal note As String) As Tuple(Of String, Action(Of Form))
+    Private Shared Function AddingCash(ByVal amount As String, ByVal note As String) As KeyValuePair(Of String, Action(Of Form))
         Return Answer("frmCashInOut", Sub(f)
                                           Control(Of TextBox)(f, "txtAmount").Text = amount
                                           Control(Of TextBox)(f, "txtNote").Text = note
                                           Control(Of Button)(f, "btnAdd").PerformClick()
                                           Control(Of Button)(f, "btnClose").PerformClick()
                                       End Sub)
-    End Function
-
-    Private Shared Function Answer(ByVal formName As String, ByVal action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
-        Return Tuple.Create(formName, action)
-    End Function
-
-    ''' <summary>Runs the call while a timer answers, in turn, each named dialog it opens.</summary>
-    Private Shared Function Answering(ByVal callWithDialogs As Func(Of Boolean), ByVal ParamArray answers() As Tuple(Of String, Action(Of Form))) As Boolean
-        Dim pending As New Queue(Of Tuple(Of String, Action(Of Form)))(answers)
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       If pending.Count = 0 Then
-                                           timer.Stop()
-                                           Return
-                                       End If
-                                       Dim shown As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = pending.Peek().Item1)
-                                       If shown IsNot Nothing Then pending.Dequeue().Item2.Invoke(shown)
-                                   End Sub
-            timer.Start()
-            Return callWithDialogs()
-        End Using
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Private Function LogLines() As String()

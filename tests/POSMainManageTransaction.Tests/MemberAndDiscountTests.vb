@@ -103,16 +103,18 @@ Public Class MemberAndDiscountTests
         db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 120)")
         Dim typed As String = Nothing
 
-        Answering("frmRedeemPoint", Sub(f)
-                                        typed = Control(Of TextBox)(f, "txtMemberCode").Text
-                                        Control(Of TextBox)(f, "txtRedeemPoint").Text = "30"
-                                        Control(Of Button)(f, "btnOK").PerformClick()
-                                    End Sub, Sub() manager.MemberRedeemPoint(7))
-        Answering("frmRedeemPoint", Sub(f)
-                                        Control(Of TextBox)(f, "txtMemberCode").Text = "M007"
-                                        Control(Of TextBox)(f, "txtRedeemPoint").Text = "50"
-                                        Control(Of Button)(f, "btnOK").PerformClick()
-                                    End Sub, Sub() manager.MemberRedeemPoint())
+        Answering(Sub() manager.MemberRedeemPoint(7),
+                  Answer("frmRedeemPoint", Sub(f)
+                                               typed = Control(Of TextBox)(f, "txtMemberCode").Text
+                                               Control(Of TextBox)(f, "txtRedeemPoint").Text = "30"
+                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                           End Sub))
+        Answering(Sub() manager.MemberRedeemPoint(),
+                  Answer("frmRedeemPoint", Sub(f)
+                                               Control(Of TextBox)(f, "txtMemberCode").Text = "M007"
+                                               Control(Of TextBox)(f, "txtRedeemPoint").Text = "50"
+                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                           End Sub))
 
         Assert.Equal("M007", typed)
         Dim rows = db.Query("Select RewardPoint, ComputerID, StaffID From MemberRewardPoint Where RewardPoint < 0 Order By RewardPointID")
@@ -126,12 +128,13 @@ Public Class MemberAndDiscountTests
         db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, 250.5)")
         Dim shown As String = Nothing
 
-        Answering("frmPrepaidInfo", Sub(f)
-                                        Control(Of TextBox)(f, "txtMemberCode").Text = "M007"
-                                        Control(Of Button)(f, "btnSearch").PerformClick()
-                                        shown = Control(Of Label)(f, "lblBalance").Text
-                                        Control(Of Button)(f, "btnClose").PerformClick()
-                                    End Sub, Sub() manager.Prepaid_ViewInfo())
+        Answering(Sub() manager.Prepaid_ViewInfo(),
+                  Answer("frmPrepaidInfo", Sub(f)
+                                               Control(Of TextBox)(f, "txtMemberCode").Text = "M007"
+                                               Control(Of Button)(f, "btnSearch").PerformClick()
+                                               shown = Control(Of Label)(f, "lblBalance").Text
+                                               Control(Of Button)(f, "btnClose").PerformClick()
+                                           End Sub))
 
         Assert.Equal("250.50", shown)
     End Sub
@@ -145,26 +148,6 @@ Public Class MemberAndDiscountTests
         Dim detail As New Data_TransactionDetail
         Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
         Return detail
-    End Function
-
-    Private Shared Sub Answering(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            callWithDialog()
-        End Using
-    End Sub
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
