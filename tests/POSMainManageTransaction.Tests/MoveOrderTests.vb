@@ -28,10 +28,11 @@ Public Class MoveOrderTests
         Dim afterMove As New Data_TableDetail
         Dim resultText As String = ""
 
-        Assert.True(AnsweringDialog("frmPOSAuthorize", Sub(f)
-                                                           Control(Of TextBox)(f, "txtReason").Text = "Guests moved"
-                                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                                       End Sub, Function() manager.MoveOrderToOtherTable(1, moves, 2, afterMove, resultText)), resultText)
+        Assert.True(Answering(Function() manager.MoveOrderToOtherTable(1, moves, 2, afterMove, resultText),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                            Control(Of TextBox)(f, "txtReason").Text = "Guests moved"
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub)), resultText)
 
         Assert.Equal(1, afterMove.iTableID)
         Assert.Equal({"1:1:2"}, Lines(fromBill))
@@ -150,38 +151,25 @@ Public Class MoveOrderTests
     End Function
 
     ''' <summary>
-    ''' Runs the call while a timer works frmMoveOrderToOtherTable: presses the move button of the fried
-    ''' rice (3 ordered), types the amount into frmMoveOrderAmount and presses Ok, then Ok on the move dialog.
+    ''' Runs the call while frmMoveOrderToOtherTable is worked: presses the move button of the fried rice (3 ordered),
+    ''' types the amount into frmMoveOrderAmount and presses Ok, then Ok on the move dialog.
     ''' </summary>
     Private Shared Function MovingInDialog(ByVal amountText As String, ByVal callWithDialog As Func(Of Boolean), ByRef listed As String) As Boolean
         Dim shown As String = ""
-        Dim stage As Integer = 0
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       Dim moveForm As Form = OpenForm("frmMoveOrderToOtherTable")
-                                       Dim amountForm As Form = OpenForm("frmMoveOrderAmount")
-                                       If stage = 0 AndAlso moveForm IsNot Nothing Then
-                                           stage = 1
-                                           Dim fromTable = Control(Of XPTable.Models.Table)(moveForm, "xptMoveOrderFrom")
-                                           shown = Control(Of Label)(moveForm, "txtMoveOrderFromTable").Text & " > " & Control(Of Label)(moveForm, "txtMoveOrderToTable").Text & ": " &
-                                               String.Join(", ", fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text))
-                                           Dim row As Integer = fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().First(Function(r) r.Cells(1).Text = "Fried rice").Index
-                                           ' Pressed after this tick ends: the amount dialog it opens is modal.
-                                           moveForm.BeginInvoke(Sub() ClickCell(fromTable, row, 3))
-                                       ElseIf stage = 1 AndAlso amountForm IsNot Nothing Then
-                                           stage = 2
-                                           Control(Of TextBox)(amountForm, "txtMoveAmount").Text = amountText
-                                           Control(Of Button)(amountForm, "xcmdOk").PerformClick()
-                                       ElseIf stage = 2 AndAlso amountForm Is Nothing Then
-                                           timer.Stop()
-                                           Control(Of Button)(moveForm, "xcmdSubmitMoveOrder").PerformClick()
-                                       End If
-                                   End Sub
-            timer.Start()
-            Dim result As Boolean = callWithDialog()
-            listed = shown
-            Return result
-        End Using
+        Dim result As Boolean = Answering(callWithDialog,
+            Answer("frmMoveOrderToOtherTable", Sub(f)
+                                                   Dim fromTable = Control(Of XPTable.Models.Table)(f, "xptMoveOrderFrom")
+                                                   shown = Control(Of Label)(f, "txtMoveOrderFromTable").Text & " > " & Control(Of Label)(f, "txtMoveOrderToTable").Text & ": " &
+                                                       String.Join(", ", fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text))
+                                                   ClickCell(fromTable, fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().First(Function(r) r.Cells(1).Text = "Fried rice").Index, 3)
+                                                   Control(Of Button)(f, "xcmdSubmitMoveOrder").PerformClick()
+                                               End Sub),
+            Answer("frmMoveOrderAmount", Sub(f)
+                                             Control(Of TextBox)(f, "txtMoveAmount").Text = amountText
+                                             Control(Of Button)(f, "xcmdOk").PerformClick()
+                                         End Sub))
+        listed = shown
+        Return result
     End Function
 
     ''' <summary>Presses the button cell of a row the way a mouse click does (down and up over the cell).</summary>
@@ -193,29 +181,6 @@ Public Class MoveOrderTests
             GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(table, {e})
         Next
     End Sub
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       Dim f As Form = OpenForm(formName)
-                                       If f IsNot Nothing Then
-                                           timer.Stop()
-                                           answer(f)
-                                       End If
-                                   End Sub
-            timer.Start()
-            Return callWithDialog()
-        End Using
-    End Function
-
-    Private Shared Function OpenForm(ByVal formName As String) As Form
-        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = formName)
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)

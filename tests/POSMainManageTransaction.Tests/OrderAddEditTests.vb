@@ -81,14 +81,13 @@ Public Class OrderAddEditTests
 
     <Fact>
     Public Sub AddOtherProduct_AddsTheItemEnteredInTheDialog()
-        OnDialog("frmAddOtherProduct", Sub(f)
-                                           SetText(f, "txtProductName", "Birthday cake")
-                                           SetText(f, "txtPrice", "30")
-                                           SetText(f, "txtAmount", "2")
-                                           Click(f, "btnOK")
-                                       End Sub)
-
-        Assert.True(manager.AddOtherProduct(1, 0, detail, resultText), resultText)
+        Assert.True(Answering(Function() manager.AddOtherProduct(1, 0, detail, resultText),
+                              Answer("frmAddOtherProduct", Sub(f)
+                                                               Control(Of TextBox)(f, "txtProductName").Text = "Birthday cake"
+                                                               Control(Of TextBox)(f, "txtPrice").Text = "30"
+                                                               Control(Of TextBox)(f, "txtAmount").Text = "2"
+                                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                                           End Sub)), resultText)
 
         Dim order As DataRow = OrderRows().Rows(0)
         Assert.Equal(0, CInt(order("ProductID")))
@@ -128,12 +127,12 @@ Public Class OrderAddEditTests
     <Fact>
     Public Sub EditOrderDetail_SetsTheVATTypeChosenInTheDialog()
         Assert.True(manager.AddNewProduct(10, 1, 0, detail, resultText), resultText)
-        OnDialog("frmEditOrderDetail", Sub(f)
-                                           CType(f.Controls.Find("nudVATType", True)(0), NumericUpDown).Value = 2
-                                           Click(f, "btnOK")
-                                       End Sub)
 
-        Assert.True(manager.EditOrderDetail(1, Nothing, detail, resultText), resultText)
+        Assert.True(Answering(Function() manager.EditOrderDetail(1, Nothing, detail, resultText),
+                              Answer("frmEditOrderDetail", Sub(f)
+                                                               Control(Of NumericUpDown)(f, "nudVATType").Value = 2
+                                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                                           End Sub)), resultText)
 
         Assert.Equal(2, CInt(OrderRows().Rows(0)("VATType")))
     End Sub
@@ -146,13 +145,13 @@ Public Class OrderAddEditTests
         AddOrder(2, 21, -6, 1)
         db.Execute("Insert Into OrderProductSetLinkDetailFront(OrderDetailID, TransactionID, ComputerID, OrderLinkID, AmountInFlexiblePerUnit, ProductID) " &
                    "Values(2, @p0, @p1, 1, 1, 21)", detail.TransactionID, detail.ComputerID)
-        OnDialog("frmEditFlexibleProduct", Sub(f)
-                                               SetText(f, "txtSetAmount", "2")
-                                               SetText(f, "txtItem2", "3")
-                                               Click(f, "btnOK")
-                                           End Sub)
 
-        Assert.True(manager.EditOrderForFlexibleProduct(1, detail, resultText), resultText)
+        Assert.True(Answering(Function() manager.EditOrderForFlexibleProduct(1, detail, resultText),
+                              Answer("frmEditFlexibleProduct", Sub(f)
+                                                                   Control(Of TextBox)(f, "txtSetAmount").Text = "2"
+                                                                   Control(Of TextBox)(f, "txtItem2").Text = "3"
+                                                                   Control(Of Button)(f, "btnOK").PerformClick()
+                                                               End Sub)), resultText)
 
         Dim orders As DataTable = OrderRows()
         Assert.Equal(2D, CDec(orders.Rows(0)("Amount")))
@@ -184,30 +183,6 @@ Public Class OrderAddEditTests
     Private Function OrderRows() As DataTable
         Return db.Query("Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 Order By OrderDetailID", detail.TransactionID, detail.ComputerID)
     End Function
-
-    ''' <summary>Runs action on the named dialog once it is shown (from a timer of the dialog's own message loop).</summary>
-    Private Sub OnDialog(ByVal formName As String, ByVal action As Action(Of Form))
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.Name = formName AndAlso f.Visible Then
-                                           timer.Stop()
-                                           timer.Dispose()
-                                           action(f)
-                                           Return
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-    End Sub
-
-    Private Shared Sub SetText(ByVal f As Form, ByVal controlName As String, ByVal text As String)
-        f.Controls.Find(controlName, True)(0).Text = text
-    End Sub
-
-    Private Shared Sub Click(ByVal f As Form, ByVal buttonName As String)
-        CType(f.Controls.Find(buttonName, True)(0), Button).PerformClick()
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         db.Dispose()

@@ -94,9 +94,8 @@ Public Class OrderDeleteAndChangeTests
     Public Sub ClearAllOrderInTransaction_StopsWhenNobodyAuthorizes()
         Dim detail = OpenBillOnTable5({1, 1D, 50D, Sent})
         Dim resultText As String = "x"
-        WhenDialogOpens("frmPOSAuthorize", Sub(f) Button(f, "btnCancel").PerformClick())
 
-        Assert.False(manager.ClearAllOrderInTransaction(detail, resultText))
+        Assert.False(Answering(Function() manager.ClearAllOrderInTransaction(detail, resultText), Press("frmPOSAuthorize", "btnCancel")))
 
         Assert.Equal("", resultText)
         Assert.Equal(Sent, CInt(Orders().Rows(0)("OrderStatusID")))
@@ -110,14 +109,14 @@ Public Class OrderDeleteAndChangeTests
         db.LoadFrontState()
         Dim detail = OpenBillOnTable5({1, 2D, 50D, Sent})
         Dim resultText As String = ""
-        WhenDialogOpens("frmPOSAuthorize", Sub(f)
-                                               f.Controls.Find("txtStaffCode", True)(0).Text = "S1"
-                                               f.Controls.Find("txtPassword", True)(0).Text = "pw"
-                                               f.Controls.Find("txtReason", True)(0).Text = "Customer left"
-                                               Button(f, "btnOK").PerformClick()
-                                           End Sub)
 
-        Assert.True(manager.CancelAllOrderInTransaction(detail, resultText), resultText)
+        Assert.True(Answering(Function() manager.CancelAllOrderInTransaction(detail, resultText),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                            Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
+                                                            Control(Of TextBox)(f, "txtPassword").Text = "pw"
+                                                            Control(Of TextBox)(f, "txtReason").Text = "Customer left"
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub)), resultText)
 
         Assert.Equal(16, detail.TransactionStatus)
         Dim trans As DataRow = db.Query("Select * From OrderTransaction Where TransactionID = @p0", transID).Rows(0)
@@ -198,23 +197,6 @@ Public Class OrderDeleteAndChangeTests
 
     Private Function Orders() As DataTable
         Return db.Query("Select * From OrderDetailFront Where TransactionID = @p0 Order By OrderDetailID", transID)
-    End Function
-
-    ''' <summary>Runs action on the named dialog once it is open (from a timer of this thread's message loop).</summary>
-    Private Shared Sub WhenDialogOpens(ByVal formName As String, ByVal action As Action(Of Form))
-        Dim timer As New Timer() With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = formName)
-                                   If f Is Nothing Then Return
-                                   timer.Stop()
-                                   timer.Dispose()
-                                   action(f)
-                               End Sub
-        timer.Start()
-    End Sub
-
-    Private Shared Function Button(ByVal f As Form, ByVal buttonName As String) As Button
-        Return DirectCast(f.Controls.Find(buttonName, True)(0), Button)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -116,24 +116,24 @@ Public Class OrderFromWebAPITests
         Dim requested, message, afterwards, current As String
         requested = "" : message = "" : afterwards = "" : current = ""
 
-        Driving(Sub() db.NewManager().OrderFromWebAPI_DisplayRequestForQROrderingDetail(),
-                Tuple.Create(Of String, Action(Of Form))("frmDisplayRequestOrderingCode", Sub(f)
-                                                                                             requested = Rows(f)
-                                                                                             ClickCell(Find(Of XPTable.Models.Table)(f, "xptRequestOrderingCode"), 0, 3)
-                                                                                         End Sub),
-                Tuple.Create(Of String, Action(Of Form))("frmPOSMessage", Sub(f)
-                                                                             message = Find(Of Label)(f, "lblMessage").Text
-                                                                             Find(Of Button)(f, "btnOK").PerformClick()
-                                                                         End Sub),
-                Tuple.Create(Of String, Action(Of Form))("frmDisplayRequestOrderingCode", Sub(f)
-                                                                                             afterwards = Rows(f)
-                                                                                             Find(Of Button)(f, "xcmdDisplayCurrentOrderingCode").PerformClick()
-                                                                                         End Sub),
-                Tuple.Create(Of String, Action(Of Form))("frmDisplayCurrentOrderingCode", Sub(f)
-                                                                                             current = Rows(f)
-                                                                                             Find(Of Button)(f, "xcmdCancel").PerformClick()
-                                                                                         End Sub),
-                Tuple.Create(Of String, Action(Of Form))("frmDisplayRequestOrderingCode", Sub(f) Find(Of Button)(f, "xcmdCancel").PerformClick()))
+        Answering(Sub() db.NewManager().OrderFromWebAPI_DisplayRequestForQROrderingDetail(),
+                  Answer("frmDisplayRequestOrderingCode", Sub(f)
+                                                              requested = Rows(f)
+                                                              ClickCell(Control(Of XPTable.Models.Table)(f, "xptRequestOrderingCode"), 0, 3)
+                                                          End Sub),
+                  Answer("frmPOSMessage", Sub(f)
+                                              message = Control(Of Label)(f, "lblMessage").Text
+                                              Control(Of Button)(f, "btnOK").PerformClick()
+                                          End Sub),
+                  Answer("frmDisplayRequestOrderingCode", Sub(f)
+                                                              afterwards = Rows(f)
+                                                              Control(Of Button)(f, "xcmdDisplayCurrentOrderingCode").PerformClick()
+                                                          End Sub),
+                  Answer("frmDisplayCurrentOrderingCode", Sub(f)
+                                                              current = Rows(f)
+                                                              Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                                          End Sub),
+                  Press("frmDisplayRequestOrderingCode", "xcmdCancel"))
 
         Dim code As String = db.Query("Select OrderingCode From OrderingCodeForQROrdering Where TableID = 5 AND SaleDate = CurDate() AND ShopID = @p0", FrontDatabase.ShopID).Rows(0)(0).ToString()
         Assert.Matches("^[0-9]{3}$", code)
@@ -162,7 +162,7 @@ Public Class OrderFromWebAPITests
 
     ''' <summary>The rows of the dialog's list: the table name and the third column, rows joined by ";".</summary>
     Private Shared Function Rows(ByVal f As Form) As String
-        Return String.Join(";", Find(Of XPTable.Models.Table)(f, "xptRequestOrderingCode").TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text & "|" & r.Cells(2).Text))
+        Return String.Join(";", Control(Of XPTable.Models.Table)(f, "xptRequestOrderingCode").TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text & "|" & r.Cells(2).Text))
     End Function
 
     ''' <summary>Presses the button cell of a row the way a mouse click does (down and up over the cell).</summary>
@@ -173,28 +173,6 @@ Public Class OrderFromWebAPITests
         For Each handler As String In {"OnMouseDown", "OnMouseUp"}
             GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(table, {e})
         Next
-    End Sub
-
-    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
-
-    ''' <summary>Runs the call while a timer answers, in order, each named dialog once it is the top open form.</summary>
-    Private Shared Sub Driving(ByVal callWithDialogs As Action, ByVal ParamArray steps() As Tuple(Of String, Action(Of Form)))
-        Dim index As Integer = 0
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       If index >= steps.Length OrElse Application.OpenForms.Count = 0 Then Exit Sub
-                                       Dim top As Form = Application.OpenForms(Application.OpenForms.Count - 1)
-                                       If top.Name <> steps(index).Item1 OrElse Not top.Visible Then Exit Sub
-                                       Dim action As Action(Of Form) = steps(index).Item2
-                                       index += 1
-                                       top.BeginInvoke(New MethodInvoker(Sub() action(top)))
-                                   End Sub
-            timer.Start()
-            callWithDialogs()
-            Assert.Equal(steps.Length, index)
-        End Using
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -18,14 +18,15 @@ Public Class PaymentTests
         Dim detail As Data_TransactionDetail = BillOfTable5()
         Dim refusal As String = Nothing
 
-        Assert.True(AnsweringDialog("frmPOSPayment", Sub(f)
-                                                         Control(Of TextBox)(f, "txtReceived").Text = "50"
-                                                         Control(Of Button)(f, "btnPay").PerformClick()
-                                                         refusal = Control(Of Label)(f, "lblMessage").Text
-                                                         Control(Of TextBox)(f, "txtReceived").Text = "100"
-                                                         Control(Of CheckBox)(f, "chkPrintReceipt").Checked = False
-                                                         Control(Of Button)(f, "btnPay").PerformClick()
-                                                     End Sub, Function() manager.PayTransaction(detail, paymentResult, payComplete, resultText)), resultText)
+        Assert.True(Answering(Function() manager.PayTransaction(detail, paymentResult, payComplete, resultText),
+                              Answer("frmPOSPayment", Sub(f)
+                                                          Control(Of TextBox)(f, "txtReceived").Text = "50"
+                                                          Control(Of Button)(f, "btnPay").PerformClick()
+                                                          refusal = Control(Of Label)(f, "lblMessage").Text
+                                                          Control(Of TextBox)(f, "txtReceived").Text = "100"
+                                                          Control(Of CheckBox)(f, "chkPrintReceipt").Checked = False
+                                                          Control(Of Button)(f, "btnPay").PerformClick()
+                                                      End Sub)), resultText)
 
         Assert.NotEmpty(refusal)
         Assert.True(payComplete)
@@ -39,8 +40,7 @@ Public Class PaymentTests
     Public Sub PayTransaction_LeavesTheBillOpenWhenThePayDialogIsCancelled()
         Dim detail As Data_TransactionDetail = BillOfTable5()
 
-        Assert.True(AnsweringDialog("frmPOSPayment", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(),
-                                    Function() manager.PayTransaction(detail, payComplete, resultText)), resultText)
+        Assert.True(Answering(Function() manager.PayTransaction(detail, payComplete, resultText), Press("frmPOSPayment", "btnCancel")), resultText)
 
         Assert.False(payComplete)
         Assert.Empty(Payments())
@@ -83,10 +83,11 @@ Public Class PaymentTests
         Dim detail As Data_TransactionDetail = BillOfTable5()
         Dim offered As String() = Nothing
 
-        Assert.True(AnsweringDialog("frmPOSPayment", Sub(f)
-                                                         offered = Control(Of ComboBox)(f, "cboPayType").Items.Cast(Of String)().ToArray()
-                                                         Control(Of Button)(f, "btnPay").PerformClick()
-                                                     End Sub, Function() manager.StockOnlyPayTransaction(detail, paymentResult, payComplete, resultText)), resultText)
+        Assert.True(Answering(Function() manager.StockOnlyPayTransaction(detail, paymentResult, payComplete, resultText),
+                              Answer("frmPOSPayment", Sub(f)
+                                                          offered = Control(Of ComboBox)(f, "cboPayType").Items.Cast(Of String)().ToArray()
+                                                          Control(Of Button)(f, "btnPay").PerformClick()
+                                                      End Sub)), resultText)
 
         Assert.Equal({"Staff meal"}, offered)
         Assert.True(payComplete)
@@ -172,24 +173,6 @@ Public Class PaymentTests
         Assert.False(IsDBNull(paid("PaidTime")))
         Assert.Equal("RC" & saleDate.ToString("yyMM") & "/" & receiptID.ToString("000000"), paymentResult.szReceiptNo)
     End Sub
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = formName)
-                                       If f Is Nothing Then Return
-                                       timer.Stop()
-                                       answer(f)
-                                   End Sub
-            timer.Start()
-            Return callWithDialog()
-        End Using
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return DirectCast(f.Controls.Find(name, True)(0), T)
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         db.Dispose()

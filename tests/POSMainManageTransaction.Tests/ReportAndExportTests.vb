@@ -18,11 +18,12 @@ Public Class ReportAndExportTests
         Assert.True(manager.ExportFile_HasDisplayExportSaleToTextFileButton())
 
         Dim shown As Boolean = False
-        AnsweringDialog("frmExportDataOption", Sub(f)
-                                                   shown = True
-                                                   Control(Of Button)(f, "xcmdExportTextFileToAirport").PerformClick()
-                                                   Control(Of Button)(f, "xcmdCancel").PerformClick()
-                                               End Sub, Sub() manager.ExportFile_ExportSaleToTextFile())
+        Answering(Sub() manager.ExportFile_ExportSaleToTextFile(),
+                  Answer("frmExportDataOption", Sub(f)
+                                                    shown = True
+                                                    Control(Of Button)(f, "xcmdExportTextFileToAirport").PerformClick()
+                                                    Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                                End Sub))
 
         Assert.True(shown)
         Assert.Contains(LogLines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
@@ -99,27 +100,6 @@ Public Class ReportAndExportTests
         db.Execute("Insert Into ProgramProperty(PropertyID, PropertyValue, PropertyTextValue) Values(@p0, 1, '')", CInt(POSProgramPropertyType.Using_Airport_PMS))
         db.LoadFrontState()
     End Sub
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Action)
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            callWithDialog()
-        End Using
-    End Sub
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
 
     Private Function LogLines() As String()
         Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
