@@ -61,7 +61,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function AddNewDeliveryTransactionAddressBaseOnMemberID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal memberID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The order's delivery row for the member, reached at the member's telephone.
+            Return StubSql.Execute(objCnn, "Insert Into OrderTransactionDeliveryDetailFront(TransactionID, ComputerID, MemberID, DeliveryTelephone) " & _
+                                   "Values(@p0, @p1, @p2, (Select MemberTelephone From Members Where MemberID = @p2))", transID, transComID, memberID)
         End Function
 
         Public Shared Function AddNewTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal transactionName As String, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal shopID As Integer, ByVal memberID As Integer, ByVal memberPriceGroupID As Integer) As Integer
@@ -379,7 +381,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateTransactionDeliveryName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal deliveryName As String, ByVal memberID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update OrderTransactionFront Set TransactionName = @p2, MemberDiscountID = @p3 Where TransactionID = @p0 AND ComputerID = @p1", _
+                                   transID, transComID, deliveryName, memberID)
         End Function
 
         Public Shared Function UpdateTransactionFromReserveDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal transactionName As String, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal tableID As Integer, ByVal shopID As Integer, ByVal memberID As Integer, ByVal memberPriceGroupID As Integer) As Integer
@@ -414,7 +417,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetMemberFullDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal memberID As Integer, ByVal langID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Return GetMemberDetail(dbUtil, objCnn, memberID)
         End Function
 
         Public Shared Function GetStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer) As DataTable

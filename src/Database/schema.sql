@@ -686,6 +686,9 @@ CREATE TABLE IF NOT EXISTS `Members` (
   `MemberFirstName` VARCHAR(100) NULL,
   `MemberLastName` VARCHAR(100) NULL,
   `MemberGroupID` INT NULL DEFAULT 0,
+  `MemberTelephone` VARCHAR(50) NULL,
+  `MemberExpiration` DATE NULL,
+  `Activated` TINYINT NOT NULL DEFAULT 1,
   PRIMARY KEY (`MemberID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 

@@ -86,6 +86,18 @@ Public Class DeliveryTests
     End Sub
 
     <Fact>
+    Public Sub FastFood_NewTransaction_ADeliveryForAMemberIsNamedAndReachedAsTheMember()
+        db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName, MemberTelephone) Values(3, 'M3', 'Pim', 'Dee', '0812345678')")
+        Dim bill As New Data_TransactionDetail
+
+        Assert.True(manager.FastFood_NewTransaction(1, "", 3, 3, bill, resultText), resultText)
+
+        Assert.Equal("Pim Dee", db.Query("Select TransactionName From OrderTransactionFront Where TransactionID = @p0", bill.TransactionID).Rows(0)(0))
+        Dim delivery As DataRow = db.Query("Select * From OrderTransactionDeliveryDetailFront Where TransactionID = @p0", bill.TransactionID).Rows(0)
+        Assert.Equal({"3", "0812345678"}, {delivery("MemberID").ToString(), delivery("DeliveryTelephone").ToString()})
+    End Sub
+
+    <Fact>
     Public Sub FastFood_ListOfDeliveryTransferOutTransaction_ListsTheSentDeliveriesWithTheirShops()
         AddDeliveryBill(1, 1, 1)
         AddDeliveryBill(2, 1, 1)
