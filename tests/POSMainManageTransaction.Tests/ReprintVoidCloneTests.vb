@@ -41,12 +41,12 @@ Public Class ReprintVoidCloneTests
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() db.NewManager().ReprintTransaction(resultText),
-                              OnDialog("frmPOSAuthorize", Sub(f)
-                                                          Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
-                                                          Control(Of TextBox)(f, "txtPassword").Text = "pw"
-                                                          Control(Of TextBox)(f, "txtReason").Text = "Lost the receipt"
-                                                          Control(Of Button)(f, "btnOK").PerformClick()
-                                                      End Sub), PickReceipt(0)), resultText)
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                        Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
+                                                        Control(Of TextBox)(f, "txtPassword").Text = "pw"
+                                                        Control(Of TextBox)(f, "txtReason").Text = "Lost the receipt"
+                                                        Control(Of Button)(f, "btnOK").PerformClick()
+                                                    End Sub), PickReceipt(0)), resultText)
 
         Assert.Equal({"100:4:1:Lost the receipt"}, PrintHistory())
     End Sub
@@ -118,11 +118,11 @@ Public Class ReprintVoidCloneTests
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
-                              OnDialog("frmSelectReceipt", Sub(f)
-                                                               Control(Of DateTimePicker)(f, "dtpSaleDate").Value = yesterday
-                                                               Control(Of ListBox)(f, "lstReceipt").SelectedIndex = 0
-                                                               Control(Of Button)(f, "btnOK").PerformClick()
-                                                           End Sub)), resultText)
+                              Answer("frmSelectReceipt", Sub(f)
+                                                             Control(Of DateTimePicker)(f, "dtpSaleDate").Value = yesterday
+                                                             Control(Of ListBox)(f, "lstReceipt").SelectedIndex = 0
+                                                             Control(Of Button)(f, "btnOK").PerformClick()
+                                                         End Sub)), resultText)
 
         Assert.Equal({"1:1:2:1:100"}, Lines(detail))
         Assert.Equal(yesterday, detail.SaleDate)
@@ -155,11 +155,11 @@ Public Class ReprintVoidCloneTests
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
-                              OnDialog("frmSelectEditVoidTransactionType", Sub(f) Control(Of Button)(f, "xcmdCreateNewBackSaleReceipt").PerformClick()),
-                              OnDialog("frmSelectDateForBackSale", Sub(f)
-                                                                   Control(Of DateTimePicker)(f, "dtpSelectSaleDate").Value = yesterday
-                                                                   Control(Of Button)(f, "xcmdSelectDate").PerformClick()
-                                                               End Sub)), resultText)
+                              Press("frmSelectEditVoidTransactionType", "xcmdCreateNewBackSaleReceipt"),
+                              Answer("frmSelectDateForBackSale", Sub(f)
+                                                                 Control(Of DateTimePicker)(f, "dtpSelectSaleDate").Value = yesterday
+                                                                 Control(Of Button)(f, "xcmdSelectDate").PerformClick()
+                                                             End Sub)), resultText)
 
         Dim dummy As DataRow = db.Query("Select * From OrderTransaction Where TransactionID <> 100").Rows(0)
         Assert.Equal(5, CInt(dummy("TransactionStatusID")))
@@ -187,10 +187,10 @@ Public Class ReprintVoidCloneTests
                                                                          End Sub
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
-                              OnDialog("frmSelectEditVoidTransactionType", Sub(f) Control(Of Button)(f, "xcmdCreateNewBackSaleReceipt").PerformClick()),
-                              OnDialog("frmSelectDateForBackSale", choose(0)), OnDialog("frmPOSMessage", pressOK),
-                              OnDialog("frmSelectDateForBackSale", choose(-3)), OnDialog("frmPOSMessage", pressOK),
-                              OnDialog("frmSelectDateForBackSale", Sub(f) Control(Of Button)(f, "xcmdCancel").PerformClick())))
+                              Press("frmSelectEditVoidTransactionType", "xcmdCreateNewBackSaleReceipt"),
+                              Answer("frmSelectDateForBackSale", choose(0)), Answer("frmPOSMessage", pressOK),
+                              Answer("frmSelectDateForBackSale", choose(-3)), Answer("frmPOSMessage", pressOK),
+                              Press("frmSelectDateForBackSale", "xcmdCancel")))
 
         Assert.Equal("", resultText)
         Assert.Equal({"Selecte date must be before current sale date.",
@@ -207,7 +207,7 @@ Public Class ReprintVoidCloneTests
         Dim resultText As String = "x"
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
-                              OnDialog("frmSelectEditVoidTransactionType", Sub(f) Control(Of Button)(f, "xcmdCancel").PerformClick())))
+                              Press("frmSelectEditVoidTransactionType", "xcmdCancel")))
 
         Assert.Equal("", resultText)
         Assert.Empty(Lines(detail))
@@ -224,10 +224,10 @@ Public Class ReprintVoidCloneTests
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.ChangeProductFromCompleteTransaction(detail, resultText), Authorizing(), PickReceipt(0),
-                              OnDialog("frmMoveOrderToOtherTable", Sub(f)
-                                                                   Control(Of Button)(f, "xcmdMoveAllOrderTo").PerformClick()
-                                                                   Control(Of Button)(f, "xcmdSubmitMoveOrder").PerformClick()
-                                                               End Sub)), resultText)
+                              Answer("frmMoveOrderToOtherTable", Sub(f)
+                                                                 Control(Of Button)(f, "xcmdMoveAllOrderTo").PerformClick()
+                                                                 Control(Of Button)(f, "xcmdSubmitMoveOrder").PerformClick()
+                                                             End Sub)), resultText)
 
         Assert.Equal({"1:1:2:1:100"}, Lines(detail))
         Assert.Single(detail.OrderList)
@@ -267,16 +267,16 @@ Public Class ReprintVoidCloneTests
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.PrintReceiptAfterPayment(detail, payResult, resultText),
-                              OnDialog("frmNoCopy", Sub(f)
-                                                    shownDefault = Control(Of NumericUpDown)(f, "nudNoCopy").Value
-                                                    Control(Of NumericUpDown)(f, "nudNoCopy").Value = 0
-                                                    Control(Of Button)(f, "xcmdOk").PerformClick()
-                                                End Sub),
-                              OnDialog("frmPOSMessage", Sub(f) Control(Of Button)(f, "btnOK").PerformClick()),
-                              OnDialog("frmNoCopy", Sub(f)
-                                                    Control(Of NumericUpDown)(f, "nudNoCopy").Value = 3
-                                                    Control(Of Button)(f, "xcmdOk").PerformClick()
-                                                End Sub)), resultText)
+                              Answer("frmNoCopy", Sub(f)
+                                                  shownDefault = Control(Of NumericUpDown)(f, "nudNoCopy").Value
+                                                  Control(Of NumericUpDown)(f, "nudNoCopy").Value = 0
+                                                  Control(Of Button)(f, "xcmdOk").PerformClick()
+                                              End Sub),
+                              Press("frmPOSMessage", "btnOK"),
+                              Answer("frmNoCopy", Sub(f)
+                                                  Control(Of NumericUpDown)(f, "nudNoCopy").Value = 3
+                                                  Control(Of Button)(f, "xcmdOk").PerformClick()
+                                              End Sub)), resultText)
 
         Assert.Equal(2D, shownDefault)
         Assert.Equal(3, db.Query("Select * From HistoryOfPrintBillDetail Where TransactionID = @p0 AND FrontFunctionID = 4", detail.TransactionID).Rows.Count)
@@ -337,54 +337,21 @@ Public Class ReprintVoidCloneTests
             Select(Function(r) String.Join(":", r.ItemArray)).ToArray()
     End Function
 
-    Private Shared Function OnDialog(ByVal formName As String, ByVal answer As Action(Of Form)) As KeyValuePair(Of String, Action(Of Form))
-        Return New KeyValuePair(Of String, Action(Of Form))(formName, answer)
-    End Function
-
     ''' <summary>The logged-in staff authorizes in frmPOSAuthorize.</summary>
     Private Shared Function Authorizing() As KeyValuePair(Of String, Action(Of Form))
-        Return OnDialog("frmPOSAuthorize", Sub(f)
-                                           Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
-                                           Control(Of TextBox)(f, "txtPassword").Text = "pw"
-                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                       End Sub)
+        Return Answer("frmPOSAuthorize", Sub(f)
+                                         Control(Of TextBox)(f, "txtStaffCode").Text = "S1"
+                                         Control(Of TextBox)(f, "txtPassword").Text = "pw"
+                                         Control(Of Button)(f, "btnOK").PerformClick()
+                                     End Sub)
     End Function
 
     ''' <summary>Picks the receipt listed at index in frmSelectReceipt.</summary>
     Private Shared Function PickReceipt(ByVal index As Integer) As KeyValuePair(Of String, Action(Of Form))
-        Return OnDialog("frmSelectReceipt", Sub(f)
-                                            Control(Of ListBox)(f, "lstReceipt").SelectedIndex = index
-                                            Control(Of Button)(f, "btnOK").PerformClick()
-                                        End Sub)
-    End Function
-
-    ''' <summary>
-    ''' Runs the call while a timer answers, in turn, each dialog of the steps as it opens (the answer is posted to the
-    ''' dialog, so a dialog it opens in turn does not hold the timer).
-    ''' </summary>
-    Private Shared Function Answering(ByVal callWithDialogs As Func(Of Boolean), ByVal ParamArray steps() As KeyValuePair(Of String, Action(Of Form))) As Boolean
-        Dim nextStep As Integer = 0
-        Using timer As New Timer With {.Interval = 150}
-            AddHandler timer.Tick, Sub()
-                                       If nextStep >= steps.Length Then
-                                           timer.Stop()
-                                           Return
-                                       End If
-                                       Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.Name = steps(nextStep).Key)
-                                       If f Is Nothing OrElse Not f.Visible Then Return
-                                       Dim answer As Action(Of Form) = steps(nextStep).Value
-                                       nextStep += 1
-                                       f.BeginInvoke(Sub() answer(f))
-                                   End Sub
-            timer.Start()
-            Dim result As Boolean = callWithDialogs()
-            Assert.Equal(steps.Length, nextStep)
-            Return result
-        End Using
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
+        Return Answer("frmSelectReceipt", Sub(f)
+                                          Control(Of ListBox)(f, "lstReceipt").SelectedIndex = index
+                                          Control(Of Button)(f, "btnOK").PerformClick()
+                                      End Sub)
     End Function
 
     Private Function LogLines() As String()

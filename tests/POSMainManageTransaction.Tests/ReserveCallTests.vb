@@ -142,11 +142,11 @@ Public Class ReserveCallTests
     Public Sub ConfirmReserve_SetsConfirmedOnlyWhenTheUserSaysYes()
         Dim data As Data_ReserveDetail = Reservation(AddReservation(3, 12))
 
-        Assert.False(Answering({"frmPOSConfirm:btnNo"}, Function() manager.ReserveTable_ConfirmReserve(data, resultText)))
+        Assert.False(Answering(Function() manager.ReserveTable_ConfirmReserve(data, resultText), Press("frmPOSConfirm", "btnNo")))
         Assert.Equal("", resultText)
         Assert.Equal(3, Status(data.ReserveID))
 
-        Assert.True(Answering({"frmPOSConfirm:btnYes"}, Function() manager.ReserveTable_ConfirmReserve(data, resultText)), resultText)
+        Assert.True(Answering(Function() manager.ReserveTable_ConfirmReserve(data, resultText), Press("frmPOSConfirm", "btnYes")), resultText)
         Assert.Equal(10, Status(data.ReserveID))
     End Sub
 
@@ -154,7 +154,11 @@ Public Class ReserveCallTests
     Public Sub CancelReserve_WritesTheReasonAndCancelStaff()
         Dim data As Data_ReserveDetail = Reservation(AddReservation(3, 12))
 
-        Assert.True(Answering({"frmPOSConfirm:btnYes", "frmPOSAuthorize:no show"}, Function() manager.ReserveTable_CancelReserve(data, resultText)), resultText)
+        Assert.True(Answering(Function() manager.ReserveTable_CancelReserve(data, resultText), Press("frmPOSConfirm", "btnYes"),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                        Control(Of TextBox)(f, "txtReason").Text = "no show"
+                                                        Control(Of Button)(f, "btnOK").PerformClick()
+                                                    End Sub)), resultText)
 
         Dim row As DataRow = db.Query("Select * From ReserveDetail Where ReserveID = @p0", data.ReserveID).Rows(0)
         Assert.Equal(4, CInt(row("ReserveStatusID")))
@@ -167,7 +171,7 @@ Public Class ReserveCallTests
     Public Sub CancelReserve_WithoutAReasonKeepsTheReservation()
         Dim data As Data_ReserveDetail = Reservation(AddReservation(3, 12))
 
-        Assert.False(Answering({"frmPOSConfirm:btnYes", "frmPOSAuthorize:"}, Function() manager.ReserveTable_CancelReserve(data, resultText)))
+        Assert.False(Answering(Function() manager.ReserveTable_CancelReserve(data, resultText), Press("frmPOSConfirm", "btnYes"), Press("frmPOSAuthorize", "btnOK")))
 
         Assert.Equal("กรุณาใส่เหตุผลในการยกเลิกการจองก่อน", resultText)
         Assert.Equal(3, Status(data.ReserveID))
@@ -240,36 +244,6 @@ Public Class ReserveCallTests
 
     Private Function Status(ByVal reserveID As Integer) As Integer
         Return CInt(db.Query("Select ReserveStatusID From ReserveDetail Where ReserveID = @p0", reserveID).Rows(0)(0))
-    End Function
-
-    ''' <summary>
-    ''' Answers the dialogs in turn as each appears: "form:button" clicks the button; "frmPOSAuthorize:text" types the
-    ''' reason and presses OK (an empty text too).
-    ''' </summary>
-    Private Shared Function Answering(ByVal answers() As String, ByVal callWithDialogs As Func(Of Boolean)) As Boolean
-        Dim nextAnswer As Integer = 0
-        Dim answered As Form = Nothing
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       If nextAnswer >= answers.Length Then timer.Stop() : Return
-                                       Dim parts() As String = answers(nextAnswer).Split(":"c)
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = parts(0) AndAlso f IsNot answered AndAlso f.Visible Then
-                                               answered = f
-                                               nextAnswer += 1
-                                               If f.Name = "frmPOSAuthorize" Then
-                                                   f.Controls.Find("txtReason", True)(0).Text = parts(1)
-                                                   CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
-                                               Else
-                                                   CType(f.Controls.Find(parts(1), True)(0), Button).PerformClick()
-                                               End If
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            Return callWithDialogs()
-        End Using
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

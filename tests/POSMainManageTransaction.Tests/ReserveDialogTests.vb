@@ -17,21 +17,21 @@ Public Class ReserveDialogTests
         Dim resultText As String = ""
         Dim listed As String = ""
 
-        Assert.True(Driving(Function() db.NewManager().ReserveTable(isUpdate, resultText),
-                            [Step]("frmDisplayReserveList", Sub(f) Find(Of Button)(f, "xcmdAddNewReserve").PerformClick()),
-                            [Step]("frmReserveDetail", Sub(f)
-                                                           Find(Of TextBox)(f, "txtCustomerFirstName").Text = "Malee"
-                                                           Find(Of TextBox)(f, "txtCustomerLastName").Text = "Suk"
-                                                           Find(Of TextBox)(f, "txtReserveTelephone").Text = "0812345678"
-                                                           Find(Of TextBox)(f, "txtNoCustomer").Text = "3"
-                                                           Find(Of TextBox)(f, "txtTableName").Text = "T5"
-                                                           Find(Of TextBox)(f, "txtReserveNote").Text = "Window"
-                                                           Find(Of Button)(f, "xcmdSubmitReserve").PerformClick()
-                                                       End Sub),
-                            [Step]("frmDisplayReserveList", Sub(f)
-                                                                listed = Find(Of ListView)(f, "lvwDisplayReserveList").Items(0).SubItems(3).Text
-                                                                Find(Of Button)(f, "xcmdClose").PerformClick()
-                                                            End Sub)), resultText)
+        Assert.True(Answering(Function() db.NewManager().ReserveTable(isUpdate, resultText),
+                              Press("frmDisplayReserveList", "xcmdAddNewReserve"),
+                              Answer("frmReserveDetail", Sub(f)
+                                                             Control(Of TextBox)(f, "txtCustomerFirstName").Text = "Malee"
+                                                             Control(Of TextBox)(f, "txtCustomerLastName").Text = "Suk"
+                                                             Control(Of TextBox)(f, "txtReserveTelephone").Text = "0812345678"
+                                                             Control(Of TextBox)(f, "txtNoCustomer").Text = "3"
+                                                             Control(Of TextBox)(f, "txtTableName").Text = "T5"
+                                                             Control(Of TextBox)(f, "txtReserveNote").Text = "Window"
+                                                             Control(Of Button)(f, "xcmdSubmitReserve").PerformClick()
+                                                         End Sub),
+                              Answer("frmDisplayReserveList", Sub(f)
+                                                                  listed = Control(Of ListView)(f, "lvwDisplayReserveList").Items(0).SubItems(3).Text
+                                                                  Control(Of Button)(f, "xcmdClose").PerformClick()
+                                                              End Sub)), resultText)
 
         Assert.True(isUpdate)
         Assert.Equal("Malee Suk", listed)
@@ -50,31 +50,31 @@ Public Class ReserveDialogTests
         Dim message As String = ""
         Dim icons As New List(Of Integer)
 
-        Assert.True(Driving(Function() db.NewManager().ReserveTable(isUpdate, resultText),
-                            [Step]("frmDisplayReserveList", Sub(f)
-                                                                Find(Of Button)(f, "xcmdViewReserve").PerformClick()
-                                                                Find(Of ListView)(f, "lvwDisplayReserveList").Items(0).Selected = True
-                                                                Find(Of Button)(f, "xcmdCancelReserve").PerformClick()
-                                                            End Sub),
-                            [Step]("frmPOSConfirm", Sub(f) Find(Of Button)(f, "btnYes").PerformClick()),
-                            [Step]("frmPOSAuthorize", Sub(f) Find(Of Button)(f, "btnOK").PerformClick()),
-                            [Step]("frmPOSMessage", Sub(f)
-                                                        message = Find(Of Label)(f, "lblMessage").Text
-                                                        Find(Of Button)(f, "btnOK").PerformClick()
-                                                    End Sub),
-                            [Step]("frmDisplayReserveList", Sub(f)
-                                                                icons.Add(Find(Of ListView)(f, "lvwDisplayReserveList").Items(0).ImageIndex)
-                                                                Find(Of Button)(f, "xcmdCancelReserve").PerformClick()
-                                                            End Sub),
-                            [Step]("frmPOSConfirm", Sub(f) Find(Of Button)(f, "btnYes").PerformClick()),
-                            [Step]("frmPOSAuthorize", Sub(f)
-                                                          Find(Of TextBox)(f, "txtReason").Text = "Customer called"
-                                                          Find(Of Button)(f, "btnOK").PerformClick()
+        Assert.True(Answering(Function() db.NewManager().ReserveTable(isUpdate, resultText),
+                              Answer("frmDisplayReserveList", Sub(f)
+                                                                  Control(Of Button)(f, "xcmdViewReserve").PerformClick()
+                                                                  Control(Of ListView)(f, "lvwDisplayReserveList").Items(0).Selected = True
+                                                                  Control(Of Button)(f, "xcmdCancelReserve").PerformClick()
+                                                              End Sub),
+                              Press("frmPOSConfirm", "btnYes"),
+                              Press("frmPOSAuthorize", "btnOK"),
+                              Answer("frmPOSMessage", Sub(f)
+                                                          message = Control(Of Label)(f, "lblMessage").Text
+                                                          Control(Of Button)(f, "btnOK").PerformClick()
                                                       End Sub),
-                            [Step]("frmDisplayReserveList", Sub(f)
-                                                                icons.Add(Find(Of ListView)(f, "lvwDisplayReserveList").Items(0).ImageIndex)
-                                                                Find(Of Button)(f, "xcmdClose").PerformClick()
-                                                            End Sub)), resultText)
+                              Answer("frmDisplayReserveList", Sub(f)
+                                                                  icons.Add(Control(Of ListView)(f, "lvwDisplayReserveList").Items(0).ImageIndex)
+                                                                  Control(Of Button)(f, "xcmdCancelReserve").PerformClick()
+                                                              End Sub),
+                              Press("frmPOSConfirm", "btnYes"),
+                              Answer("frmPOSAuthorize", Sub(f)
+                                                            Control(Of TextBox)(f, "txtReason").Text = "Customer called"
+                                                            Control(Of Button)(f, "btnOK").PerformClick()
+                                                        End Sub),
+                              Answer("frmDisplayReserveList", Sub(f)
+                                                                  icons.Add(Control(Of ListView)(f, "lvwDisplayReserveList").Items(0).ImageIndex)
+                                                                  Control(Of Button)(f, "xcmdClose").PerformClick()
+                                                              End Sub)), resultText)
 
         Assert.Equal("กรุณาใส่เหตุผลในการยกเลิกการจองก่อน", message)
         Assert.Equal({0, 2}, icons.ToArray())
@@ -94,37 +94,37 @@ Public Class ReserveDialogTests
         Dim zoneTables As New List(Of String)
         Dim chosenTable As String = ""
 
-        Assert.True(Driving(Function() db.NewManager().ReserveTable(isUpdate, resultText),
-                            [Step]("frmDisplayReserveList", Sub(f) Find(Of Button)(f, "xcmdReserveLegend").PerformClick()),
-                            [Step]("frmReserveLegend", Sub(f)
-                                                           For Each item As ListViewItem In Find(Of ListView)(f, "lvwDisplayReserveStatus").Items
-                                                               legend.Add(item.ImageIndex & ":" & item.SubItems(1).Text)
+        Assert.True(Answering(Function() db.NewManager().ReserveTable(isUpdate, resultText),
+                              Press("frmDisplayReserveList", "xcmdReserveLegend"),
+                              Answer("frmReserveLegend", Sub(f)
+                                                             For Each item As ListViewItem In Control(Of ListView)(f, "lvwDisplayReserveStatus").Items
+                                                                 legend.Add(item.ImageIndex & ":" & item.SubItems(1).Text)
+                                                             Next
+                                                             Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                                         End Sub),
+                              Press("frmDisplayReserveList", "xcmdDisplayReserveRoundTimeTable"),
+                              Answer("frmSetReserveRoundTimeTable", Sub(f)
+                                                                        For Each item As ListViewItem In Control(Of ListView)(f, "lvwDisplayTimeTable").Items
+                                                                            rounds.Add(item.SubItems(1).Text & " " & item.SubItems(2).Text & "-" & item.SubItems(3).Text & " #" & item.SubItems(8).Text)
+                                                                        Next
+                                                                        Control(Of Button)(f, "xcmdClose").PerformClick()
+                                                                    End Sub),
+                              Press("frmDisplayReserveList", "xcmdAddNewReserve"),
+                              Press("frmReserveDetail", "xcmdSearchTableName"),
+                              Answer("frmSearchTable", Sub(f)
+                                                           Control(Of ComboBox)(f, "cboTableZone").SelectedIndex = 2
+                                                           Dim lvw As ListView = Control(Of ListView)(f, "lvwTableName")
+                                                           For Each item As ListViewItem In lvw.Items
+                                                               zoneTables.Add(item.SubItems(1).Text & "/" & item.SubItems(2).Text)
                                                            Next
-                                                           Find(Of Button)(f, "xcmdCancel").PerformClick()
+                                                           lvw.Items(0).Selected = True
+                                                           Control(Of Button)(f, "xcmdOk").PerformClick()
                                                        End Sub),
-                            [Step]("frmDisplayReserveList", Sub(f) Find(Of Button)(f, "xcmdDisplayReserveRoundTimeTable").PerformClick()),
-                            [Step]("frmSetReserveRoundTimeTable", Sub(f)
-                                                                      For Each item As ListViewItem In Find(Of ListView)(f, "lvwDisplayTimeTable").Items
-                                                                          rounds.Add(item.SubItems(1).Text & " " & item.SubItems(2).Text & "-" & item.SubItems(3).Text & " #" & item.SubItems(8).Text)
-                                                                      Next
-                                                                      Find(Of Button)(f, "xcmdClose").PerformClick()
-                                                                  End Sub),
-                            [Step]("frmDisplayReserveList", Sub(f) Find(Of Button)(f, "xcmdAddNewReserve").PerformClick()),
-                            [Step]("frmReserveDetail", Sub(f) Find(Of Button)(f, "xcmdSearchTableName").PerformClick()),
-                            [Step]("frmSearchTable", Sub(f)
-                                                         Find(Of ComboBox)(f, "cboTableZone").SelectedIndex = 2
-                                                         Dim lvw As ListView = Find(Of ListView)(f, "lvwTableName")
-                                                         For Each item As ListViewItem In lvw.Items
-                                                             zoneTables.Add(item.SubItems(1).Text & "/" & item.SubItems(2).Text)
-                                                         Next
-                                                         lvw.Items(0).Selected = True
-                                                         Find(Of Button)(f, "xcmdOk").PerformClick()
-                                                     End Sub),
-                            [Step]("frmReserveDetail", Sub(f)
-                                                           chosenTable = Find(Of TextBox)(f, "txtTableName").Text
-                                                           Find(Of Button)(f, "xcmdCancel").PerformClick()
-                                                       End Sub),
-                            [Step]("frmDisplayReserveList", Sub(f) Find(Of Button)(f, "xcmdClose").PerformClick())), resultText)
+                              Answer("frmReserveDetail", Sub(f)
+                                                             chosenTable = Control(Of TextBox)(f, "txtTableName").Text
+                                                             Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                                         End Sub),
+                              Press("frmDisplayReserveList", "xcmdClose")), resultText)
 
         Assert.Equal({"0:จอง", "3:มีการเปิดโต๊ะแล้ว", "1:ยืนยันการจอง", "2:ยกเลิกการจอง", "4:จองแต่ลูกค้าไม่มา"}, legend.ToArray())
         Assert.Single(rounds)
@@ -152,33 +152,6 @@ Public Class ReserveDialogTests
         db.Execute("Insert Into ReserveDetail(ReserveID, ProductLevelID, ReserveDate, TimeTableID, ReserveTime, ReserveFirstName, ReserveLastName, ReserveMemberID, ReserveStatusID, ReserveType, ReserveNote, NoOfCustomer, TableID, ReserveTelephone, InsertDate, InsertStaffID, UpdateDate, UpdateStaffID, CancelStaffID) " &
                    "Values(@p0, @p1, CurDate(), 1, Now(), @p2, '', 0, 3, 1, '', 2, 5, '', Now(), @p3, Now(), @p3, 0)", reserveID, FrontDatabase.ShopID, firstName, FrontDatabase.StaffID)
     End Sub
-
-    Private Shared Function [Step](ByVal formName As String, ByVal action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
-        Return Tuple.Create(formName, action)
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
-
-    ''' <summary>Runs the call while a timer answers, in order, each named dialog once it is the top open form.</summary>
-    Private Shared Function Driving(ByVal callWithDialogs As Func(Of Boolean), ByVal ParamArray steps() As Tuple(Of String, Action(Of Form))) As Boolean
-        Dim index As Integer = 0
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       If index >= steps.Length OrElse Application.OpenForms.Count = 0 Then Exit Sub
-                                       Dim top As Form = Application.OpenForms(Application.OpenForms.Count - 1)
-                                       If top.Name <> steps(index).Item1 OrElse Not top.Visible Then Exit Sub
-                                       Dim action As Action(Of Form) = steps(index).Item2
-                                       index += 1
-                                       top.BeginInvoke(New MethodInvoker(Sub() action(top)))
-                                   End Sub
-            timer.Start()
-            Dim result As Boolean = callWithDialogs()
-            Assert.Equal(steps.Length, index)
-            Return result
-        End Using
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         db.Dispose()

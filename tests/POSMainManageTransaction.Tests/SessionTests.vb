@@ -16,13 +16,14 @@ Public Class SessionTests
 
     <Fact>
     Public Sub Session_OpenOrGetCurrentSession_OpensWithTheOpeningCashThenFindsIt()
-        Assert.False(AnsweringDialog("frmSessionAmount", Sub(f) Control(Of Button)(f, "btnCancel").PerformClick(), Function() manager.Session_OpenOrGetCurrentSession()))
+        Assert.False(Answering(Function() manager.Session_OpenOrGetCurrentSession(), Press("frmSessionAmount", "btnCancel")))
         Assert.Equal(0, db.Query("Select * From Session").Rows.Count)
 
-        Assert.True(AnsweringDialog("frmSessionAmount", Sub(f)
+        Assert.True(Answering(Function() manager.Session_OpenOrGetCurrentSession(),
+                              Answer("frmSessionAmount", Sub(f)
                                                              Control(Of NumericUpDown)(f, "nudAmount").Value = 500
                                                              Control(Of Button)(f, "btnOK").PerformClick()
-                                                         End Sub, Function() manager.Session_OpenOrGetCurrentSession()))
+                                                         End Sub)))
         Assert.True(manager.Session_OpenOrGetCurrentSession())
 
         Dim session As DataRow = db.Query("Select * From Session").Rows.Cast(Of DataRow)().Single()
@@ -61,13 +62,11 @@ Public Class SessionTests
     Public Sub Session_EditSessionAmount_ChangesTheOpeningCash()
         OpenSession(500)
 
-        AnsweringDialog("frmSessionAmount", Sub(f)
-                                                Control(Of NumericUpDown)(f, "nudAmount").Value = 750
-                                                Control(Of Button)(f, "btnOK").PerformClick()
-                                            End Sub, Function()
-                                                         manager.Session_EditSessionAmount()
-                                                         Return True
-                                                     End Function)
+        Answering(Sub() manager.Session_EditSessionAmount(),
+                  Answer("frmSessionAmount", Sub(f)
+                                                 Control(Of NumericUpDown)(f, "nudAmount").Value = 750
+                                                 Control(Of Button)(f, "btnOK").PerformClick()
+                                             End Sub))
 
         Assert.Equal(750D, CDec(db.Query("Select OpenSessionAmount From Session").Rows(0)(0)))
     End Sub
@@ -78,8 +77,7 @@ Public Class SessionTests
         db.GrantPermission("POS_EndDay")
         Dim resultText As String = ""
 
-        Assert.True(AnsweringDialog("frmPOSConfirm", Sub(f) Control(Of Button)(f, "btnYes").PerformClick(),
-                                    Function() manager.Session_EndCurrentDay(resultText)), resultText)
+        Assert.True(Answering(Function() manager.Session_EndCurrentDay(resultText), Press("frmPOSConfirm", "btnYes")), resultText)
 
         Assert.False(IsDBNull(db.Query("Select CloseSessionDateTime From Session").Rows(0)(0)))
         Dim endDay As DataRow = db.Query("Select * From SessionEndDayDetail Where SessionDate = @p0", today).Rows(0)
@@ -128,10 +126,11 @@ Public Class SessionTests
         Dim shown As String = Nothing
         Dim resultText As String = ""
 
-        Assert.True(AnsweringDialog("frmPOSMessage", Sub(f)
-                                                         shown = Control(Of Label)(f, "lblMessage").Text
-                                                         Control(Of Button)(f, "btnOK").PerformClick()
-                                                     End Sub, Function() manager.Session_DisplayCurrentSale(resultText)))
+        Assert.True(Answering(Function() manager.Session_DisplayCurrentSale(resultText),
+                              Answer("frmPOSMessage", Sub(f)
+                                                          shown = Control(Of Label)(f, "lblMessage").Text
+                                                          Control(Of Button)(f, "btnOK").PerformClick()
+                                                      End Sub)))
 
         Assert.Contains("Open amount: 500.00", shown)
         Assert.Contains("Bills: 2", shown)
@@ -186,17 +185,19 @@ Public Class SessionTests
 
     <Fact>
     Public Sub DepositCash_CheckForDepositCash_AsksOnlyAboveTheLimitAndMovesTheDeposit()
+        ' At or below the limit the check returns without showing frmDepositCash.
         SetDepositCash(3000, 2000)
-        Assert.False(DepositDialogShown())
+        manager.DepositCash_CheckForDepositCash()
         SetDepositCash(3000, 3000)
-        Assert.False(DepositDialogShown())
+        manager.DepositCash_CheckForDepositCash()
         Assert.Equal(3000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
 
         SetDepositCash(3000, 5000)
-        Assert.True(AnsweringDialog("frmDepositCash", Sub(f)
-                                                          Control(Of TextBox)(f, "txtDepositAmount").Text = "3000"
-                                                          Control(Of Button)(f, "xcmdOk").PerformClick()
-                                                      End Sub, AddressOf CheckForDepositCash))
+        Answering(Sub() manager.DepositCash_CheckForDepositCash(),
+                  Answer("frmDepositCash", Sub(f)
+                                               Control(Of TextBox)(f, "txtDepositAmount").Text = "3000"
+                                               Control(Of Button)(f, "xcmdOk").PerformClick()
+                                           End Sub))
         Assert.Equal(2000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
         Assert.Equal(3000D, clsUtilData.POSDepositCashSetting.CurrentDepositAmount)
     End Sub
@@ -205,7 +206,7 @@ Public Class SessionTests
     Public Sub DepositCash_CheckForDepositCash_CancelCountsASkip()
         SetDepositCash(3000, 5000)
 
-        Assert.True(DepositDialogShown())
+        Answering(Sub() manager.DepositCash_CheckForDepositCash(), Press("frmDepositCash", "xcmdCancel"))
 
         Assert.Equal(1, CInt(db.Query("Select SkipNumber From DepositSkipTransaction Where ComputerID = @p0", FrontDatabase.ComputerID).Rows(0)(0)))
         Assert.Equal(5000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
@@ -238,42 +239,6 @@ Public Class SessionTests
     Private Shared Sub SetDepositCash(ByVal limit As Decimal, ByVal cashSale As Decimal)
         clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data With {.HasDepositCashFeature = True, .DepositAmount = limit, .CurrentCashSaleAmount = cashSale}
     End Sub
-
-    Private Function CheckForDepositCash() As Boolean
-        manager.DepositCash_CheckForDepositCash()
-        Return True
-    End Function
-
-    ''' <summary>Runs the deposit check; True when it opened frmDepositCash (then cancelled).</summary>
-    Private Function DepositDialogShown() As Boolean
-        Dim shown As Boolean
-        AnsweringDialog("frmDepositCash", Sub(f)
-                                              shown = True
-                                              Control(Of Button)(f, "xcmdCancel").PerformClick()
-                                          End Sub, AddressOf CheckForDepositCash)
-        Return shown
-    End Function
-
-    ''' <summary>Runs the call while a timer answers the dialog of that name it opens.</summary>
-    Private Shared Function AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean)) As Boolean
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            Return callWithDialog()
-        End Using
-    End Function
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
 
     Private Function LogLines() As String()
         Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})

@@ -42,9 +42,12 @@ Public Class TableAccessTests
         db.AddTable(3)
         db.Execute("Update TableNo Set Status = 1 Where TableID = 3")
         Dim shownText As String = Nothing
-        PressWhenShown("frmPOSMessage", "btnOK", Sub(f) shownText = f.Controls("lblMessage").Text)
 
-        Assert.False(manager.SelectTableToAccess(3, resultText))
+        Assert.False(Answering(Function() manager.SelectTableToAccess(3, resultText),
+                               Answer("frmPOSMessage", Sub(f)
+                                                           shownText = Control(Of Label)(f, "lblMessage").Text
+                                                           Control(Of Button)(f, "btnOK").PerformClick()
+                                                       End Sub)))
 
         Assert.StartsWith("ไม่พบรายการของโต๊ะที่เลือก", shownText)
         Assert.Equal(0, CInt(db.Query("Select Status From TableNo Where TableID = 3").Rows(0)(0)))
@@ -98,9 +101,8 @@ Public Class TableAccessTests
     Public Sub ReleaseCurrentAccessTable_KeepsTheHoldWhenNobodyAuthorizes()
         OpenTable(2)
         db.Execute("Update TableNo Set CurrentAccessComputer = 2 Where TableID = 2")
-        PressWhenShown("frmPOSAuthorize", "btnCancel")
 
-        manager.ReleaseCurrentAccessTable(2)
+        Answering(Sub() manager.ReleaseCurrentAccessTable(2), Press("frmPOSAuthorize", "btnCancel"))
 
         Assert.Equal(2, AccessComputer(2))
         Assert.Equal(0, db.Query("Select * From FeatureOnComputerHistory").Rows.Count)
@@ -270,22 +272,6 @@ Public Class TableAccessTests
     Private Function AccessComputer(ByVal tableID As Integer) As Integer
         Return CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = @p0", tableID).Rows(0)(0))
     End Function
-
-    ''' <summary>Presses a button of the named dialog once it is open (a timer runs in the dialog's message loop).</summary>
-    Private Sub PressWhenShown(ByVal formName As String, ByVal buttonName As String, Optional ByVal readForm As Action(Of Form) = Nothing)
-        Dim timer As New Windows.Forms.Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.Name = formName Then
-                                           timer.Stop()
-                                           If readForm IsNot Nothing Then readForm(f)
-                                           CType(f.Controls(buttonName), Button).PerformClick()
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         db.Dispose()

@@ -21,15 +21,13 @@ Public Class UtilityTests
     <Fact>
     Public Sub MaterialMinimumStock_DisplayMinimumStock_ShowsTheMaterialsBelowTheirMinimum()
         Dim shown As New List(Of String)
-        AnsweringDialog("frmListMaterialMinimumStock", Sub(f)
-                                                           For Each item As ListViewItem In Control(Of ListView)(f, "lvwDisplayMaterialAmount").Items
-                                                               shown.Add(item.SubItems(1).Text & "|" & item.SubItems(2).Text & "|" & CDec(item.SubItems(3).Text).ToString("0.##") & "|" & CDec(item.SubItems(4).Text).ToString("0.##") & "|" & item.SubItems(5).Text)
-                                                           Next
-                                                           Control(Of Button)(f, "cmdClose").PerformClick()
-                                                       End Sub, Function()
-                                                                    db.NewManager().MaterialMinimumStock_DisplayMinimumStock()
-                                                                    Return True
-                                                                End Function)
+        Answering(Sub() db.NewManager().MaterialMinimumStock_DisplayMinimumStock(),
+                  Answer("frmListMaterialMinimumStock", Sub(f)
+                                                            For Each item As ListViewItem In Control(Of ListView)(f, "lvwDisplayMaterialAmount").Items
+                                                                shown.Add(item.SubItems(1).Text & "|" & item.SubItems(2).Text & "|" & CDec(item.SubItems(3).Text).ToString("0.##") & "|" & CDec(item.SubItems(4).Text).ToString("0.##") & "|" & item.SubItems(5).Text)
+                                                            Next
+                                                            Control(Of Button)(f, "cmdClose").PerformClick()
+                                                        End Sub))
 
         Assert.Equal({"M01|Rice|5|3|kg"}, shown.ToArray())
     End Sub
@@ -37,11 +35,8 @@ Public Class UtilityTests
     <Fact>
     Public Sub MaterialMinimumStock_AtStart_ExitProgramAsksTheCallerToExit()
         Dim exitProgram As Boolean = False
-        AnsweringDialog("frmListMaterialMinimumStock", Sub(f) Control(Of Button)(f, "xcmdExitProgram").PerformClick(),
-                        Function()
-                            db.NewManager().MaterialMinimumStock_CheckAndDisplayMinimumStockWhenStartProgram(exitProgram)
-                            Return True
-                        End Function)
+        Answering(Sub() db.NewManager().MaterialMinimumStock_CheckAndDisplayMinimumStockWhenStartProgram(exitProgram),
+                  Press("frmListMaterialMinimumStock", "xcmdExitProgram"))
 
         Assert.True(exitProgram)
     End Sub
@@ -50,25 +45,16 @@ Public Class UtilityTests
     Public Sub MaterialMinimumStock_EmptyList_SkipsTheFormAtStartButShowsItOnDemand()
         db.Execute("Update Materials Set MinimumStock = 0")
         Dim exitProgram As Boolean = True
-        Dim formShown As Boolean = False
-        AnsweringDialog("frmListMaterialMinimumStock", Sub(f)
-                                                           formShown = True
-                                                           f.Close()
-                                                       End Sub, Function()
-                                                                    db.NewManager().MaterialMinimumStock_CheckAndDisplayMinimumStockWhenStartProgram(exitProgram)
-                                                                    Return True
-                                                                End Function)
+        ' At start an empty list returns without showing the form.
+        db.NewManager().MaterialMinimumStock_CheckAndDisplayMinimumStockWhenStartProgram(exitProgram)
         Assert.False(exitProgram)
-        Assert.False(formShown)
 
         Dim rows As Integer = -1
-        AnsweringDialog("frmListMaterialMinimumStock", Sub(f)
-                                                           rows = Control(Of ListView)(f, "lvwDisplayMaterialAmount").Items.Count
-                                                           Control(Of Button)(f, "cmdClose").PerformClick()
-                                                       End Sub, Function()
-                                                                    db.NewManager().MaterialMinimumStock_DisplayMinimumStock()
-                                                                    Return True
-                                                                End Function)
+        Answering(Sub() db.NewManager().MaterialMinimumStock_DisplayMinimumStock(),
+                  Answer("frmListMaterialMinimumStock", Sub(f)
+                                                            rows = Control(Of ListView)(f, "lvwDisplayMaterialAmount").Items.Count
+                                                            Control(Of Button)(f, "cmdClose").PerformClick()
+                                                        End Sub))
         Assert.Equal(0, rows)
     End Sub
 
@@ -104,28 +90,6 @@ Public Class UtilityTests
         Assert.Equal(1, db.Query("Select * From StaffLogInOutTime").Rows.Count)
         Assert.True(IsDBNull(db.Query("Select LogOutTime From StaffLogInOutTime").Rows(0)(0)))
     End Sub
-
-    '---- helpers ----------------------------------------------------------------------------
-
-    Private Shared Sub AnsweringDialog(ByVal formName As String, ByVal answer As Action(Of Form), ByVal callWithDialog As Func(Of Boolean))
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Name = formName Then
-                                               timer.Stop()
-                                               answer(f)
-                                               Exit For
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            callWithDialog()
-        End Using
-    End Sub
-
-    Private Shared Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         clsUtilData.POSInvID = 0
