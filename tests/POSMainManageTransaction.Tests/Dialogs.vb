@@ -45,6 +45,22 @@ Public Module Dialogs
                   End Function, answers)
     End Sub
 
+    ''' <summary>Runs the call; True when it showed the named dialog, which is then closed.</summary>
+    Public Function Shows(ByVal formName As String, ByVal callWithDialog As Action) As Boolean
+        Dim shown As Boolean = False
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.Name = formName AndAlso o.Visible)
+                                       If f Is Nothing Then Return
+                                       shown = True
+                                       f.Close()
+                                   End Sub
+            timer.Start()
+            callWithDialog()
+        End Using
+        Return shown
+    End Function
+
     Public Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
         Return CType(f.Controls.Find(name, True)(0), T)
     End Function

@@ -185,11 +185,10 @@ Public Class SessionTests
 
     <Fact>
     Public Sub DepositCash_CheckForDepositCash_AsksOnlyAboveTheLimitAndMovesTheDeposit()
-        ' At or below the limit the check returns without showing frmDepositCash.
         SetDepositCash(3000, 2000)
-        manager.DepositCash_CheckForDepositCash()
+        Assert.False(Shows("frmDepositCash", Sub() manager.DepositCash_CheckForDepositCash()))
         SetDepositCash(3000, 3000)
-        manager.DepositCash_CheckForDepositCash()
+        Assert.False(Shows("frmDepositCash", Sub() manager.DepositCash_CheckForDepositCash()))
         Assert.Equal(3000D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
 
         SetDepositCash(3000, 5000)

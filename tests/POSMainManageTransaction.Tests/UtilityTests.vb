@@ -45,8 +45,7 @@ Public Class UtilityTests
     Public Sub MaterialMinimumStock_EmptyList_SkipsTheFormAtStartButShowsItOnDemand()
         db.Execute("Update Materials Set MinimumStock = 0")
         Dim exitProgram As Boolean = True
-        ' At start an empty list returns without showing the form.
-        db.NewManager().MaterialMinimumStock_CheckAndDisplayMinimumStockWhenStartProgram(exitProgram)
+        Assert.False(Shows("frmListMaterialMinimumStock", Sub() db.NewManager().MaterialMinimumStock_CheckAndDisplayMinimumStockWhenStartProgram(exitProgram)))
         Assert.False(exitProgram)
 
         Dim rows As Integer = -1
