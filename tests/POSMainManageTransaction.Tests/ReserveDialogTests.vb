@@ -43,6 +43,38 @@ Public Class ReserveDialogTests
     End Sub
 
     <Fact>
+    Public Sub ReserveTable_RefusesAReservationWithoutANameOrForAnExpiredMember()
+        db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName, MemberExpiration) Values(9, 'M9', 'Ton', 'Kla', @p0)", Date.Today.AddDays(-1))
+        Dim isUpdate As Boolean
+        Dim resultText As String = ""
+        Dim messages As New List(Of String)
+
+        Answering(Function() db.NewManager().ReserveTable(isUpdate, resultText),
+                  Press("frmDisplayReserveList", "xcmdAddNewReserve"),
+                  Answer("frmReserveDetail", Sub(f)
+                                                 Control(Of TextBox)(f, "txtReserveTelephone").Text = "0812345678"
+                                                 Control(Of TextBox)(f, "txtTableName").Text = "T5"
+                                                 Control(Of Button)(f, "xcmdSubmitReserve").PerformClick()
+                                                 Control(Of RadioButton)(f, "optMember").Checked = True
+                                                 Control(Of TextBox)(f, "txtMemberCode").Text = "M9"
+                                                 Control(Of Button)(f, "xcmdSubmitReserve").PerformClick()
+                                                 Control(Of Button)(f, "xcmdCancel").PerformClick()
+                                             End Sub),
+                  Answer("frmPOSMessage", Sub(m)
+                                              messages.Add(Control(Of Label)(m, "lblMessage").Text)
+                                              Control(Of Button)(m, "btnOK").PerformClick()
+                                          End Sub),
+                  Answer("frmPOSMessage", Sub(m)
+                                              messages.Add(Control(Of Label)(m, "lblMessage").Text)
+                                              Control(Of Button)(m, "btnOK").PerformClick()
+                                          End Sub),
+                  Press("frmDisplayReserveList", "xcmdClose"))
+
+        Assert.Equal({"กรุณาใส่ชื่อลูกค้าที่ทำการจองก่อน", "สมาชิกคนนี้หมดอายุแล้ว กรุณาติดต่อเจ้าหน้าที่ก่อน"}, messages)
+        Assert.Equal(0, db.Query("Select * From ReserveDetail").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub ReserveTable_CancelsAReservationOnlyWithAReason()
         AddReservation(1, "Anan")
         Dim isUpdate As Boolean
