@@ -44,7 +44,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsTableExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String) As Boolean
-            Throw New NotImplementedException()
+            Return CInt(StubSql.Query(objCnn, "Select Count(*) From information_schema.tables Where table_schema = Database() AND table_name = @p0", tableName).Rows(0)(0)) > 0
         End Function
 
         Public Shared Function UnLockAllTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection) As Integer

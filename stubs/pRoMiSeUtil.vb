@@ -105,7 +105,8 @@ Namespace pRoMiSeUtil
         End Function
 
         Public Shared Function CreateTransKeyForSyncLog(ByVal transID As Integer, ByVal transComID As Integer) As String
-            Throw New NotImplementedException()
+            ' The bill's key in the sync log: "transactionID:computerID".
+            Return transID & ":" & transComID
         End Function
 
         Public Shared Function ExtractTextFromMagneticFormat(ByVal inputText As String, ByVal magneticReaderProperty As Object,

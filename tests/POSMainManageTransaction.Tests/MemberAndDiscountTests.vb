@@ -90,6 +90,23 @@ Public Class MemberAndDiscountTests
     End Sub
 
     <Fact>
+    Public Sub CRMFeature_APaidBillIsLoggedForTheCRMSync()
+        clsUtilData.POSCRMFeature = True
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        Dim bill As Data_TransactionDetail = OpenBill()
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) Values(1, @p0, @p1, 0, 1, 80, 80, 1, 1)", bill.TransactionID, bill.ComputerID)
+        db.Execute("Update OrderTransactionFront Set HasOrder = 1")
+        Dim resultText As String = ""
+        Assert.True(manager.RefreshTransactionDetail(5, bill, resultText), resultText)
+
+        Assert.True(manager.FastPayTransaction(bill, New Data_PaymentResult, False, resultText), resultText)
+
+        Dim log As DataRow = db.Query("Select * From Log_SyncTranFront").Rows(0)
+        Assert.Equal({"1", bill.TransactionID & ":" & bill.ComputerID, "0"}, {log("LogSyncType").ToString(), log("TranKey").ToString(), log("SyncStatus").ToString()})
+    End Sub
+
+    <Fact>
     Public Sub CRMFeature_SaveSyncAndActionLog_WritesNothingWithoutTheCRMFeature()
         Dim resultText As String = ""
 

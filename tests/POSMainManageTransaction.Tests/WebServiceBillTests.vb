@@ -193,13 +193,16 @@ Public Class WebServiceBillTests
         db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
         OpenSession()
         Dim bill As Data_TransactionDetail = BillOfTable5()
+        ' The tablet (computer 2) pays through its cashier computer.
+        db.Execute("Update ComputerName Set CashierComputerIDForiOrder = @p0 Where ComputerID = @p1", FrontDatabase.ComputerID, FrontDatabase.ComputerID + 1)
 
-        Assert.True(manager.WebService_Payment(bill, FrontDatabase.ComputerID, 1, "Tablet", 0, 0, 0, 0, "", "", resultID, resultText), resultText)
+        Assert.True(manager.WebService_Payment(bill, FrontDatabase.ComputerID + 1, 1, "Tablet", 0, 0, 0, 0, "", "", resultID, resultText), resultText)
 
         Dim paid As DataRow = db.Query("Select TransactionStatusID, ReceiptID From OrderTransactionFront").Rows(0)
         Assert.Equal({2, 1}, {CInt(paid("TransactionStatusID")), CInt(paid("ReceiptID"))})
         Assert.Equal({"1:80.0000:Tablet"}, db.Query("Select Concat(PayTypeID, ':', PayPrice, ':', PaidBy) From PayDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
         Assert.Equal(0, CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = 5").Rows(0)(0)))
+        Assert.Equal({2, 1}, {CInt(db.Query("Select TabletComputerID From PayDetailFromTabletLink").Rows(0)(0)), CInt(db.Query("Select CashierComputerID From PayDetailFromTabletLink").Rows(0)(0))})
     End Sub
 
     <Fact>
