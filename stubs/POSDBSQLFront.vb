@@ -97,7 +97,13 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetAllBuffetProductAmountInOrder(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal productCategoryList As String) As Decimal
-            Throw New NotImplementedException()
+            ' The amount of buffet products (ProductBuffetSetting) on the bill, over its lines whose status is in the list
+            ' (as GetMinBuffetTimeInEachBuffetProduct reads its list).
+            Dim statuses As Object() = productCategoryList.Split(","c).Select(Function(x) CObj(CInt(x.Trim()))).ToArray()
+            Dim marks As String = String.Join(", ", Enumerable.Range(2, statuses.Length).Select(Function(i) "@p" & i))
+            Return CDec(StubSql.Query(objCnn, "Select IfNull(Sum(od.Amount), 0) From OrderDetailFront od Join ProductBuffetSetting p On p.ProductBuffetID = od.ProductID " & _
+                                      "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID IN (" & marks & ")", _
+                                      New Object() {transID, transComID}.Concat(statuses).ToArray()).Rows(0)(0))
         End Function
 
         Public Shared Function GetAndUpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal startQueueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
@@ -339,7 +345,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function SetBeginTimeInTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal beginTime As String) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update OrderTransactionFront Set BeginTime = @p2 Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, StubSql.FromSqlLiteral(beginTime))
         End Function
 
         Public Shared Function UpdateAmountInOrderDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal transComID As Integer, ByVal amount As Decimal) As Integer

@@ -112,6 +112,33 @@ Public Class FeatureJobTests
     End Sub
 
     <Fact>
+    Public Sub Buffet_TheBuffetClockStartsWhenTheTableOpensOrWithTheFirstBuffetOrderSent()
+        db.Execute("Update ProductLevel Set HasBuffetFeature = 1 Where ProductLevelID = @p0", FrontDatabase.ShopID)
+        db.Execute("Update ComputerName Set PrintToKitchen = 1")
+        db.LoadFrontState()
+        db.AddTable(5)
+        db.AddTable(6)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Assert.False(IsDBNull(db.Query("Select BeginTime From OrderTransactionFront Where TableID = 5").Rows(0)(0)))
+
+        db.Execute("Update ProductLevel Set HasBuffetFeature = 3 Where ProductLevelID = @p0", FrontDatabase.ShopID)
+        db.LoadFrontState()
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(6, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Assert.True(IsDBNull(db.Query("Select BeginTime From OrderTransactionFront Where TableID = 6").Rows(0)(0)))
+        db.Execute("Insert Into ProductBuffetSetting(ProductBuffetID, BuffetTime) Values(10, 90)")
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderStatusID) Values(1, @p0, @p1, 10, 2, 2)", transID, comID)
+        Dim detail As New Data_TransactionDetail
+        Assert.True(manager.RefreshTransactionDetail(6, detail, resultText), resultText)
+
+        Assert.True(manager.SubmitOrderToKitchen(detail, resultText), resultText)
+
+        Assert.NotEqual(Date.MinValue, detail.BeginTime)
+        Assert.Equal(detail.BeginTime, CDate(db.Query("Select BeginTime From OrderTransactionFront Where TableID = 6").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub Buffet_SetEndTimeAndCalculateExtentFee_EndsTheBuffetTimeAfterItsBeginEvenWhenPast()
         Dim begin As Date = Date.Today.AddHours(Date.Now.Hour).AddHours(-3)
         Dim detail As Data_TransactionDetail = BuffetBill(begin)
