@@ -297,11 +297,13 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function OrderFromWebAPI_ClearOrderingCodeAndRequestForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String) As Integer
-            Throw New NotImplementedException()
+            ' At the end of the day: the shop's ordering codes and QR requests of that day and before.
+            Return StubSql.Execute(objCnn, "Delete From OrderingCodeForQROrdering Where ShopID = @p0 AND SaleDate <= @p1", shopID, StubSql.FromSqlLiteral(saleDate)) + _
+                   StubSql.Execute(objCnn, "Delete From RequestReferenceForQROrdering Where ShopID = @p0 AND SaleDate <= @p1", shopID, StubSql.FromSqlLiteral(saleDate))
         End Function
 
         Public Shared Function OrderFromWebAPI_DeleteOrderingCodeForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Delete From OrderingCodeForQROrdering Where TableID = @p0", tableID)
         End Function
 
         Public Shared Function OrderFromWebAPI_DeleteRequestReference(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As Integer

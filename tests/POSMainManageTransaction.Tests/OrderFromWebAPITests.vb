@@ -110,6 +110,29 @@ Public Class OrderFromWebAPITests
     End Sub
 
     <Fact>
+    Public Sub QROrderingCodes_GoWhenTheTableClosesAndCodesAndRequestsAtTheEndOfTheDay()
+        clsUtilData.POSOrderingFromWebAPIFeature = True
+        db.AddTable(5)
+        db.Execute("Insert Into OrderingCodeForQROrdering(TableID, SaleDate, ShopID, OrderingCode) Values(5, CurDate(), @p0, '123'), (6, CurDate(), @p0, '456')", FrontDatabase.ShopID)
+        AddRequest(6, 0)
+        Dim manager = db.NewManager()
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Dim resultText As String = ""
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+
+        Assert.True(manager.CloseTable(5, resultText), resultText)
+        Assert.Equal({"6"}, db.Query("Select TableID From OrderingCodeForQROrdering").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()))
+
+        db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate, OpenSessionDateTime) Values(1, @p0, @p1, CurDate(), Now())", FrontDatabase.ComputerID, FrontDatabase.ShopID)
+        clsUtilData.POSCurrentSessionID = 1
+        clsUtilData.POSCurrentSessionDate = clsUtilData.POSCurrentDate
+        db.GrantPermission("POS_EndDay")
+        Assert.True(Answering(Function() manager.Session_EndCurrentDay(resultText), Press("frmPOSConfirm", "btnYes")), resultText)
+        Assert.Equal(0, db.Query("Select * From OrderingCodeForQROrdering").Rows.Count + db.Query("Select * From RequestReferenceForQROrdering").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub DisplayRequestForQROrderingDetail_GivesTheTableACodeAndListsItAsCurrent()
         db.AddTable(5)
         AddRequest(5, 0)
@@ -176,6 +199,7 @@ Public Class OrderFromWebAPITests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        clsUtilData.POSOrderingFromWebAPIFeature = False
         db.Dispose()
     End Sub
 End Class
