@@ -44,7 +44,9 @@ Namespace POSOrderProcessSQL
         End Function
 
         Public Shared Function KDS_MoveKDSOrderProcessDetailToNewKDSOrderProcessDetailFront(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal moveAmount As Decimal, ByVal saleDate As Date, ByVal isForSplitTransaction As Boolean, ByVal fromSplitName As String, ByVal toSplitName As String) As Integer
-            Throw New NotImplementedException()
+            ' One whole order moved to another bill: its rows go with it, as in KDS_MoveAllKDSOrderProcessDetailToNewKDSOrderProcessDetailFront.
+            Return KDS_MoveAllKDSOrderProcessDetailToNewKDSOrderProcessDetailFront(dbUtil, objCnn, fromTransID, fromTransComID, {fromOrderDetailID}, fromTableID, _
+                                                                                  toTransID, toTransComID, {toOrderDetailID}, toTableID, FrontUtil.clsUtilData.POSShopID, saleDate, True)
         End Function
 
         Public Shared Function KDS_UpdateTransactionReferenceNoAndIsPaidInHeader(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal transactionReferenceNo As String, ByVal isPaid As Integer) As Integer

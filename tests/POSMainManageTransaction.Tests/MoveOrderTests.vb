@@ -15,13 +15,14 @@ Public Class MoveOrderTests
 
     <Fact>
     Public Sub MoveOrderToOtherTable_ByListMovesWholeAndPartOfOrdersToTheOpenBillWithTheReason()
-        ' The shop asks for the reason of a move.
-        db.Execute("Update ProductLevel Set RequiredNoteMoveTableAndOrder = 1")
+        ' The shop asks for the reason of a move and shows orders on a kitchen display (checker system 3).
+        db.Execute("Update ProductLevel Set RequiredNoteMoveTableAndOrder = 1, HasCheckerSystem = 3")
         db.LoadFrontState()
         Dim manager = db.NewManager()
         Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
         AddOrder(fromBill, 1, 1, 3, 50)
         AddOrder(fromBill, 2, 2, 1, 20)
+        db.Execute("Insert Into KDS_OrderProcessDetailFront(TransactionID, ComputerID, OrderDetailID, TableID) Values(@p0, @p1, 2, 1)", fromBill.TransactionID, fromBill.ComputerID)
         Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
         AddOrder(toBill, 1, 2, 2, 20)
         Dim moves As New List(Of Data_OrderAndAmount) From {NewMove(1, 1), NewMove(2, 1)}
@@ -42,6 +43,8 @@ Public Class MoveOrderTests
         Dim history = db.Query("Select FromOrderDetailID, ToOrderDetailID, MoveAmount, MoveReason From HistoryOfMoveOrderDetail Where FromTransactionID = @p0 AND ToTransactionID = @p1 Order By FromOrderDetailID",
                                fromBill.TransactionID, toBill.TransactionID).Rows.Cast(Of DataRow)().Select(Function(r) String.Join(":", r.ItemArray.Select(Function(v) If(TypeOf v Is Decimal, CDec(v).ToString("0.##"), v.ToString()))))
         Assert.Equal({"1:2:1:Guests moved", "2:3:1:Guests moved"}, history.ToArray())
+        ' The wholly moved order's kitchen-display row went with it.
+        Assert.Equal({toBill.TransactionID & ":3:2"}, db.Query("Select Concat(TransactionID, ':', OrderDetailID, ':', TableID) From KDS_OrderProcessDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()))
     End Sub
 
     <Fact>
