@@ -4,12 +4,10 @@ Public Class BillPrintTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
     Private resultText As String = ""
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         ' This computer prints bill details without asking (mode 1); the front end keeps one receipt printer.
         db.Execute("Update ComputerName Set PrintBillDetail = 1")
         db.Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffPassword, StaffRoleID) Values(2, 'S2', 'Manee', 'pw2', 2)")
@@ -34,7 +32,7 @@ Public Class BillPrintTests
         Assert.False(IsDBNull(trans("PrintBillDetailDateTime")))
         Assert.Equal(0, manager.CallForCheckBill_GetNumberOfCallForCheckBill())
         Assert.Equal({"3:1:1:"}, History())
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReceipt.PrintBillDetail") AndAlso l.Contains("TableNo=T5") AndAlso l.Contains("NoPrintBillDetail=1") AndAlso l.Contains("StaffCode=S1"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReceipt.PrintBillDetail") AndAlso l.Contains("TableNo=T5") AndAlso l.Contains("NoPrintBillDetail=1") AndAlso l.Contains("StaffCode=S1"))
         Dim table As New Data_TableDetail
         Assert.True(manager.GetTableCurrentData(table, 5, resultText), resultText)
         Assert.Equal(TableStatus.Unpaid_table, table.TableStatus)
@@ -45,7 +43,7 @@ Public Class BillPrintTests
         db.GrantPermission("POS_CheckBill")
         db.Execute("Insert Into ProgramProperty(PropertyID, PropertyValue) Values(82, 1)")
         db.LoadFrontState()
-        Dim other As Data_TransactionDetail = OpenBill(6)
+        Dim other As Data_TransactionDetail = db.OpenBill(manager, 6)
         db.Execute("Update OrderTransactionFront Set BillDetailReferenceNo = 4 Where TransactionID = @p0", other.TransactionID)
         Dim detail As Data_TransactionDetail = BillWithOrders(5)
 
@@ -60,7 +58,7 @@ Public Class BillPrintTests
     <Fact>
     Public Sub PrintBillDetail_RefusesABillWithoutOrdersOrAComputerThatDoesNotPrintBills()
         db.GrantPermission("POS_CheckBill")
-        Dim detail As Data_TransactionDetail = OpenBill(5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
 
         Assert.False(manager.PrintBillDetail(detail, resultText))
         Assert.Equal("No Order For This Transaction", resultText)
@@ -68,7 +66,7 @@ Public Class BillPrintTests
         AddOrder(detail, 1, 2, 50)
         db.Execute("Update ComputerName Set PrintBillDetail = 0")
         db.LoadFrontState()
-        Assert.False(manager.PrintBillDetail(Refresh(5), resultText))
+        Assert.False(manager.PrintBillDetail(db.Refresh(manager, 5), resultText))
         Assert.Equal("No Print Bill Detail Feature is set", resultText)
 
         Assert.Empty(History())
@@ -113,7 +111,7 @@ Public Class BillPrintTests
 
         Assert.Equal(2, CInt(db.Query("Select NoPrintBillDetail From OrderTransactionFront").Rows(0)(0)))
         Assert.Equal({"3:1:1:", "3:2:1:Customer lost it"}, History())
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReceipt.PrintBillDetail") AndAlso l.Contains("NoPrintBillDetail=2") AndAlso l.Contains("StaffCode=S2"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReceipt.PrintBillDetail") AndAlso l.Contains("NoPrintBillDetail=2") AndAlso l.Contains("StaffCode=S2"))
     End Sub
 
     <Fact>
@@ -143,7 +141,7 @@ Public Class BillPrintTests
 
     <Fact>
     Public Sub PrintBillDetailFromPrintManager_RefusesPrinterMinusOneAnUnknownBillAndABillThatCannotPrint()
-        Dim detail As Data_TransactionDetail = OpenBill(5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
 
         Assert.False(manager.PrintBillDetailFromPrintManager(detail.TransactionID, detail.ComputerID, 1, -1, "", New Integer() {}, resultText))
         Assert.False(manager.PrintBillDetailFromPrintManager(999, detail.ComputerID, 1, "", "", New Integer() {}, resultText))
@@ -158,12 +156,12 @@ Public Class BillPrintTests
 
     <Fact>
     Public Sub GetDisplayTransactionSummaryPriceFullList_ListsEveryPriceLineOfTheBill()
-        Dim detail As Data_TransactionDetail = OpenBill(5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 2, 50)
         AddOrder(detail, 2, 1, 80)
         AddOrder(detail, 3, 1, 30, CInt(OrderStatus.Void))
 
-        Dim lines = manager.GetDisplayTransactionSummaryPriceFullList(Refresh(5))
+        Dim lines = manager.GetDisplayTransactionSummaryPriceFullList(db.Refresh(manager, 5))
 
         Assert.Equal({"Sub Total=180", "Discount=0", "Service Charge=0", "Other Income=0", "Grand Total=180"},
                      lines.Select(Function(l) l.ColumnName & "=" & l.Value.ToString("0")).ToArray())
@@ -179,7 +177,7 @@ Public Class BillPrintTests
         Assert.True(manager.PrintReceiptAfterPayment(paid, payResult, resultText), resultText)
 
         Assert.Equal({"4:2:1:", "4:2:1:"}, History())
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReceipt.PrintTransactionRceipt") AndAlso l.Contains("NoOfCopy=2") AndAlso l.Contains("TableNo=T5") AndAlso
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReceipt.PrintTransactionRceipt") AndAlso l.Contains("NoOfCopy=2") AndAlso l.Contains("TableNo=T5") AndAlso
                                                  l.Contains("szReceiptNo=R0001") AndAlso l.Contains("CopyPrinters=Bar,Office"))
     End Sub
 
@@ -207,7 +205,7 @@ Public Class BillPrintTests
         Assert.True(manager.PrintReceiptAfterPayment(paid, noReceipt, resultText), resultText)
 
         Assert.Empty(History())
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("PrintTransactionRceipt"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("PrintTransactionRceipt"))
     End Sub
 
     <Fact>
@@ -228,7 +226,7 @@ Public Class BillPrintTests
 
         Assert.True(manager.FullTaxInvoice(resultText), resultText)
 
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
     End Sub
 
     <Fact>
@@ -237,7 +235,7 @@ Public Class BillPrintTests
         db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
 
         Assert.True(Answering(Function() manager.FullTaxInvoice(resultText), Press("frmPOSAuthorize", "btnCancel")))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
 
         Assert.True(Answering(Function() manager.FullTaxInvoice(resultText),
                               Answer("frmPOSAuthorize", Sub(f)
@@ -246,25 +244,11 @@ Public Class BillPrintTests
                                                             Control(Of Button)(f, "btnOK").PerformClick()
                                                         End Sub)), resultText)
 
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSFullTaxModule.FullTaxInvoice"))
         Assert.Equal(FrontDatabase.StaffID, clsUtilData.POSStaffData.iStaffID)
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
-
-    Private Function OpenBill(ByVal tableID As Integer) As Data_TransactionDetail
-        db.AddTable(tableID)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Return Refresh(tableID)
-    End Function
-
-    Private Function Refresh(ByVal tableID As Integer) As Data_TransactionDetail
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(tableID, detail, resultText), resultText)
-        Return detail
-    End Function
 
     Private Sub AddOrder(ByVal detail As Data_TransactionDetail, ByVal orderID As Integer, ByVal amount As Decimal, ByVal price As Decimal,
                          Optional ByVal statusID As Integer = OrderStatus.SendToKitchen)
@@ -275,10 +259,10 @@ Public Class BillPrintTests
 
     ''' <summary>A bill on the table with two lines sent to the kitchen: 2 x 50 and 1 x 80.</summary>
     Private Function BillWithOrders(ByVal tableID As Integer) As Data_TransactionDetail
-        Dim detail As Data_TransactionDetail = OpenBill(tableID)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, tableID)
         AddOrder(detail, 1, 2, 50)
         AddOrder(detail, 2, 1, 80)
-        Return Refresh(tableID)
+        Return db.Refresh(manager, tableID)
     End Function
 
     ''' <summary>What payment leaves: the bill paid by staff 2 (status 2, receipt 1) and its table paid but not cleared (status 3).</summary>
@@ -287,7 +271,7 @@ Public Class BillPrintTests
         db.Execute("Update OrderTransactionFront Set TransactionStatusID = 2, PaidStaffID = 2, PaidTime = Now(), ReceiptID = 1, ReceiptPayPrice = 180 " &
                    "Where TransactionID = @p0", detail.TransactionID)
         db.Execute("Update TableNo Set Status = 3 Where TableID = @p0", tableID)
-        detail = Refresh(tableID)
+        detail = db.Refresh(manager, tableID)
         detail.IsPaymentComplete = True
         Return detail
     End Function
@@ -305,14 +289,10 @@ Public Class BillPrintTests
             .Select(Function(r) String.Join(":", r.ItemArray)).ToArray()
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSReceiptPrinter = Nothing
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

@@ -3,11 +3,9 @@ Public Class CommentAndKitchenTests
     Implements IDisposable
 
     Private ReadOnly db As New FrontDatabase()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         ' Fried rice (F01) with two fixed comments of department 10; a drink comment in department 11;
         ' a bill comment (product set 16) in department 20.
         db.Execute("Insert Into ProductDept(ProductDeptID, ProductDeptCode, ProductDeptName, ProductGroupID) Values(10, 'D10', 'Food', 1), (11, 'D11', 'Drink', 1), (20, 'D20', 'Bill', 2)")
@@ -76,9 +74,9 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub AddCommentToOrder_AddsACommentLineAndTheNote()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 2, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.AddCommentToOrder(1, {NewComment(101, "No chili", 14)}.ToList(), "Extra hot", detail, resultText), resultText)
@@ -96,9 +94,9 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub AddCommentToOrder_RefusesAnOrderNotInTheBill()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(manager.AddCommentToOrder(9, {NewComment(101, "No chili", 14)}.ToList(), "", detail, resultText))
@@ -113,9 +111,9 @@ Public Class CommentAndKitchenTests
         db.Execute("Update ComputerName Set PrintToKitchen = 1")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, CInt(OrderStatus.SendToKitchen))
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(manager.AddCommentToOrder(1, {NewComment(101, "No chili", 14)}.ToList(), "", detail, resultText))
@@ -127,9 +125,9 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub AddCommentToOrder_RefusesAFlexibleLine()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2, CInt(ProductSetType.FlexibleProduct))
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(manager.AddCommentToOrder(1, {NewComment(101, "No chili", 14)}.ToList(), "", detail, resultText))
@@ -140,11 +138,11 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub AddCommentToOrder_OnACommentLineGoesToItsOrder()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
         AddOrder(detail, 2, 101, 1, 0, 2, 14)
         LinkComment(detail, 2, 1, 101)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.AddCommentToOrder(2, {NewComment(102, "Add egg", 15, 10)}.ToList(), "", detail, resultText), resultText)
@@ -156,7 +154,7 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub AddTransactionComment_AddsABillCommentLine()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.AddTransactionComment({NewComment(201, "Pack separately", 16)}.ToList(), detail, resultText), resultText)
@@ -171,7 +169,7 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub ListCurrentOrderComment_ListsTheCommentsOfTheOrderLeftOnIt()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 2, 50, 2)
         AddOrder(detail, 2, 101, 2, 0, 2, 14)
         LinkComment(detail, 2, 1, 101)
@@ -191,7 +189,7 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub ListCurrentTransactionComment_ListsTheBillComments()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
         AddOrder(detail, 2, 201, 1, 0, 2, 16)
         LinkComment(detail, 2, 0, 201)
@@ -209,11 +207,11 @@ Public Class CommentAndKitchenTests
         db.Execute("Update ComputerName Set PrintToKitchen = 1")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, CInt(OrderStatus.SendToKitchen))
         AddOrder(detail, 2, 1, 2, 50, 2)
         AddOrder(detail, 3, 101, 2, 0, 2, 14)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.SubmitOrderToKitchen(detail, resultText), resultText)
@@ -224,21 +222,21 @@ Public Class CommentAndKitchenTests
                                                      Assert.False(IsDBNull(r("SubmitOrderDateTime")))
                                                  End Sub)
         Assert.All(detail.OrderList, Sub(o) Assert.Equal(1, o.iOrderStatus))
-        Assert.Contains(LogLines(), Function(l) l.Contains("SubmitAndPrintProduct") AndAlso l.Contains("OrderDetailIDs=2,3"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("SubmitAndPrintProduct") AndAlso l.Contains("OrderDetailIDs=2,3"))
     End Sub
 
     <Fact>
     Public Sub SubmitOrderToKitchen_SendsNothingWhenThisComputerDoesNotPrintToTheKitchen()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.SubmitOrderToKitchen(detail, resultText))
 
         Assert.Equal(2, CInt(db.Query("Select OrderStatusID From OrderDetailFront").Rows(0)(0)))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("SubmitAndPrintProduct"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("SubmitAndPrintProduct"))
     End Sub
 
     <Fact>
@@ -248,9 +246,9 @@ Public Class CommentAndKitchenTests
         db.Execute("Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, IsEndDay) Values(CurDate(), @p0, 1)", FrontDatabase.ShopID)
         clsUtilData.POSCurrentSessionDate = clsUtilData.POSCurrentDate
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(manager.SubmitOrderToKitchen(detail, resultText))
@@ -264,16 +262,16 @@ Public Class CommentAndKitchenTests
         db.Execute("Update ComputerName Set PrintToKitchen = 1")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.ConfirmOrder(detail, resultText), Press("frmPOSConfirm", "btnYes")), resultText)
 
         Assert.Equal(1, CInt(db.Query("Select OrderStatusID From OrderDetailFront").Rows(0)(0)))
         Assert.Equal(1, detail.OrderList(0).iOrderStatus)
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("SubmitAndPrintProduct"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("SubmitAndPrintProduct"))
     End Sub
 
     <Fact>
@@ -281,9 +279,9 @@ Public Class CommentAndKitchenTests
         db.Execute("Update ComputerName Set PrintToKitchen = 1")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(Answering(Function() manager.ConfirmOrder(detail, resultText), Press("frmPOSConfirm", "btnNo")))
@@ -294,16 +292,16 @@ Public Class CommentAndKitchenTests
     <Fact>
     Public Sub ReprintOrder_PrintsTheSentOrdersAgain()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, CInt(OrderStatus.SendToKitchen))
         AddOrder(detail, 2, 1, 1, 50, 2)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(manager.ReprintOrder(detail, resultText))
 
         Assert.Equal("", resultText)
-        Assert.Contains(LogLines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("OrderDetailIDs=1,") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("OrderDetailIDs=1,") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
     End Sub
 
     <Fact>
@@ -313,13 +311,13 @@ Public Class CommentAndKitchenTests
         db.Execute("Update ComputerName Set RePrintOrderOption = 2")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 1, 50, CInt(OrderStatus.SendToKitchen))
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = "x"
 
         Assert.False(Answering(Function() manager.ReprintOrder(detail, resultText), Press("frmPOSAuthorize", "btnCancel")))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("ReprintOrder"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("ReprintOrder"))
 
         Assert.True(Answering(Function() manager.ReprintOrder(detail, resultText),
                               Answer("frmPOSAuthorize", Sub(f)
@@ -327,15 +325,15 @@ Public Class CommentAndKitchenTests
                                                             Control(Of TextBox)(f, "txtPassword").Text = "pw"
                                                             Control(Of Button)(f, "btnOK").PerformClick()
                                                         End Sub)))
-        Assert.Contains(LogLines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("ReprintOrder") AndAlso l.Contains("AuthorizeStaffID=" & FrontDatabase.StaffID))
     End Sub
 
     <Fact>
     Public Sub ReturnProduct_WritesTheReturnedAmountAsANegativeLine()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 3, 50, CInt(OrderStatus.SendToKitchen))
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.ReturnProduct(detail, resultText),
@@ -360,22 +358,6 @@ Public Class CommentAndKitchenTests
                    productID, code, name, deptID, productSet, commRate)
     End Sub
 
-    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
-        db.AddTable(tableID)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Return Refresh(manager, tableID)
-    End Function
-
-    Private Function Refresh(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
-        Dim detail As New Data_TransactionDetail
-        Dim resultText As String = ""
-        Assert.True(manager.RefreshTransactionDetail(tableID, detail, resultText), resultText)
-        Return detail
-    End Function
-
     Private Sub AddOrder(ByVal detail As Data_TransactionDetail, ByVal orderID As Integer, ByVal productID As Integer, ByVal amount As Decimal,
                          ByVal price As Decimal, ByVal orderStatus As Integer, Optional ByVal productSetType As Integer = 0)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, ProductSetType, SaleMode, OrderTableID) " &
@@ -392,14 +374,10 @@ Public Class CommentAndKitchenTests
         Return Data_CommentForOrder.NewCommentForOrderProduct(productID, name, 0, price, setType, 1, 2, 0)
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSCurrentSessionDate = Nothing
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

@@ -3,23 +3,18 @@ Public Class CounterServiceTests
     Implements IDisposable
 
     Private ReadOnly db As New FrontDatabase()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
-    End Sub
+    Private ReadOnly standInLog As New StandInLogFile()
 
     <Fact>
     Public Sub PTT_Loyalty_CallsTheLoyaltySystemOnlyWhenTheFeatureIsOn()
         Dim manager = db.NewManager()
         manager.PTT_Loyalty_ManageLoyalty()
-        Assert.Empty(LogLines())
+        Assert.Empty(standInLog.Lines())
 
         clsUtilData.POSPTTProperty.HasLoyaltyFeature = True
         manager.PTT_Loyalty_ManageLoyalty()
         manager.PTT_Loyalty_ReSendUnSuccessDataToLoyaltySystem()
-        Dim lines = LogLines()
+        Dim lines = standInLog.Lines()
         Assert.Equal(2, lines.Length)
         Assert.Contains("PTTLoyalty_ManagePTTLoyalty", lines(0))
         Assert.Contains("PTTLoyalty_RunReSendUnSuccessDataToLoyaltyProcess", lines(1))
@@ -42,7 +37,7 @@ Public Class CounterServiceTests
                                           End Sub))
 
         Assert.Equal("กรุณาใส่หมายเลข Invoice No. ก่อน", message)
-        Assert.Empty(LogLines())
+        Assert.Empty(standInLog.Lines())
     End Sub
 
     <Fact>
@@ -99,13 +94,9 @@ Public Class CounterServiceTests
         Assert.Equal(0L, CLng(db.Query("Select Count(*) From OrderTransactionFront").Rows(0)(0)))
     End Sub
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
-        If File.Exists(logPath) Then File.Delete(logPath)
+        standInLog.Dispose()
         db.Dispose()
     End Sub
 End Class

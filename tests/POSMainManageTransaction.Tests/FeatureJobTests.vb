@@ -4,12 +4,10 @@ Public Class FeatureJobTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
     Private resultText As String = ""
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         db.Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffPassword, StaffRoleID) Values(2, 'S2', 'Manee', 'pw2', 2)")
         manager = db.NewManager()
     End Sub
@@ -20,7 +18,7 @@ Public Class FeatureJobTests
         db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
 
         Answering(Sub() manager.ManualOpenCashDrawer(), Press("frmPOSAuthorize", "btnCancel"))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("OpenCashDrawer"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("OpenCashDrawer"))
         Assert.Equal(0, db.Query("Select * From FeatureOnComputerHistory").Rows.Count)
 
         Answering(Sub() manager.ManualOpenCashDrawer(),
@@ -30,7 +28,7 @@ Public Class FeatureJobTests
                                                 Control(Of TextBox)(f, "txtReason").Text = "change"
                                                 Control(Of Button)(f, "btnOK").PerformClick()
                                             End Sub))
-        Assert.Contains(LogLines(), Function(l) l.Contains("clsUtilData.OpenCashDrawer"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("clsUtilData.OpenCashDrawer"))
         Dim row As DataRow = db.Query("Select ShopID, TableID, StaffID, ComputerID, FrontFunctionID, ReasonText From FeatureOnComputerHistory").Rows.Cast(Of DataRow)().Single()
         Assert.Equal("1:0:2:1:19:change", String.Join(":", row.ItemArray))
     End Sub
@@ -42,7 +40,7 @@ Public Class FeatureJobTests
         Assert.NotNull(clsUtilData.POSReceiptPrinter)
         Assert.True(manager.PrintCouponBarCode(New List(Of String) From {"Head"}, "C001", New List(Of String), resultText), resultText)
         Assert.True(manager.PrintActivateMemberPINCode(New CRMActivateMember_Data, resultText), resultText)
-        Dim lines As String() = LogLines()
+        Dim lines As String() = standInLog.Lines()
         Assert.Contains(lines, Function(l) l.Contains("PrintDataListToReceiptPrinter") AndAlso l.Contains("Printer=P1"))
         Assert.Contains(lines, Function(l) l.Contains("PrintCouponBarCodeToPrinter") AndAlso l.Contains("CouponNo=C001"))
         Assert.Contains(lines, Function(l) l.Contains("PrintCRMActivateMemberPrinter"))
@@ -156,14 +154,10 @@ Public Class FeatureJobTests
         Return New Data_TransactionDetail With {.TransactionID = 1, .ComputerID = 1, .NoCustomer = 1, .BeginTime = beginTime}
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSReceiptPrinter = Nothing
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

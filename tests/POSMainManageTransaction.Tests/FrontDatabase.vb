@@ -62,6 +62,24 @@ Public Class FrontDatabase
         Execute("Update Staffs Set StaffRoleID = 1 Where StaffID = @p0", StaffID)
     End Sub
 
+    ''' <summary>Opens a bill for 2 guests on the new table tableID through the public class, read back.</summary>
+    Public Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
+        AddTable(tableID)
+        Dim transID, comID As Integer
+        Dim status As TableStatus
+        Dim resultText As String = ""
+        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Return Refresh(manager, tableID)
+    End Function
+
+    ''' <summary>The bill on the table, as RefreshTransactionDetail reads it.</summary>
+    Public Function Refresh(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
+        Dim detail As New Data_TransactionDetail
+        Dim resultText As String = ""
+        Assert.True(manager.RefreshTransactionDetail(tableID, detail, resultText), resultText)
+        Return detail
+    End Function
+
     Public Sub AddTable(ByVal tableID As Integer, Optional ByVal deleted As Integer = 0)
         Execute("Insert Into TableNo(TableID, TableName, ZoneID, Capacity, Deleted) Values(@p0, @p1, 1, 4, @p2)", tableID, "T" & tableID, deleted)
     End Sub
@@ -92,5 +110,27 @@ Public Class FrontDatabase
         clsUtilData.POSExportToOtherSystem = Nothing
         clsUtilData.POSPTTProperty = Nothing
         Conn.Dispose()
+    End Sub
+End Class
+
+''' <summary>Points the stand-ins' log (POS_STANDIN_LOG) at a new temporary file for one test class instance, and back after.</summary>
+Public Class StandInLogFile
+    Implements IDisposable
+
+    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
+    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
+    End Sub
+
+    ''' <summary>The lines the stand-ins have written so far.</summary>
+    Public Function Lines() As String()
+        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        If File.Exists(logPath) Then File.Delete(logPath)
     End Sub
 End Class

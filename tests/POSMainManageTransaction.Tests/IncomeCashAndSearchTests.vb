@@ -3,11 +3,9 @@ Public Class IncomeCashAndSearchTests
     Implements IDisposable
 
     Private ReadOnly db As New FrontDatabase()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductDeptID, ProductActivate, Deleted) " &
                    "Values(1, 'F01', 'Fried rice', 1, 1, 0), (2, 'F02', 'Fried noodle', 1, 1, 0), (3, 'S01', 'Soup', 1, 1, 0)")
     End Sub
@@ -17,7 +15,7 @@ Public Class IncomeCashAndSearchTests
     <Fact>
     Public Sub OtherIncome_AddEditOtherIncome_SavesNewAndChangedIncomesOfTheBill()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim hasUpdate As Boolean
         Dim resultText As String = "x"
 
@@ -52,7 +50,7 @@ Public Class IncomeCashAndSearchTests
         db.Execute("Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, IsEndDay) Values(CurDate(), @p0, 1)", FrontDatabase.ShopID)
         clsUtilData.POSCurrentSessionDate = clsUtilData.POSCurrentDate
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim hasUpdate As Boolean
         Dim resultText As String = ""
 
@@ -151,13 +149,13 @@ Public Class IncomeCashAndSearchTests
     <Fact>
     Public Sub ViewOrderDetail_ByTable_ShowsTheBillOnTheTable()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(manager.ViewOrderDetail(5, resultText), resultText)
 
         Assert.Equal("", resultText)
-        Assert.Contains(LogLines(), Function(l) l.Contains("DisplayCurrentOrderDetail") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("TableName=T5"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("DisplayCurrentOrderDetail") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("TableName=T5"))
     End Sub
 
     <Fact>
@@ -170,43 +168,43 @@ Public Class IncomeCashAndSearchTests
 
         Assert.StartsWith("ไม่พบรายการของโต๊ะที่เลือก", resultText)
         Assert.Equal(0, CInt(db.Query("Select Status From TableNo Where TableID = 6").Rows(0)(0)))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("DisplayCurrentOrderDetail"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("DisplayCurrentOrderDetail"))
     End Sub
 
     <Fact>
     Public Sub ViewOrderDetail_ByTransaction_ShowsTheBillOrTheClosedBillsForMinusOne()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
 
         Assert.True(manager.ViewOrderDetail(detail.TransactionID, detail.ComputerID, ""))
         Assert.True(manager.ViewOrderDetail(-1, 0, ""))
 
-        Assert.Contains(LogLines(), Function(l) l.Contains("DisplayCurrentOrderDetail") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("ComputerID=" & detail.ComputerID))
-        Assert.Contains(LogLines(), Function(l) l.Contains("DisplayOrderDetailForCompleteTransaction"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("DisplayCurrentOrderDetail") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("ComputerID=" & detail.ComputerID))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("DisplayOrderDetailForCompleteTransaction"))
     End Sub
 
     <Fact>
     Public Sub PrintTransactionReferenceNo_PrintsOneCopy()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(manager.PrintTransactionReferenceNo(detail.TransactionID, detail.ComputerID, resultText))
 
         Assert.Equal("", resultText)
-        Assert.Contains(LogLines(), Function(l) l.Contains("PrintTransactionReferenceNo") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("NoOfPrint=1"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("PrintTransactionReferenceNo") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("NoOfPrint=1"))
     End Sub
 
     <Fact>
     Public Sub DisplayOrder_CurrentTransactionDetail_ShowsTheBillWithItsTableName()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(manager.DisplayOrder_CurrentTransactionDetail(detail, resultText))
 
         Assert.Equal("", resultText)
-        Assert.Contains(LogLines(), Function(l) l.Contains("DisplayCurrentOrderDetail") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("TableName=T5"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("DisplayCurrentOrderDetail") AndAlso l.Contains("TransactionID=" & detail.TransactionID) AndAlso l.Contains("TableName=T5"))
     End Sub
 
     <Fact>
@@ -214,9 +212,9 @@ Public Class IncomeCashAndSearchTests
         db.Execute("Update ComputerName Set PrintBillDetail = 3")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 2, 50)
-        detail = Refresh(manager, 5)
+        detail = db.Refresh(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(manager.DisplayOrder_CurrentOrderSummary(detail, resultText))
@@ -227,7 +225,7 @@ Public Class IncomeCashAndSearchTests
     <Fact>
     Public Sub DisplayOrder_CurrentOrderSummary_RefusesAnEmptyBillOnlyWithPrintBillDetail3()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(manager.DisplayOrder_CurrentOrderSummary(detail, resultText))
@@ -243,7 +241,7 @@ Public Class IncomeCashAndSearchTests
     <Fact>
     Public Sub SearchOrder_CurrentOrderDetailByCode_FindsTheOrdersOfTheMatchingProducts()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 2, 50)
         AddOrder(detail, 2, 3, 1, 40)
         AddOrder(detail, 3, 2, 1, 60)
@@ -277,7 +275,7 @@ Public Class IncomeCashAndSearchTests
     <Fact>
     Public Sub SearchOrder_ByOrderBookRecord_FindsTheOrdersOfTheBookAndNumber()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         AddOrder(detail, 1, 1, 2, 50)
         AddOrder(detail, 2, 0, 1, 10, "Fried egg")
         AddOrder(detail, 3, 3, 1, 40)
@@ -349,22 +347,6 @@ Public Class IncomeCashAndSearchTests
 
     '---- helpers ----------------------------------------------------------------------------
 
-    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
-        db.AddTable(tableID)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Return Refresh(manager, tableID)
-    End Function
-
-    Private Function Refresh(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
-        Dim detail As New Data_TransactionDetail
-        Dim resultText As String = ""
-        Assert.True(manager.RefreshTransactionDetail(tableID, detail, resultText), resultText)
-        Return detail
-    End Function
-
     ''' <summary>An order sent to the kitchen by the test staff on this computer; product 0 with otherFoodName is an open item.</summary>
     Private Sub AddOrder(ByVal detail As Data_TransactionDetail, ByVal orderID As Integer, ByVal productID As Integer, ByVal amount As Decimal,
                          ByVal price As Decimal, Optional ByVal otherFoodName As String = Nothing, Optional ByVal status As Integer = 1)
@@ -388,17 +370,13 @@ Public Class IncomeCashAndSearchTests
                                       End Sub)
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSHasCashOutFeature = False
         clsUtilData.POSHasShopExpenseFeature = False
         clsUtilData.POSCurrentSessionID = 0
         clsUtilData.POSCurrentSessionDate = Nothing
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

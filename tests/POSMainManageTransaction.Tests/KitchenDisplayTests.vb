@@ -79,7 +79,7 @@ Public Class KitchenDisplayTests
     <Fact>
     Public Sub KDS_SubmitAndPayTransactionWithPrepaid_KeepsTheMemberAndPaysNothingOnAnEmptyBill()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
 
         Assert.False(manager.KDS_SubmitAndPayTransactionWithPrepaid(7, False, 0D, 0D, detail, resultText))
@@ -94,7 +94,7 @@ Public Class KitchenDisplayTests
     <Fact>
     Public Sub KDS_SubmitAndHoldTransaction_HoldsTheBill()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.KDS_SubmitAndHoldTransaction(detail, False, resultText), resultText)
@@ -275,23 +275,12 @@ Public Class KitchenDisplayTests
         Return dt
     End Function
 
-    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction) As Data_TransactionDetail
-        db.AddTable(5)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(transID, comID, detail, resultText), resultText)
-        Return detail
-    End Function
-
     ''' <summary>Member 7 with the given prepaid balance, and an open bill on table 5 with 2 x 25 of fried rice, read back.</summary>
     Private Function PrepaidBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal balance As Decimal) As Data_TransactionDetail
         db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName) Values(7, 'M07', 'Ann', 'Lee')")
         db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, @p0)", balance)
         db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsPrepaid) Values(1, 'Cash', 0), (3, 'Prepaid', 1)")
-        Dim detail As Data_TransactionDetail = OpenBill(manager)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
                    "Values(1, @p0, @p1, 1, 2, 25, 25, 1, 1)", detail.TransactionID, detail.ComputerID)
         Dim resultText As String = ""

@@ -4,11 +4,9 @@ Public Class MemberAndDiscountTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         db.Execute("Insert Into Members(MemberID, MemberCode, MemberFirstName, MemberLastName, MemberGroupID) Values(7, 'M007', 'Ann', 'Lee', 3)")
     End Sub
 
@@ -23,7 +21,7 @@ Public Class MemberAndDiscountTests
     <Fact>
     Public Sub Member_SetMemberToTransaction_WritesTheMemberAndItsPromotionPriceGroup()
         db.Execute("Insert Into MemberGroupPromotion(MemberGroupID, FromDate, ToDate, PriceGroupID) Values(3, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day, 4)")
-        Dim detail = OpenBill()
+        Dim detail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.Member_SetMemberToTransaction(7, detail, resultText), resultText)
@@ -51,7 +49,7 @@ Public Class MemberAndDiscountTests
 
     <Fact>
     Public Sub Discount_Dialogs_OpenWithTheBill()
-        Dim detail = OpenBill()
+        Dim detail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(manager.Discount_Member(detail, resultText), resultText)
@@ -63,7 +61,7 @@ Public Class MemberAndDiscountTests
         Assert.True(manager.Discount_Fast(detail, resultText), resultText)
         Assert.True(manager.Discount_ManageDiscountDialog(detail, resultText), resultText)
 
-        Dim log = File.ReadAllText(logPath)
+        Dim log = String.Join(vbLf, standInLog.Lines())
         Assert.Equal(6, System.Text.RegularExpressions.Regex.Matches(log, "POSManageOrderModule.DiscountDialog").Count)
         Assert.Contains("DiscountType=Member_Discount", log)
         Assert.Contains("POSManageOrderModule.FastDiscountDialog", log)
@@ -94,7 +92,7 @@ Public Class MemberAndDiscountTests
         clsUtilData.POSCRMFeature = True
         db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
         db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
-        Dim bill As Data_TransactionDetail = OpenBill()
+        Dim bill As Data_TransactionDetail = db.OpenBill(manager, 5)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) Values(1, @p0, @p1, 0, 1, 80, 80, 1, 1)", bill.TransactionID, bill.ComputerID)
         db.Execute("Update OrderTransactionFront Set HasOrder = 1")
         Dim resultText As String = ""
@@ -156,21 +154,9 @@ Public Class MemberAndDiscountTests
         Assert.Equal("250.50", shown)
     End Sub
 
-    Private Function OpenBill() As Data_TransactionDetail
-        db.AddTable(5)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
-        Return detail
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSCRMFeature = False
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

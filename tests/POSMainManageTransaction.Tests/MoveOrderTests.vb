@@ -3,11 +3,9 @@ Public Class MoveOrderTests
     Implements IDisposable
 
     Private ReadOnly db As New FrontDatabase()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         db.GrantPermission("MoveOrderBetweenTable", 206)
         db.Execute("Insert Into ProductDept(ProductDeptID, ProductDeptCode, ProductDeptName, ProductGroupID) Values(10, 'D10', 'Food', 1)")
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductDeptID, ProductSet, ProductActivate, Deleted) Values(1, 'F01', 'Fried rice', 10, 0, 1, 0), (2, 'B01', 'Iced tea', 10, 0, 1, 0)")
@@ -19,11 +17,11 @@ Public Class MoveOrderTests
         db.Execute("Update ProductLevel Set RequiredNoteMoveTableAndOrder = 1, HasCheckerSystem = 3")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
         AddOrder(fromBill, 1, 1, 3, 50)
         AddOrder(fromBill, 2, 2, 1, 20)
         db.Execute("Insert Into KDS_OrderProcessDetailFront(TransactionID, ComputerID, OrderDetailID, TableID) Values(@p0, @p1, 2, 1)", fromBill.TransactionID, fromBill.ComputerID)
-        Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
+        Dim toBill As Data_TransactionDetail = db.OpenBill(manager, 2)
         AddOrder(toBill, 1, 2, 2, 20)
         Dim moves As New List(Of Data_OrderAndAmount) From {NewMove(1, 1), NewMove(2, 1)}
         Dim afterMove As New Data_TableDetail
@@ -50,7 +48,7 @@ Public Class MoveOrderTests
     <Fact>
     Public Sub MoveOrderToOtherTable_ByListMovingEveryOrderMovesTheBill()
         Dim manager = db.NewManager()
-        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
         AddOrder(fromBill, 1, 1, 3, 50)
         db.AddTable(2)
         Dim afterMove As New Data_TableDetail
@@ -66,7 +64,7 @@ Public Class MoveOrderTests
     <Fact>
     Public Sub MoveOrderToOtherTable_DialogMovesAPickedAmountToAnEmptyTable()
         Dim manager = db.NewManager()
-        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
         AddOrder(fromBill, 1, 1, 3, 50)
         AddOrder(fromBill, 2, 2, 1, 20)
         db.AddTable(2)
@@ -89,10 +87,10 @@ Public Class MoveOrderTests
     <Fact>
     Public Sub MoveOrderToOtherTable_DialogMovesNoMoreThanTheOrderedAmount()
         Dim manager = db.NewManager()
-        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
         AddOrder(fromBill, 1, 1, 3, 50)
         AddOrder(fromBill, 2, 2, 1, 20)
-        Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
+        Dim toBill As Data_TransactionDetail = db.OpenBill(manager, 2)
         AddOrder(toBill, 1, 2, 2, 20)
         Dim afterMove As New Data_TableDetail
         Dim resultText As String = ""
@@ -106,9 +104,9 @@ Public Class MoveOrderTests
     <Fact>
     Public Sub MoveOrderToOtherTable_RefusesATableInUseOnAnotherComputer()
         Dim manager = db.NewManager()
-        Dim fromBill As Data_TransactionDetail = OpenBill(manager, 1)
+        Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
         AddOrder(fromBill, 1, 1, 3, 50)
-        Dim toBill As Data_TransactionDetail = OpenBill(manager, 2)
+        Dim toBill As Data_TransactionDetail = db.OpenBill(manager, 2)
         AddOrder(toBill, 1, 2, 2, 20)
         db.Execute("Update TableNo Set CurrentAccessComputer = @p0 Where TableID = 2", FrontDatabase.ComputerID + 1)
         Dim afterMove As New Data_TableDetail
@@ -122,15 +120,6 @@ Public Class MoveOrderTests
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
-
-    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
-        db.AddTable(tableID)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Return New Data_TransactionDetail With {.TransactionID = transID, .ComputerID = comID, .TableID = tableID}
-    End Function
 
     Private Sub AddOrder(ByVal bill As Data_TransactionDetail, ByVal orderID As Integer, ByVal productID As Integer, ByVal amount As Decimal, ByVal price As Decimal)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, ProductSetType, SaleMode, OrderTableID) " &
@@ -186,8 +175,7 @@ Public Class MoveOrderTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
-        If File.Exists(logPath) Then File.Delete(logPath)
+        standInLog.Dispose()
         db.Dispose()
     End Sub
 End Class

@@ -180,19 +180,14 @@ Public Class OrderDeleteAndChangeTests
     ''' and returns it as the front end reads it.
     ''' </summary>
     Private Function OpenBillOnTable5(ParamArray orders()() As Decimal) As Data_TransactionDetail
-        db.AddTable(5)
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
-        Dim comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Dim opened As Data_TransactionDetail = db.OpenBill(manager, 5)
+        transID = opened.TransactionID
         For Each o In orders
             db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
-                       "Values(@p0, @p1, @p2, 10, @p3, @p4, @p4, @p5, 1)", CInt(o(0)), transID, comID, o(1), o(2), CInt(o(3)))
+                       "Values(@p0, @p1, @p2, 10, @p3, @p4, @p4, @p5, 1)", CInt(o(0)), transID, opened.ComputerID, o(1), o(2), CInt(o(3)))
         Next
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
-        Return detail
+        Return db.Refresh(manager, 5)
     End Function
 
     Private Function Orders() As DataTable

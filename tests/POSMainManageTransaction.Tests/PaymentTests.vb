@@ -140,18 +140,13 @@ Public Class PaymentTests
 
     ''' <summary>A bill for 2 guests on table 5 with two orders of product 10 sent to the kitchen (2 x 25 and 1 x 30), read as the front end reads it.</summary>
     Private Function BillOfTable5(Optional ByVal withOrders As Boolean = True) As Data_TransactionDetail
-        db.AddTable(5)
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Dim opened As Data_TransactionDetail = db.OpenBill(manager, 5)
         If withOrders Then
             db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
-                       "Values(1, @p0, @p1, 10, 2, 25, 25, 1, 1), (2, @p0, @p1, 10, 1, 30, 30, 1, 1)", transID, comID)
+                       "Values(1, @p0, @p1, 10, 2, 25, 25, 1, 1), (2, @p0, @p1, 10, 1, 30, 30, 1, 1)", opened.TransactionID, opened.ComputerID)
         End If
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
-        Return detail
+        Return db.Refresh(manager, 5)
     End Function
 
     Private Function Bill() As DataRow

@@ -4,13 +4,11 @@ Public Class QueueCustomerTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
     Private resultText As String = ""
     Private detail As New Data_TransactionDetail
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         AddProduct(10, "Fried rice", 45)
         AddProduct(11, "Iced tea", 20)
         AddQueue(7, "Malee", 3)
@@ -79,7 +77,7 @@ Public Class QueueCustomerTests
     Public Sub QueueCustomer_PrintQueueReceipt_PrintsTheTicket()
         Assert.True(manager.QueueCustomer_PrintQueueReceipt(7, FrontDatabase.ShopID, resultText), resultText)
 
-        Assert.Contains(LogLines(), Function(l) l.Contains("PrintQueueCustomerRceipt") AndAlso l.Contains("QueueID=7"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("PrintQueueCustomerRceipt") AndAlso l.Contains("QueueID=7"))
     End Sub
 
     <Fact>
@@ -235,13 +233,9 @@ Public Class QueueCustomerTests
         Return New Integer() {CInt(row(0)), CInt(row(1))}
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         db.Dispose()
-        If File.Exists(logPath) Then File.Delete(logPath)
     End Sub
 End Class

@@ -3,12 +3,7 @@ Public Class ReportAndExportTests
     Implements IDisposable
 
     Private ReadOnly db As New FrontDatabase()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
-    End Sub
+    Private ReadOnly standInLog As New StandInLogFile()
 
     <Fact>
     Public Sub ExportFile_ExportSaleToTextFile_OffersUsageStockAndSaleInTheDialog()
@@ -26,8 +21,8 @@ Public Class ReportAndExportTests
                                                 End Sub))
 
         Assert.True(shown)
-        Assert.Contains(LogLines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("PMSComanche_ManualExportUsageStock"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("PMSComanche_ManualExportUsageStock"))
     End Sub
 
     <Fact>
@@ -37,7 +32,7 @@ Public Class ReportAndExportTests
         Assert.False(manager.ExportFile_HasDisplayExportSaleToTextFileButton())
         manager.ExportFile_ExportSaleToTextFile()
 
-        Assert.Empty(LogLines())
+        Assert.Empty(standInLog.Lines())
     End Sub
 
     <Fact>
@@ -48,7 +43,7 @@ Public Class ReportAndExportTests
         Assert.True(manager.ExportFile_HasDisplayExportSaleToTextFileButton())
         manager.ExportFile_ExportSaleToTextFile()
 
-        Assert.Contains(LogLines(), Function(l) l.Contains("AOT_SetConfigSetting"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("AOT_SetConfigSetting"))
     End Sub
 
     <Fact>
@@ -56,12 +51,12 @@ Public Class ReportAndExportTests
         Dim manager As POSMainManageTransaction = db.NewManager()
         Assert.False(manager.Airport_HasExportSaleDataFeature())
         manager.Airport_ExportSaleDataToTextFile()
-        Assert.Empty(LogLines())
+        Assert.Empty(standInLog.Lines())
 
         UseAirport()
         Assert.True(manager.Airport_HasExportSaleDataFeature())
         manager.Airport_ExportSaleDataToTextFile()
-        Assert.Contains(LogLines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("Airport_ExportSaleDataToTextFile"))
     End Sub
 
     <Fact>
@@ -72,7 +67,7 @@ Public Class ReportAndExportTests
         Assert.True(manager.AOT_LogOutToAOTSystem())
         manager.AOT_SetShopAndComputerConfig()
 
-        Assert.Equal({"AOT_SendLogIn", "AOT_SendLogOut", "AOT_SetConfigSetting"}, LogLines().Select(Function(l) l.Split(ControlChars.Tab)(1).Split("."c).Last()).ToArray())
+        Assert.Equal({"AOT_SendLogIn", "AOT_SendLogOut", "AOT_SetConfigSetting"}, standInLog.Lines().Select(Function(l) l.Split(ControlChars.Tab)(1).Split("."c).Last()).ToArray())
     End Sub
 
     <Fact>
@@ -89,7 +84,7 @@ Public Class ReportAndExportTests
             c()
         Next
 
-        Dim lines As String() = LogLines()
+        Dim lines As String() = standInLog.Lines()
         Assert.Equal(calls.Count, lines.Length)
         Assert.All(lines, Sub(l) Assert.Contains("POSDisplayFrontReport.", l))
         Assert.All(lines, Sub(l) Assert.EndsWith("iStaffID=" & FrontDatabase.StaffID, l))
@@ -101,14 +96,10 @@ Public Class ReportAndExportTests
         db.LoadFrontState()
     End Sub
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.CMCPMS_ExportUsageStockToTextFile = False
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

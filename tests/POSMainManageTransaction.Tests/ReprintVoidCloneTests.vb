@@ -7,11 +7,9 @@ Public Class ReprintVoidCloneTests
     Implements IDisposable
 
     Private ReadOnly db As New FrontDatabase()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         db.Execute("Update Staffs Set StaffPassword = 'pw'")
         db.Execute("Insert Into ProductDept(ProductDeptID, ProductDeptCode, ProductDeptName, ProductGroupID) Values(10, 'D10', 'Food', 1)")
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductDeptID, ProductSet, ProductActivate, Deleted) Values(1, 'F01', 'Fried rice', 10, 0, 1, 0), (2, 'B01', 'Iced tea', 10, 0, 1, 0)")
@@ -28,7 +26,7 @@ Public Class ReprintVoidCloneTests
 
         Assert.Equal("", resultText)
         Assert.Equal({"100:4:1:"}, PrintHistory())
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReprintAndVoid.ReprintTransaction") AndAlso l.Contains("TransactionID=100"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReprintAndVoid.ReprintTransaction") AndAlso l.Contains("TransactionID=100"))
     End Sub
 
     <Fact>
@@ -76,7 +74,7 @@ Public Class ReprintVoidCloneTests
         Assert.Equal(5, CInt(bill("TransactionStatusID")))
         Assert.Equal(FrontDatabase.StaffID, CInt(bill("VoidStaffID")))
         Assert.False(IsDBNull(bill("VoidTime")))
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReprintAndVoid.PrintVoidReceipt") AndAlso l.Contains("TransactionID=100"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReprintAndVoid.PrintVoidReceipt") AndAlso l.Contains("TransactionID=100"))
     End Sub
 
     <Fact>
@@ -96,7 +94,7 @@ Public Class ReprintVoidCloneTests
         db.GrantPermission("CloneTransactionFromVoidTransaction")
         AddReceipt(100, 5, 0)
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(), PickReceipt(0)), resultText)
@@ -114,7 +112,7 @@ Public Class ReprintVoidCloneTests
         Dim yesterday As Date = clsUtilData.POSCurrentDate.AddDays(-1)
         AddReceipt(100, 5, -1)
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
@@ -140,7 +138,7 @@ Public Class ReprintVoidCloneTests
         db.GrantPermission("CloneTransactionFromVoidTransaction")
         AddReceipt(100, 2, 0)
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(), PickReceipt(0)))
@@ -157,7 +155,7 @@ Public Class ReprintVoidCloneTests
         Dim yesterday As Date = clsUtilData.POSCurrentDate.AddDays(-1)
         AddReceipt(100, 2, -1)
         Dim manager = EditVoidManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
@@ -180,7 +178,7 @@ Public Class ReprintVoidCloneTests
     Public Sub CloneOrderFromCompleteTransaction_BackSaleDateMustBeAnEarlierDayWithAReceipt()
         AddReceipt(100, 2, -1)
         Dim manager = EditVoidManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
         Dim messages As New List(Of String)
         Dim pressOK As Action(Of Form) = Sub(f)
@@ -209,7 +207,7 @@ Public Class ReprintVoidCloneTests
     Public Sub CloneOrderFromCompleteTransaction_CancelOnTheEditTypeDoesNothing()
         AddReceipt(100, 5, 0)
         Dim manager = EditVoidManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
@@ -226,7 +224,7 @@ Public Class ReprintVoidCloneTests
         db.GrantPermission("ChangeProductFromCloseTransaction")
         AddReceipt(100, 2, 0)
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.ChangeProductFromCompleteTransaction(detail, resultText), Authorizing(), PickReceipt(0),
@@ -247,7 +245,7 @@ Public Class ReprintVoidCloneTests
         db.GrantPermission("ChangeProductFromCloseTransaction")
         AddReceipt(100, 5, 0)
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = ""
 
         Assert.False(Answering(Function() manager.ChangeProductFromCompleteTransaction(detail, resultText), Authorizing(), PickReceipt(0)))
@@ -265,7 +263,7 @@ Public Class ReprintVoidCloneTests
         db.Execute("Update ComputerName Set PrintReceiptHasCopy = 99")
         db.LoadFrontState()
         Dim manager = db.NewManager()
-        Dim detail As Data_TransactionDetail = OpenBill(manager, 5)
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         detail.IsPaymentComplete = True
         Dim payResult As New Data_PaymentResult With {.bIsPrintReceipt = True, .iPaidStaffID = FrontDatabase.StaffID}
         payResult.arrayTransactionPayment.Add(New PaymentDetail_Data With {.PayTypeID = 1, .PayPrice = 100})
@@ -286,7 +284,7 @@ Public Class ReprintVoidCloneTests
 
         Assert.Equal(2D, shownDefault)
         Assert.Equal(3, db.Query("Select * From HistoryOfPrintBillDetail Where TransactionID = @p0 AND FrontFunctionID = 4", detail.TransactionID).Rows.Count)
-        Assert.Contains(LogLines(), Function(l) l.Contains("PrintTransactionRceipt") AndAlso l.Contains("NoOfCopy=3"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("PrintTransactionRceipt") AndAlso l.Contains("NoOfCopy=3"))
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
@@ -311,17 +309,6 @@ Public Class ReprintVoidCloneTests
         db.GrantPermission("BackDateSaleAsEditVoidTransaction", 2)
         clsUtilData.POSCloneTransactionType = CloneTransactionType.Clone_As_EditVoidTransaction
         Return db.NewManager()
-    End Function
-
-    Private Function OpenBill(ByVal manager As Global.POSMainManageTransaction.POSMainManageTransaction, ByVal tableID As Integer) As Data_TransactionDetail
-        db.AddTable(tableID)
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(tableID, 2, "Guest", 0, transID, comID, status, resultText), resultText)
-        Dim detail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(tableID, detail, resultText), resultText)
-        Return detail
     End Function
 
     ''' <summary>The bill's lines as "OrderDetailID:ProductID:Amount:OrderStatusID:LastTransactionID".</summary>
@@ -360,14 +347,10 @@ Public Class ReprintVoidCloneTests
                                       End Sub)
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSCloneTransactionType = CloneTransactionType.Copy
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

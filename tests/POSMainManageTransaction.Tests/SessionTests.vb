@@ -4,12 +4,10 @@ Public Class SessionTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction = db.NewManager()
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
     Private ReadOnly today As Date = clsUtilData.POSCurrentDate
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         ' The front end's loyalty link (feature off), read at end of day.
         clsUtilData.POSPTTProperty = New POSManagePTTFeature.POSPTTFeature()
     End Sub
@@ -34,7 +32,7 @@ Public Class SessionTests
         Assert.True(IsDBNull(session("CloseSessionDateTime")))
         Assert.Equal(0, CInt(db.Query("Select IsEndDay From SessionEndDayDetail Where SessionDate = @p0", today).Rows(0)(0)))
         Assert.Equal(1, clsUtilData.POSCurrentSessionID)
-        Assert.Contains(LogLines(), Function(l) l.Contains("OpenCashDrawer"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("OpenCashDrawer"))
     End Sub
 
     <Fact>
@@ -55,7 +53,7 @@ Public Class SessionTests
         Assert.Equal(1, CInt(account("SessionID")))
         Assert.Equal(500D, CDec(account("OpenSessionAmount")))
         Assert.Equal(250D, CDec(account("TotalSaleAmount")))
-        Assert.Contains(LogLines(), Function(l) l.Contains("PrintCloseSession") AndAlso l.Contains("SessionID=1"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("PrintCloseSession") AndAlso l.Contains("SessionID=1"))
     End Sub
 
     <Fact>
@@ -170,7 +168,7 @@ Public Class SessionTests
         Assert.True(manager.Session_PrintSessionAccountInformation(6, FrontDatabase.ShopID, FrontDatabase.StaffID, info, resultText), resultText)
 
         Assert.Equal(600D, info.TotalSaleAmount)
-        Assert.Contains(LogLines(), Function(l) l.Contains("PrintSessionAccountInformation") AndAlso l.Contains("AccountID=6") AndAlso l.Contains("PrintStaffID=1"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("PrintSessionAccountInformation") AndAlso l.Contains("AccountID=6") AndAlso l.Contains("PrintStaffID=1"))
     End Sub
 
     <Fact>
@@ -180,7 +178,7 @@ Public Class SessionTests
 
         Assert.True(manager.Session_PrintSessionAccountInformation(FrontDatabase.StaffID, info, resultText), resultText)
 
-        Assert.Contains(LogLines(), Function(l) l.Contains("PrintSessionAccountInformation") AndAlso l.Contains("AccountID=8") AndAlso l.Contains("TotalSaleAmount=800"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("PrintSessionAccountInformation") AndAlso l.Contains("AccountID=8") AndAlso l.Contains("TotalSaleAmount=800"))
     End Sub
 
     <Fact>
@@ -239,17 +237,13 @@ Public Class SessionTests
         clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data With {.HasDepositCashFeature = True, .DepositAmount = limit, .CurrentCashSaleAmount = cashSale}
     End Sub
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
+        standInLog.Dispose()
         clsUtilData.POSPTTProperty = Nothing
         clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data()
         clsUtilData.POSCurrentSessionID = 0
         clsUtilData.POSCurrentSessionDate = Nothing
-        If File.Exists(logPath) Then File.Delete(logPath)
         db.Dispose()
     End Sub
 End Class

@@ -157,15 +157,12 @@ Public Class SplitBillTests
 
     ''' <summary>Opens a bill for 2 guests on table 5 with orders of product 10 ({OrderDetailID, Amount, Price}), sent to the kitchen.</summary>
     Private Sub OpenBillOnTable5(ParamArray orders()() As Decimal)
-        db.AddTable(5)
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
-        Dim comID As Integer
-        Dim status As TableStatus
-        Dim resultText As String = ""
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Dim opened As Data_TransactionDetail = db.OpenBill(manager, 5)
+        transID = opened.TransactionID
         For Each o In orders
             db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
-                       "Values(@p0, @p1, @p2, 10, @p3, @p4, @p4, 1, 1)", CInt(o(0)), transID, comID, o(1), o(2))
+                       "Values(@p0, @p1, @p2, 10, @p3, @p4, @p4, 1, 1)", CInt(o(0)), transID, opened.ComputerID, o(1), o(2))
         Next
     End Sub
 

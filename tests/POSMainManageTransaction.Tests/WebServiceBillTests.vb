@@ -4,15 +4,13 @@ Public Class WebServiceBillTests
 
     Private ReadOnly db As New FrontDatabase()
     Private ReadOnly manager As Global.POSMainManageTransaction.POSMainManageTransaction
-    Private ReadOnly logPath As String = Path.Combine(Path.GetTempPath(), "pos-standin-" & Guid.NewGuid().ToString("N") & ".log")
-    Private ReadOnly previousLogPath As String = Environment.GetEnvironmentVariable("POS_STANDIN_LOG")
+    Private ReadOnly standInLog As New StandInLogFile()
     Private detail As New Data_TransactionDetail
     Private tableInfo As New Data_TableDetail
     Private resultID As Integer = -5
     Private resultText As String = ""
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", logPath)
         db.Execute("Update ComputerName Set PrintBillDetail = 1")
         db.LoadFrontState()
         clsUtilData.POSReceiptPrinter = New ReceiptPrinterDetail_Data
@@ -65,7 +63,7 @@ Public Class WebServiceBillTests
 
         Assert.Equal(0, resultID)
         Assert.Equal(5, tableInfo.iTableID)
-        Assert.Contains(LogLines(), Function(l) l.Contains("AppliedDiscountForTransactionSummaryForWebService") AndAlso l.Contains("PromotionID=3,4"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("AppliedDiscountForTransactionSummaryForWebService") AndAlso l.Contains("PromotionID=3,4"))
         Assert.False(manager.WebService_AppliedPromotionToTransaction(99, 1, {3}, {""}, False, detail, tableInfo, resultID, resultText))
         Assert.Equal(99, resultID)
     End Sub
@@ -145,7 +143,7 @@ Public Class WebServiceBillTests
 
         Assert.Equal(0, resultID)
         Assert.Equal(0, CInt(db.Query("Select NoPrintBillDetail From OrderTransactionFront").Rows(0)(0)))
-        Assert.DoesNotContain(LogLines(), Function(l) l.Contains("POSReceipt.PrintBillDetail"))
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("POSReceipt.PrintBillDetail"))
     End Sub
 
     <Fact>
@@ -157,7 +155,7 @@ Public Class WebServiceBillTests
 
         Assert.Equal(0, resultID)
         Assert.Equal(1, CInt(db.Query("Select NoPrintBillDetail From OrderTransactionFront").Rows(0)(0)))
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReceipt.PrintBillDetail"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReceipt.PrintBillDetail"))
     End Sub
 
     <Fact>
@@ -184,7 +182,7 @@ Public Class WebServiceBillTests
 
         Assert.Equal(0, resultID)
         Assert.NotNull(list)
-        Assert.Contains(LogLines(), Function(l) l.Contains("POSReceipt.RetreivePrintBillDetailList"))
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("POSReceipt.RetreivePrintBillDetailList"))
     End Sub
 
     <Fact>
@@ -226,17 +224,12 @@ Public Class WebServiceBillTests
 
     ''' <summary>A bill for 2 guests on table 5 with two orders of product 10 sent to the kitchen (2 x 25 and 1 x 30).</summary>
     Private Function BillOfTable5() As Data_TransactionDetail
-        db.AddTable(5)
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate) Values(10, 'P10', 'Pad Thai', 1)")
-        Dim transID, comID As Integer
-        Dim status As TableStatus
-        Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
+        Dim opened As Data_TransactionDetail = db.OpenBill(manager, 5)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
-                   "Values(1, @p0, @p1, 10, 2, 25, 25, 1, 1), (2, @p0, @p1, 10, 1, 30, 30, 1, 1)", transID, comID)
+                   "Values(1, @p0, @p1, 10, 2, 25, 25, 1, 1), (2, @p0, @p1, 10, 1, 30, 30, 1, 1)", opened.TransactionID, opened.ComputerID)
         db.Execute("Update OrderTransactionFront Set HasOrder = 1")
-        Dim bill As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(5, bill, resultText), resultText)
-        Return bill
+        Return db.Refresh(manager, 5)
     End Function
 
     ''' <summary>Table 5 on barcode QR5 (ID 3, at most 10 orders waiting): two of its orders on the barcode's seat, the second already processed, and a third order of another seat.</summary>
@@ -249,13 +242,9 @@ Public Class WebServiceBillTests
         Return bill
     End Function
 
-    Private Function LogLines() As String()
-        Return If(File.Exists(logPath), File.ReadAllLines(logPath), New String() {})
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("POS_STANDIN_LOG", previousLogPath)
-        If File.Exists(logPath) Then File.Delete(logPath)
+        standInLog.Dispose()
         db.Dispose()
     End Sub
 End Class
