@@ -220,8 +220,8 @@ Namespace FrontUtil
         Public Shared Function ListSpecificPaymentDataTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                             ByVal payTypeIDList As String) As DataTable
             ' The pay types (PayType rows) of a comma-separated list of IDs.
-            Dim ids As IEnumerable(Of String) = payTypeIDList.Split(","c).Select(Function(id) CInt(id.Trim()).ToString())
-            Return StubSql.Query(objCnn, "Select * From PayType Where PayTypeID In (" & String.Join(", ", ids) & ") Order By PayTypeID")
+            Dim values As New List(Of Object)
+            Return StubSql.Query(objCnn, "Select * From PayType Where PayTypeID In (" & StubSql.InList(payTypeIDList, values) & ") Order By PayTypeID", values.ToArray())
         End Function
 
         Public Shared Sub OpenCashDrawer()

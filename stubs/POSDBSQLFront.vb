@@ -99,11 +99,10 @@ Namespace POSDBSQLFront
         Public Shared Function GetAllBuffetProductAmountInOrder(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal productCategoryList As String) As Decimal
             ' The amount of buffet products (ProductBuffetSetting) on the bill, over its lines whose status is in the list
             ' (as GetMinBuffetTimeInEachBuffetProduct reads its list).
-            Dim statuses As Object() = productCategoryList.Split(","c).Select(Function(x) CObj(CInt(x.Trim()))).ToArray()
-            Dim marks As String = String.Join(", ", Enumerable.Range(2, statuses.Length).Select(Function(i) "@p" & i))
+            Dim values As New List(Of Object) From {transID, transComID}
             Return CDec(StubSql.Query(objCnn, "Select IfNull(Sum(od.Amount), 0) From OrderDetailFront od Join ProductBuffetSetting p On p.ProductBuffetID = od.ProductID " & _
-                                      "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID IN (" & marks & ")", _
-                                      New Object() {transID, transComID}.Concat(statuses).ToArray()).Rows(0)(0))
+                                      "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID IN (" & StubSql.InList(productCategoryList, values) & ")", _
+                                      values.ToArray()).Rows(0)(0))
         End Function
 
         Public Shared Function GetAndUpdateQueueNumberForFastFood(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String, ByVal saleMode As Integer, ByVal startQueueNumber As Integer, ByVal queueConfigID As Integer, ByVal hasQueueConfigID As Boolean) As Integer
@@ -131,14 +130,7 @@ Namespace POSDBSQLFront
                 "AND l.OrderDetailID = od.OrderDetailID), (Select Min(c.CommentForOrderID) From OrderCommentLinkFront c Where c.TransactionID = od.TransactionID " & _
                 "AND c.ComputerID = od.ComputerID AND c.OrderDetailID = od.OrderDetailID), 0) As OrderLinkID " & _
                 "From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID Where od.TransactionID = @p0 AND od.ComputerID = @p1"
-            If orderIDList.Trim() <> "" Then
-                Dim ids As New List(Of String)
-                For Each id As String In orderIDList.Split(","c)
-                    ids.Add("@p" & values.Count)
-                    values.Add(CInt(id.Trim()))
-                Next
-                sql &= " AND od.OrderDetailID In (" & String.Join(", ", ids) & ")"
-            End If
+            If orderIDList.Trim() <> "" Then sql &= " AND od.OrderDetailID In (" & StubSql.InList(orderIDList, values) & ")"
             Return StubSql.Query(objCnn, sql & " Order By od.OrderDetailID" & If(displayOrderAtEndOfList, "", " DESC"), values.ToArray())
         End Function
 
@@ -154,15 +146,10 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetCurrentTransactionIDComputerID(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer, ByVal transactionStatusList As String, ByVal shopID As Integer) As DataTable
-            Dim statusIDs As New List(Of Object)
-            For Each statusText As String In transactionStatusList.Split(","c)
-                statusIDs.Add(CInt(statusText.Trim()))
-            Next
-            Dim inList As String = String.Join(", ", Enumerable.Range(2, statusIDs.Count).Select(Function(i) "@p" & i))
-            statusIDs.InsertRange(0, New Object() {tableID, shopID})
+            Dim values As New List(Of Object) From {tableID, shopID}
             Return StubSql.Query(objCnn, "Select ot.TransactionID, ot.ComputerID From TableNoForOrder t, OrderTransactionFront ot " & _
                                  "Where t.TransactionID = ot.TransactionID AND t.ComputerID = ot.ComputerID AND t.TableNo = @p0 AND ot.ShopID = @p1 " & _
-                                 "AND ot.TransactionStatusID In (" & inList & ") Order By t.InputID DESC", statusIDs.ToArray())
+                                 "AND ot.TransactionStatusID In (" & StubSql.InList(transactionStatusList, values) & ") Order By t.InputID DESC", values.ToArray())
         End Function
 
         Public Shared Function GetCurrentTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean) As Integer
@@ -203,11 +190,10 @@ Namespace POSDBSQLFront
 
         Public Shared Function GetMinBuffetTimeInEachBuffetProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal buffetPromotionList As String, ByVal defaultBuffetTime As Integer, ByVal isFrontTable As Boolean) As Integer
             ' The shortest BuffetTime of the bill's buffet lines whose status is in the list; the shop's default when none has one.
-            Dim statuses As String() = buffetPromotionList.Split(","c).Select(Function(x) x.Trim()).ToArray()
-            Dim marks As String = String.Join(", ", Enumerable.Range(2, statuses.Length).Select(Function(i) "@p" & i))
+            Dim values As New List(Of Object) From {transID, transComID}
             Dim v As Object = StubSql.Query(objCnn, "Select Min(p.BuffetTime) From " & If(isFrontTable, "OrderDetailFront", "OrderDetail") & " od Join ProductBuffetSetting p On p.ProductBuffetID = od.ProductID " & _
-                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND p.BuffetTime > 0 AND od.OrderStatusID IN (" & marks & ")", _
-                New Object() {transID, transComID}.Concat(statuses.Select(Function(x) CObj(CInt(x)))).ToArray()).Rows(0)(0)
+                "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND p.BuffetTime > 0 AND od.OrderStatusID IN (" & StubSql.InList(buffetPromotionList, values) & ")", _
+                values.ToArray()).Rows(0)(0)
             Return If(IsDBNull(v), defaultBuffetTime, CInt(v))
         End Function
 
@@ -408,8 +394,8 @@ Namespace POSDBSQLFront
 
         Public Shared Function GetGroupOfStaffDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffIDList As String) As DataTable
             ' staffIDList: staff IDs as a comma list ("3, 8").
-            Dim ids As Object() = staffIDList.Split(","c).Select(Function(t) CObj(CInt(t.Trim()))).ToArray()
-            Return StubSql.Query(objCnn, "Select * From Staffs Where StaffID In (" & String.Join(", ", Enumerable.Range(0, ids.Length).Select(Function(i) "@p" & i)) & ")", ids)
+            Dim values As New List(Of Object)
+            Return StubSql.Query(objCnn, "Select * From Staffs Where StaffID In (" & StubSql.InList(staffIDList, values) & ")", values.ToArray())
         End Function
 
         Public Shared Function GetMemberActivateReNewSetting(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal settingFor As Integer, ByVal memberGroupID As Integer) As DataTable
@@ -521,9 +507,8 @@ Namespace POSDBSQLFront
 
         Public Shared Function GetGroupOfProductDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productIDList As String) As DataTable
             ' The rows (not deleted) of the products of productIDList, IDs separated by commas ("12, 15").
-            Dim ids() As Object = productIDList.Split(","c).Select(Function(t) CObj(CInt(t.Trim()))).ToArray()
-            Dim marks As String = String.Join(", ", Enumerable.Range(0, ids.Length).Select(Function(i) "@p" & i))
-            Return StubSql.Query(objCnn, "Select * From Products Where ProductID In (" & marks & ") AND Deleted = 0", ids)
+            Dim values As New List(Of Object)
+            Return StubSql.Query(objCnn, "Select * From Products Where ProductID In (" & StubSql.InList(productIDList, values) & ") AND Deleted = 0", values.ToArray())
         End Function
 
         Public Shared Function GetGroupOfProductDetailByCode(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productCodeList() As String) As DataTable

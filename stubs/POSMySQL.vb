@@ -117,6 +117,19 @@ Friend Module StubSql
         End Using
     End Function
 
+    ''' <summary>
+    ''' A comma list of integers ("1, 5, 2") as parameters of an In list: adds the integers to values, after those already
+    ''' there, and returns their marks ("@p2, @p3, @p4").
+    ''' </summary>
+    Friend Function InList(ByVal commaList As String, ByVal values As List(Of Object)) As String
+        Dim marks As New List(Of String)
+        For Each item As String In commaList.Split(","c)
+            marks.Add("@p" & values.Count)
+            values.Add(CInt(item.Trim()))
+        Next
+        Return String.Join(", ", marks)
+    End Function
+
     ''' <summary>A date-time the callers formatted as a quoted SQL literal, back as a value.</summary>
     Friend Function FromSqlLiteral(ByVal literal As String) As Object
         Dim text As String = literal.Trim().Trim("'"c)

@@ -17,11 +17,8 @@ Namespace POSOrderProcessSQL
         Public Shared Function KDS_SetTableIDToKDSOrderProcessDetailFrontForSplitOrCombineTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal listOfTableID As String, ByVal tableID As Integer, ByVal isCombineTable As Boolean, ByVal isSplitTable As Boolean) As Integer
             ' The bill's kitchen-display rows on any table of listOfTableID ("2, 3, 1") go to tableID.
             Dim values As New List(Of Object) From {transID, transComID, tableID}
-            For Each id As String In listOfTableID.Split(","c)
-                values.Add(CInt(id.Trim()))
-            Next
             Return StubSql.Execute(objCnn, "Update KDS_OrderProcessDetailFront Set TableID = @p2 Where TransactionID = @p0 AND ComputerID = @p1 AND TableID In (" & _
-                                   String.Join(", ", Enumerable.Range(3, values.Count - 3).Select(Function(i) "@p" & i)) & ")", values.ToArray())
+                                   StubSql.InList(listOfTableID, values) & ")", values.ToArray())
         End Function
 
         Public Shared Function KDS_MoveAllKDSOrderProcessDetailToNewKDSOrderProcessDetailFront(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID() As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID() As Integer, ByVal toTableID As Integer, ByVal shopID As Integer, ByVal saleDate As Date, ByVal isSetToTableID As Boolean) As Integer
