@@ -80,6 +80,16 @@ Public Class FrontDatabase
         Return detail
     End Function
 
+    ''' <summary>An open session 1 of this computer today, as the front end holds it (so a payment asks no opening cash).</summary>
+    Public Sub OpenSession(Optional ByVal amount As Decimal = 0D)
+        Dim today As Date = clsUtilData.POSCurrentDate.Date
+        Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate, OpenSessionDateTime, OpenStaffID, OpenSessionAmount) Values(1, @p0, @p1, @p2, Now(), @p3, @p4)",
+                ComputerID, ShopID, today, StaffID, amount)
+        Execute("Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, IsEndDay) Values(@p0, @p1, 0)", today, ShopID)
+        clsUtilData.POSCurrentSessionID = 1
+        clsUtilData.POSCurrentSessionDate = today
+    End Sub
+
     Public Sub AddTable(ByVal tableID As Integer, Optional ByVal deleted As Integer = 0)
         Execute("Insert Into TableNo(TableID, TableName, ZoneID, Capacity, Deleted) Values(@p0, @p1, 1, 4, @p2)", tableID, "T" & tableID, deleted)
     End Sub

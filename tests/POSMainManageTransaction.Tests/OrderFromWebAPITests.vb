@@ -124,9 +124,7 @@ Public Class OrderFromWebAPITests
         Assert.True(manager.CloseTable(5, resultText), resultText)
         Assert.Equal({"6"}, db.Query("Select TableID From OrderingCodeForQROrdering").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()))
 
-        db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate, OpenSessionDateTime) Values(1, @p0, @p1, CurDate(), Now())", FrontDatabase.ComputerID, FrontDatabase.ShopID)
-        clsUtilData.POSCurrentSessionID = 1
-        clsUtilData.POSCurrentSessionDate = clsUtilData.POSCurrentDate
+        db.OpenSession()
         db.GrantPermission("POS_EndDay")
         Assert.True(Answering(Function() manager.Session_EndCurrentDay(resultText), Press("frmPOSConfirm", "btnYes")), resultText)
         Assert.Equal(0, db.Query("Select * From OrderingCodeForQROrdering").Rows.Count + db.Query("Select * From RequestReferenceForQROrdering").Rows.Count)

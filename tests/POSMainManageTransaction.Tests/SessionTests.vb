@@ -39,7 +39,7 @@ Public Class SessionTests
     Public Sub Session_CloseCurrentSession_ClosesTheSessionAndMakesItsBankAccount()
         db.Execute("Update ProductLevel Set HasBankAccountFeature = 1")
         db.LoadFrontState()
-        OpenSession(500)
+        db.OpenSession(500)
         AddPaidBill(250)
         db.GrantPermission("POS_CloseSession")
         Dim resultText As String = ""
@@ -58,7 +58,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub Session_EditSessionAmount_ChangesTheOpeningCash()
-        OpenSession(500)
+        db.OpenSession(500)
 
         Answering(Sub() manager.Session_EditSessionAmount(),
                   Answer("frmSessionAmount", Sub(f)
@@ -71,7 +71,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub Session_EndCurrentDay_ClosesTheSessionAndEndsTheDay()
-        OpenSession(500)
+        db.OpenSession(500)
         db.GrantPermission("POS_EndDay")
         Dim resultText As String = ""
 
@@ -86,7 +86,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub Session_EndCurrentDay_IsRefusedWhileAnotherComputerOrABillIsStillOpen()
-        OpenSession(500)
+        db.OpenSession(500)
         db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate) Values(1, 2, 1, @p0)", today)
         Dim resultText As String = ""
 
@@ -117,7 +117,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub Session_DisplayCurrentSale_ShowsTheSessionsBillsAndTotal()
-        OpenSession(500)
+        db.OpenSession(500)
         AddPaidBill(250)
         AddPaidBill(120)
         db.GrantPermission("POS_ViewCurrentSaleAndSession")
@@ -211,15 +211,6 @@ Public Class SessionTests
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
-
-    ''' <summary>An open session 1 of this computer today, as the front end holds it.</summary>
-    Private Sub OpenSession(ByVal amount As Decimal)
-        db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate, OpenSessionDateTime, OpenStaffID, OpenSessionAmount) Values(1, @p0, @p1, @p2, Now(), @p3, @p4)",
-                   FrontDatabase.ComputerID, FrontDatabase.ShopID, today, FrontDatabase.StaffID, amount)
-        db.Execute("Insert Into SessionEndDayDetail(SessionDate, ProductLevelID, IsEndDay) Values(@p0, @p1, 0)", today, FrontDatabase.ShopID)
-        clsUtilData.POSCurrentSessionID = 1
-        clsUtilData.POSCurrentSessionDate = today
-    End Sub
 
     ''' <summary>A bill paid in session 1 on this computer, already moved to the real table.</summary>
     Private Sub AddPaidBill(ByVal paid As Decimal)

@@ -189,7 +189,7 @@ Public Class WebServiceBillTests
     Public Sub WebService_Payment_PaysTheBillFromTheTabletAndFreesTheTable()
         db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
         db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
-        OpenSession()
+        db.OpenSession()
         Dim bill As Data_TransactionDetail = BillOfTable5()
         ' The tablet (computer 2) pays through its cashier computer.
         db.Execute("Update ComputerName Set CashierComputerIDForiOrder = @p0 Where ComputerID = @p1", FrontDatabase.ComputerID, FrontDatabase.ComputerID + 1)
@@ -205,7 +205,7 @@ Public Class WebServiceBillTests
 
     <Fact>
     Public Sub WebService_Payment_RefusesAnUnknownPayType()
-        OpenSession()
+        db.OpenSession()
         Dim bill As Data_TransactionDetail = BillOfTable5()
 
         Assert.False(manager.WebService_Payment(bill, FrontDatabase.ComputerID, 7, "", 0, 0, 0, 0, "", "", resultID, resultText))
@@ -215,12 +215,6 @@ Public Class WebServiceBillTests
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
-
-    ''' <summary>The computer's session of today is open, so the payment asks no opening cash.</summary>
-    Private Sub OpenSession()
-        db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate, OpenSessionDateTime) Values(1, @p0, @p1, @p2, Now())",
-                   FrontDatabase.ComputerID, FrontDatabase.ShopID, clsUtilData.POSCurrentDate.Date)
-    End Sub
 
     ''' <summary>A bill for 2 guests on table 5 with two orders of product 10 sent to the kitchen (2 x 25 and 1 x 30).</summary>
     Private Function BillOfTable5() As Data_TransactionDetail
