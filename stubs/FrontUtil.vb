@@ -270,6 +270,7 @@ Namespace FrontUtil
 
         Public Shared Sub SetPOSComputerPropertyAndPaymentAvailable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                                     ByVal computerID As Integer, ByVal staffID As Integer)
+            POSComputerID = computerID
             Dim dt As DataTable = StubSql.Query(objCnn, "Select * From ComputerName Where ComputerID = @p0", computerID)
             POSComputerProperty = If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
         End Sub
@@ -296,6 +297,7 @@ Namespace FrontUtil
         Public Shared Sub SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                            ByVal shopID As Integer, ByVal computerID As Integer)
             ' The shop is a ProductLevel row; its sale modes are the SaleModeProperty rows of the shop.
+            POSShopID = shopID
             Dim dt As DataTable = StubSql.Query(objCnn, "Select * From ProductLevel Where ProductLevelID = @p0", shopID)
             POSShopProperty = If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
             POSShopSaleModeProperty = StubSql.Query(objCnn, "Select * From SaleModeProperty Where ShopID = @p0 Order By SaleMode", shopID)

@@ -33,9 +33,8 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dtField As DataTable, ByVal fieldName As String) As Boolean
-            ' dtField: a table's column list as Show Columns gives it (one row a column, its name in Field).
-            Return dtField.Columns.Contains("Field") AndAlso _
-                dtField.Rows.Cast(Of DataRow)().Any(Function(r) String.Equals(r("Field").ToString(), fieldName, StringComparison.OrdinalIgnoreCase))
+            ' dtField: a table's columns, as the clsUtilData field lists hold them (the table read with no rows).
+            Return dtField.Columns.Contains(fieldName)
         End Function
 
         Public Shared Function IsFieldNameExist(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableName As String, ByVal fieldName As String) As Boolean

@@ -112,6 +112,8 @@ Namespace POSRedeemPoint
                 lblMessage.Text = "Member not found"
             ElseIf Not Decimal.TryParse(txtRedeemPoint.Text, point) OrElse point <= 0 Then
                 lblMessage.Text = "Invalid point"
+            ElseIf point > POSRewardAndRedeemPoint.MemberTotalRewardPoint(_dbUtil, _conn, CInt(member.Rows(0)(0))) Then
+                lblMessage.Text = "Not enough reward point"
             Else
                 StubSql.Execute(_conn, "Insert Into MemberRewardPoint(MemberID, RewardPoint, ShopID, ComputerID, StaffID, UpdateDate) Values(@p0, @p1, @p2, @p3, @p4, Now())",
                                 CInt(member.Rows(0)(0)), -point, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, FrontUtil.clsUtilData.POSStaffData.iStaffID)

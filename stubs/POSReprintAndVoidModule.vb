@@ -136,10 +136,10 @@ Namespace POSReprintAndVoidModule
         End Function
 
         Public Function SearchTransactionListFromCustomerID(ByVal customerID As Integer, ByVal noOfRowForDisplay As Integer) As List(Of POSTypeClass.Data_PaidTransactionDetail)
-            ' The customer's paid delivery bills whose delivery is not complete yet, newest first, at most noOfRowForDisplay.
+            ' The customer's paid delivery bills, newest first, at most noOfRowForDisplay (payment stamps the delivery complete).
             Dim bills As DataTable = StubSql.Query(_conn, "Select ot.TransactionID, ot.ComputerID, ot.SaleDate, ot.ReceiptID, ot.TransactionName, ot.ReceiptPayPrice, ot.PaidTime " & _
                 "From OrderTransaction ot Join OrderTransactionDeliveryDetail od On od.TransactionID = ot.TransactionID AND od.ComputerID = ot.ComputerID " & _
-                "Where od.DeliveryCustomerID = @p0 AND od.CompleteTime Is Null AND ot.TransactionStatusID In (@p1, @p2) Order By ot.PaidTime DESC Limit @p3", _
+                "Where od.DeliveryCustomerID = @p0 AND ot.TransactionStatusID In (@p1, @p2) Order By ot.PaidTime DESC Limit @p3", _
                 customerID, PaidStatus(0), PaidStatus(1), noOfRowForDisplay)
             Return bills.Rows.Cast(Of DataRow)().Select(Function(r) New POSTypeClass.Data_PaidTransactionDetail With {.iTransactionID = CInt(r("TransactionID")), _
                 .iComputerID = CInt(r("ComputerID")), .dtSaleDate = CDate(r("SaleDate")), .iReceiptID = CInt(r("ReceiptID")), .szTransactionName = r("TransactionName").ToString(), _

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The front-end program's part, and no more: open the database of App.config, load the front-end state from
-''' it, create the transaction library and open a transaction on an empty table, then read it back.
+''' it, create the transaction library, open a transaction on an empty table, sell one product on it and pay it in
+''' cash, then read the receipt back.
 ''' </summary>
 Module Program
 
@@ -10,19 +11,13 @@ Module Program
         Dim computerID As Integer = CInt(ConfigurationManager.AppSettings("ComputerID"))
         Dim staffID As Integer = CInt(ConfigurationManager.AppSettings("StaffID"))
         Dim tableID As Integer = CInt(ConfigurationManager.AppSettings("TableID"))
+        Dim productID As Integer = CInt(ConfigurationManager.AppSettings("ProductID"))
 
         Using conn As New MySqlConnection(connectionString)
             conn.Open()
             Dim dbUtil As New POSMySQL.POSControl.CDBUtil(connectionString)
 
-            clsUtilData.POSShopID = shopID
-            clsUtilData.POSComputerID = computerID
-            clsUtilData.POSCurrentDate = CDate(dbUtil.List("Select CurDate()", conn).Rows(0)(0))
-            clsUtilData.POSProgramPropertyList = dbUtil.List("Select PropertyID, PropertyValue, PropertyTextValue From ProgramProperty", conn)
-            clsUtilData.SetPOSMainProperty(dbUtil, conn)
-            clsUtilData.SetShopPropertyAndOperateTimeVAT(dbUtil, conn, shopID, computerID)
-            clsUtilData.SetPOSComputerPropertyAndPaymentAvailable(dbUtil, conn, computerID, staffID)
-            clsUtilData.SetStaffDetail(dbUtil, conn, staffID)
+            FrontState.LoadFrontState(dbUtil, conn, shopID, computerID, staffID)
 
             Dim manager As New POSMainManageTransaction.POSMainManageTransaction(dbUtil, conn)
             Dim transactionID, transComputerID As Integer
@@ -34,14 +29,27 @@ Module Program
             End If
 
             Dim transDetail As New Data_TransactionDetail
-            If Not manager.RefreshTransactionDetail(tableID, transDetail, resultText) Then
-                Console.WriteLine("Could not read table " & tableID & " back: " & resultText)
+            Dim paymentResult As New Data_PaymentResult
+            Dim payComplete As Boolean
+            If Not manager.RefreshTransactionDetail(tableID, transDetail, resultText) OrElse
+                Not manager.AddNewProduct(productID, 1, 0, transDetail, resultText) OrElse
+                Not manager.FastPayTransaction(transDetail, paymentResult, payComplete, resultText) Then
+                Console.WriteLine("Could not sell on table " & tableID & ": " & resultText)
                 Return 1
             End If
+
+            Dim receipt As New DataTable
+            Using cmd As New MySqlCommand("Select ReceiptID, TransactionStatusID, ReceiptPayPrice From OrderTransactionFront " &
+                                          "Where TransactionID = @transID AND ComputerID = @comID", conn), da As New MySqlDataAdapter(cmd)
+                cmd.Parameters.AddWithValue("@transID", transDetail.TransactionID)
+                cmd.Parameters.AddWithValue("@comID", transDetail.ComputerID)
+                da.Fill(receipt)
+            End Using
             Console.WriteLine("Transaction " & transDetail.TransactionID & " (computer " & transDetail.ComputerID & ") on table " &
-                              transDetail.TableID & ", table status " & tableStatus.ToString() & ", transaction status " &
-                              transDetail.TransactionStatus & ", " & transDetail.NoCustomer & " customers, " &
-                              transDetail.OrderList.Count & " orders")
+                              transDetail.TableID & ", table status " & tableStatus.ToString() & ", " & transDetail.OrderList.Count &
+                              " order, paid in cash: receipt " & paymentResult.szReceiptNo & " (ID " & receipt.Rows(0)("ReceiptID").ToString() &
+                              "), transaction status " & receipt.Rows(0)("TransactionStatusID").ToString() & ", " &
+                              CDec(receipt.Rows(0)("ReceiptPayPrice")).ToString("0.00") & " paid")
         End Using
         Return 0
     End Function

@@ -8,11 +8,10 @@ Public Class BillPrintTests
     Private resultText As String = ""
 
     Public Sub New()
-        ' This computer prints bill details without asking (mode 1); the front end keeps one receipt printer.
+        ' This computer prints bill details without asking (mode 1).
         db.Execute("Update ComputerName Set PrintBillDetail = 1")
         db.Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffPassword, StaffRoleID) Values(2, 'S2', 'Manee', 'pw2', 2)")
         db.LoadFrontState()
-        clsUtilData.POSReceiptPrinter = New ReceiptPrinterDetail_Data
         manager = db.NewManager()
     End Sub
 

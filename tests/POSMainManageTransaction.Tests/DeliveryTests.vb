@@ -252,20 +252,30 @@ Public Class DeliveryTests
     End Sub
 
     <Fact>
-    Public Sub DisplayDeliveryTransactionListFromCustomerID_ListsTheCustomersPaidDeliveriesStillOnTheWay()
-        ' Customer 5: bills 1 (paid 12:00) and 2 (paid 13:00) on the way, 3 delivered, 4 not paid; bill 5 is another customer's.
-        For Each bill As Integer() In {({1, 5, 2, 12}), ({2, 5, 2, 13}), ({3, 5, 2, 14}), ({4, 5, 1, 15}), ({5, 6, 2, 16})}
-            db.Execute("Insert Into OrderTransaction(TransactionID, ComputerID, ShopID, SaleDate, SaleMode, TransactionStatusID, ReceiptID, TransactionName, " &
-                       "ReceiptPayPrice, PaidTime) Values(@p0, 1, 1, CurDate(), 3, @p1, @p0, @p2, 100, CurDate() + Interval @p3 Hour)", bill(0), bill(2), "Bill " & bill(0), bill(3))
-            db.Execute("Insert Into OrderTransactionDeliveryDetail(TransactionID, ComputerID, DeliveryCustomerID, CompleteTime) Values(@p0, 1, @p1, @p2)",
-                       bill(0), bill(1), If(bill(0) = 3, CObj(Date.Now), DBNull.Value))
+    Public Sub DisplayDeliveryTransactionListFromCustomerID_ListsTheCustomersPaidDeliveriesNewestFirst()
+        ' Two delivery bills to customer 5's address, each paid in cash and moved to the real tables as the front end does.
+        db.Execute("Insert Into CustomerAddress(CustomerAddressID, CustomerID, AddressName) Values(11, 5, 'Home')")
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, VATType, PrinterID) Values(10, 'P10', 'Pizza', 1, 1, '')")
+        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) Values(10, 3, 1, 250, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        Dim paid As New List(Of Integer)
+        For amount As Integer = 1 To 2
+            Dim bill As New Data_TransactionDetail
+            Dim payComplete As Boolean
+            Assert.True(manager.FastFood_NewTransaction(1, "", 0, 3, bill, resultText), resultText)
+            Assert.True(manager.Delivery_UpdateAddressDetail(bill.TransactionID, bill.ComputerID, 11, 0, 40, "", resultText), resultText)
+            Assert.True(manager.AddNewProduct(10, amount, 0, bill, resultText), resultText)
+            Assert.True(manager.FastPayTransaction(bill, New Data_PaymentResult, payComplete, resultText), resultText)
+            Assert.True(manager.MoveCompleteTransaction(bill.TransactionID, bill.ComputerID, resultText), resultText)
+            paid.Insert(0, bill.TransactionID)
+            db.Execute("Update OrderTransaction Set PaidTime = PaidTime + Interval @p1 Hour Where TransactionID = @p0", bill.TransactionID, amount)
         Next
 
-        Assert.Equal({2, 1}, manager.DisplayDeliveryTransactionListFromCustomerID(5, 10).Select(Function(b) b.iTransactionID).ToArray())
-
+        Assert.Equal(paid, manager.DisplayDeliveryTransactionListFromCustomerID(5, 10).Select(Function(b) b.iTransactionID))
         Dim newest As Data_PaidTransactionDetail = manager.DisplayDeliveryTransactionListFromCustomerID(5, 1).Single()
-        Assert.Equal({"2", "Bill 2", "100"}, {CStr(newest.iReceiptID), newest.szTransactionName, CStr(CInt(newest.fReceiptPayPrice))})
-        Assert.Equal(clsUtilData.POSCurrentDate.AddHours(13), newest.dtPaidTime)
+        Assert.Equal({paid(0), 500}, {newest.iTransactionID, CInt(newest.fReceiptPayPrice)})
+        Assert.Empty(manager.DisplayDeliveryTransactionListFromCustomerID(6, 10))
     End Sub
 
     Private Sub AddDeliveryBill(ByVal transID As Integer, ByVal comID As Integer, ByVal status As Integer, Optional ByVal queueName As String = "",

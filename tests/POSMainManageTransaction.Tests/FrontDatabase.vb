@@ -33,22 +33,10 @@ Public Class FrontDatabase
         LoadFrontState()
     End Sub
 
-    ''' <summary>What the front-end program sets at start and log in, from the rows above.</summary>
+    ''' <summary>What the front-end program sets at start and log in, from the rows above (as the example host does), with no session open.</summary>
     Public Sub LoadFrontState()
-        clsUtilData.POSShopID = ShopID
-        clsUtilData.POSComputerID = ComputerID
-        clsUtilData.POSCurrentDate = CDate(Query("Select CurDate()").Rows(0)(0))
         clsUtilData.POSCurrentSessionID = 0
-        clsUtilData.POSProgramPropertyList = Query("Select PropertyID, PropertyValue, PropertyTextValue From ProgramProperty")
-        clsUtilData.SetPOSMainProperty(DbUtil, Conn)
-        clsUtilData.SetShopPropertyAndOperateTimeVAT(DbUtil, Conn, ShopID, ComputerID)
-        clsUtilData.SetPOSComputerPropertyAndPaymentAvailable(DbUtil, Conn, ComputerID, StaffID)
-        clsUtilData.SetStaffDetail(DbUtil, Conn, StaffID)
-        clsUtilData.dtHistoryOfMoveTableField = Query("Show Columns From HistoryOfMoveTable")
-        ' The front end's link to other systems (none chosen), read when a paid bill completes.
-        clsUtilData.POSExportToOtherSystem = New POSExportDataToOtherSystem.POSExportDataToOtherSystem(DbUtil, Conn)
-        ' The loyalty link (loyalty off), read when a bill is paid.
-        clsUtilData.POSPTTProperty = New POSManagePTTFeature.POSPTTFeature()
+        FrontState.LoadFrontState(DbUtil, Conn, ShopID, ComputerID, StaffID)
     End Sub
 
     Public Function NewManager() As Global.POSMainManageTransaction.POSMainManageTransaction

@@ -41,6 +41,17 @@ Public Class KitchenDisplayTests
     End Sub
 
     <Fact>
+    Public Sub KDSForWebService_AddTransactionAndOrder_MakesTheBillOnTheComputerAsked()
+        Dim kds As Data_KDSDetailForWebService = Nothing
+        Dim resultText As String = ""
+
+        Assert.True(db.NewManager().KDSForWebService_AddTransactionAndOrder(1, 2, "", 1, Orders("F01", 1), kds, resultText), resultText)
+
+        Assert.Equal({2, 2}, {kds.ComputerID, clsUtilData.POSComputerID})
+        Assert.Equal(1, db.Query("Select * From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = 2", kds.TransactionID).Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub KDSForWebService_AddTransactionAndOrder_ForHoldBillCountsItsOwnQueue()
         Dim kds As Data_KDSDetailForWebService = Nothing
         Dim resultText As String = ""

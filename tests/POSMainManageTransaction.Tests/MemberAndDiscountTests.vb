@@ -139,6 +139,23 @@ Public Class MemberAndDiscountTests
     End Sub
 
     <Fact>
+    Public Sub MemberRedeemPoint_RefusesMorePointsThanTheMemberHas()
+        db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 80)")
+        Dim message As String = Nothing
+
+        Answering(Sub() manager.MemberRedeemPoint(7),
+                  Answer("frmRedeemPoint", Sub(f)
+                                               Control(Of TextBox)(f, "txtRedeemPoint").Text = "500"
+                                               Control(Of Button)(f, "btnOK").PerformClick()
+                                               message = Control(Of Label)(f, "lblMessage").Text
+                                               Control(Of Button)(f, "btnCancel").PerformClick()
+                                           End Sub))
+
+        Assert.Equal("Not enough reward point", message)
+        Assert.Equal(80D, manager.GetMemberTotalRewardPoint(7))
+    End Sub
+
+    <Fact>
     Public Sub Prepaid_ViewInfo_ShowsTheMembersPrepaidBalance()
         db.Execute("Insert Into MemberPrepaid(MemberID, Balance) Values(7, 250.5)")
         Dim shown As String = Nothing

@@ -7,11 +7,6 @@ Public Class SessionTests
     Private ReadOnly standInLog As New StandInLogFile()
     Private ReadOnly today As Date = clsUtilData.POSCurrentDate
 
-    Public Sub New()
-        ' The front end's loyalty link (feature off), read at end of day.
-        clsUtilData.POSPTTProperty = New POSManagePTTFeature.POSPTTFeature()
-    End Sub
-
     <Fact>
     Public Sub Session_OpenOrGetCurrentSession_OpensWithTheOpeningCashThenFindsIt()
         Assert.False(Answering(Function() manager.Session_OpenOrGetCurrentSession(), Press("frmSessionAmount", "btnCancel")))
@@ -231,7 +226,6 @@ Public Class SessionTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         standInLog.Dispose()
-        clsUtilData.POSPTTProperty = Nothing
         clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data()
         clsUtilData.POSCurrentSessionID = 0
         clsUtilData.POSCurrentSessionDate = Nothing

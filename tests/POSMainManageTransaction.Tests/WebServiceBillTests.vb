@@ -13,7 +13,6 @@ Public Class WebServiceBillTests
     Public Sub New()
         db.Execute("Update ComputerName Set PrintBillDetail = 1")
         db.LoadFrontState()
-        clsUtilData.POSReceiptPrinter = New ReceiptPrinterDetail_Data
         manager = New Global.POSMainManageTransaction.POSMainManageTransaction(db.DbUtil, db.Conn, True)
     End Sub
 
