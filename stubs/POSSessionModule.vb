@@ -57,7 +57,12 @@ Namespace POSSessionModule
         Public Function CloseCurrentSession(ByVal sessionID As Integer, ByVal computerID As Integer, ByVal staffData As POSTypeClass.Data_StaffDetail,
                                             ByVal isAutoClose As Boolean, ByRef closedSessionID As Integer, ByVal isCloseEndDay As Boolean) As Boolean
             If StubSql.Execute(_conn, "Update Session Set CloseStaffID = @p0, CloseSessionDateTime = Now(), SessionUpdateDate = Now() " & _
-                               "Where SessionID = @p1 AND ComputerID = @p2 AND CloseSessionDateTime Is Null", staffData.iStaffID, sessionID, computerID) = 0 Then Return False
+                               "Where SessionID = @p1 AND ComputerID = @p2 AND CloseSessionDateTime Is Null", staffData.iStaffID, sessionID, computerID) = 0 Then
+                ' Ending the day after its last session was closed: that session stays as it was closed.
+                If Not isCloseEndDay OrElse StubSql.Query(_conn, "Select SessionID From Session Where SessionID = @p0 AND ComputerID = @p1", sessionID, computerID).Rows.Count = 0 Then Return False
+                closedSessionID = sessionID
+                Return True
+            End If
             closedSessionID = sessionID
             If FrontUtil.clsUtilData.POSShopProperty("HasBankAccountFeature") <> 0 Then CreateSessionAccount(sessionID, computerID)
             StandInLog.Write("POSSessionModule.PrintCloseSession", "SessionID=" & sessionID, "ComputerID=" & computerID, "StaffID=" & staffData.iStaffID,

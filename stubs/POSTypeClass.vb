@@ -407,7 +407,8 @@ Namespace POSTypeClass
             Open = 1
             Active = 1
             PaySuccess = 2
-            Billed = 2
+            ' Paid to a bill that is not settled yet: a state of its own, apart from PaySuccess (end of day refuses it).
+            Billed = 6
             HoldOrder = 9
             OtherReceiptPaidSuccess = 11
             WaitingForSettlePayment = 12

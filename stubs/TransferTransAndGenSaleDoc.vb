@@ -14,10 +14,13 @@ Namespace TransferTransAndGenSaleDoc
                                                                        ByVal isFromBackOffice As Boolean, ByVal staffID As Integer,
                                                                        ByVal transferComputerID As Integer, ByVal useLockTableFunction As Boolean,
                                                                        ByVal updateDateTime As String) As Boolean
-            ' False when the front tables hold no such transaction.
+            ' A transaction no longer in the front tables was moved before: True when the real tables hold it, else False.
             If StubSql.Query(conn, "Select TransactionID From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", _
-                             transactionID, computerID).Rows.Count = 0 Then Return False
-            ' Each front table (name ending in "Front") whose real table is in the database gives the
+                             transactionID, computerID).Rows.Count = 0 Then
+                Return StubSql.Query(conn, "Select TransactionID From OrderTransaction Where TransactionID = @p0 AND ComputerID = @p1", _
+                                     transactionID, computerID).Rows.Count > 0
+            End If
+            ' Each front table (name ending in "Front") whose real table is in the database moves the
             ' transaction's rows to it, in the columns both have; a repeated transfer replaces them.
             Dim pairs As DataTable = StubSql.Query(conn, "Select f.TABLE_NAME As FrontTable, r.TABLE_NAME As RealTable " & _
                 "From information_schema.TABLES f Join information_schema.TABLES r On r.TABLE_SCHEMA = f.TABLE_SCHEMA " & _
@@ -37,6 +40,7 @@ Namespace TransferTransAndGenSaleDoc
                     StubSql.Execute(conn, "Delete From `" & pair("RealTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
                     StubSql.Execute(conn, "Insert Into `" & pair("RealTable").ToString() & "`(" & columnList & ") Select " & columnList & _
                                     " From `" & pair("FrontTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+                    StubSql.Execute(conn, "Delete From `" & pair("FrontTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
                 Next
                 StubSql.Execute(conn, "Update OrderTransaction Set UpdateDate = @p2 Where TransactionID = @p0 AND ComputerID = @p1", _
                                 transactionID, computerID, StubSql.FromSqlLiteral(updateDateTime))

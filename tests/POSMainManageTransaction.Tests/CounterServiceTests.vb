@@ -64,10 +64,12 @@ Public Class CounterServiceTests
                   Press("frmPOSPayment", "btnPay"))
 
         Assert.Equal(2, shownLines)
-        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
+        ' The paid sale has moved to the real tables.
+        Assert.Empty(db.Query("Select * From OrderTransactionFront").Rows)
+        Dim bill As DataRow = db.Query("Select * From OrderTransaction").Rows(0)
         Assert.Equal({2, 1}, {CInt(bill("TransactionStatusID")), CInt(bill("ReceiptID"))})
-        Assert.Equal({"50:1.0000:150.0000:Invoice payment"}, db.Query("Select Concat(ProductID, ':', Amount, ':', Price, ':', OtherFoodName) From OrderDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
-        Assert.Equal({"20:150.0000"}, db.Query("Select Concat(PayTypeID, ':', PayPrice) From PayDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+        Assert.Equal({"50:1.0000:150.0000:Invoice payment"}, db.Query("Select Concat(ProductID, ':', Amount, ':', Price, ':', OtherFoodName) From OrderDetail").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+        Assert.Equal({"20:150.0000"}, db.Query("Select Concat(PayTypeID, ':', PayPrice) From PayDetail").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
         Dim invoice As DataRow = db.Query("Select * From GARLARIA_CounterService_InvoiceDetail").Rows(0)
         Assert.Equal({"INV-7", "Malee", "0105"}, {invoice("InvoiceNo"), invoice("CustomerName"), invoice("TaxID")})
         Assert.Equal({CInt(bill("TransactionID")), 150}, {CInt(invoice("TransactionID")), CInt(invoice("NetPrice"))})

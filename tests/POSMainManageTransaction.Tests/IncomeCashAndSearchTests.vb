@@ -172,6 +172,26 @@ Public Class IncomeCashAndSearchTests
     End Sub
 
     <Fact>
+    Public Sub ViewOrderDetail_ByTable_RefusesATableWhoseBillWasPaidMovedAndClosed()
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        Dim manager = db.NewManager()
+        Dim bill As Data_TransactionDetail = db.OpenBill(manager, 5)
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                   "Values(1, @p0, @p1, 1, 1, 40, 40, 1, 1)", bill.TransactionID, bill.ComputerID)
+        bill = db.Refresh(manager, 5)
+        Dim resultText As String = ""
+        Assert.True(manager.FastPayTransaction(bill, New Data_PaymentResult, False, resultText), resultText)
+        Assert.True(manager.MoveCompleteTransaction(bill.TransactionID, bill.ComputerID, resultText), resultText)
+        Assert.True(manager.CloseTable(5, resultText), resultText)
+
+        Assert.False(manager.ViewOrderDetail(5, resultText))
+
+        Assert.StartsWith("ไม่พบรายการของโต๊ะที่เลือก", resultText)
+        Assert.DoesNotContain(standInLog.Lines(), Function(l) l.Contains("DisplayCurrentOrderDetail"))
+    End Sub
+
+    <Fact>
     Public Sub ViewOrderDetail_ByTransaction_ShowsTheBillOrTheClosedBillsForMinusOne()
         Dim manager = db.NewManager()
         Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)

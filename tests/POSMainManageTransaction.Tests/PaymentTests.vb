@@ -111,7 +111,7 @@ Public Class PaymentTests
     End Sub
 
     <Fact>
-    Public Sub MoveCompleteTransaction_CopiesThePaidBillToTheRealTables()
+    Public Sub MoveCompleteTransaction_MovesThePaidBillToTheRealTables()
         Dim detail As Data_TransactionDetail = BillOfTable5()
         Assert.True(manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), resultText)
 
@@ -123,7 +123,8 @@ Public Class PaymentTests
         Assert.False(IsDBNull(real("UpdateDate")))
         Assert.Equal(2, db.Query("Select * From OrderDetail Where TransactionID = @p0", detail.TransactionID).Rows.Count)
         Assert.Equal(1, db.Query("Select * From PayDetail Where TransactionID = @p0 AND PayPrice = 80", detail.TransactionID).Rows.Count)
-        Assert.Equal(1, db.Query("Select * From OrderTransactionFront").Rows.Count)
+        Assert.Equal(0, db.Query("Select * From OrderTransactionFront").Rows.Count)
+        Assert.Equal(0, db.Query("Select * From OrderDetailFront").Rows.Count)
     End Sub
 
     <Fact>

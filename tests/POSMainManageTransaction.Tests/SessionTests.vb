@@ -80,6 +80,35 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub Session_EndCurrentDay_EndsADayOfPaidBillsWhoseTablesWereClosed()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, VATType, PrinterID) Values(10, 'P10', 'Pad Thai', 1, 1, '')")
+        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) Values(10, 1, 1, 60, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)")
+        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.GrantPermission("POS_CloseSession")
+        db.GrantPermission("POS_EndDay", 2)
+        db.OpenSession(500)
+        Dim resultText As String = ""
+        ' Each bill is paid, its table left (served closed) and then closed, as the front end does.
+        For Each tableID As Integer In {5, 6}
+            Dim bill As Data_TransactionDetail = db.OpenBill(manager, tableID)
+            Dim payComplete As Boolean
+            Assert.True(manager.AddNewProduct(10, 1, 0, bill, resultText), resultText)
+            Assert.True(manager.SubmitOrderToKitchen(bill, resultText), resultText)
+            Assert.True(manager.FastPayTransaction(bill, New Data_PaymentResult, payComplete, resultText), resultText)
+            Assert.True(manager.LeaveTableAfterAccess(bill, resultText), resultText)
+            Assert.True(manager.CloseTable(tableID, resultText), resultText)
+        Next
+        Assert.True(manager.Session_CloseCurrentSession(resultText), resultText)
+
+        Assert.True(Answering(Function() manager.Session_EndCurrentDay(resultText), Press("frmPOSConfirm", "btnYes")), resultText)
+
+        Assert.Equal(1, CInt(db.Query("Select IsEndDay From SessionEndDayDetail Where SessionDate = @p0", today).Rows(0)(0)))
+        Assert.Equal(0, db.Query("Select * From OrderTransactionFront").Rows.Count)
+        Assert.Equal({2, 2}, db.Query("Select TransactionStatusID From OrderTransaction Where ReceiptID <> 0").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
+    End Sub
+
+    <Fact>
     Public Sub Session_EndCurrentDay_IsRefusedWhileAnotherComputerOrABillIsStillOpen()
         db.OpenSession(500)
         db.Execute("Insert Into Session(SessionID, ComputerID, ProductLevelID, SessionDate) Values(1, 2, 1, @p0)", today)

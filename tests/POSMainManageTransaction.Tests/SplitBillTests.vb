@@ -140,9 +140,11 @@ Public Class SplitBillTests
 
     <Fact>
     Public Sub Split_MoveCompleteTransactionAfterPayment_ClosesTheTableWhenTheLastSplitIsPaid()
-        ' Paid bills stay in the front tables (auto close after paid), so the paid split is still listed.
+        ' A kitchen-display shop with auto close after paid keeps paid bills in the front tables (they go to the
+        ' display, not to the real tables), so the paid split is still listed.
         db.Execute("Update MainProperty Set AutoCloseTransactionAfterPaid = 1")
         db.LoadFrontState()
+        clsUtilData.POSHasKDSSystem = True
         Dim split As Data_TransactionDetail = PaidSplitOfTable5(movingEveryOrder:=True)
         Dim isMoveOriginal As Boolean = False
         Dim resultText As String = ""
@@ -150,7 +152,8 @@ Public Class SplitBillTests
         Assert.True(manager.Split_MoveCompleteTransactionAfterPayment(split, isMoveOriginal, resultText), resultText)
 
         Assert.True(isMoveOriginal)
-        Assert.Equal(0, CInt(Bill(transID)("HasOrder")))
+        Assert.Equal(0, CInt(db.Query("Select HasOrder From OrderTransaction Where TransactionID = @p0", transID).Rows(0)(0)))
+        Assert.Empty(db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows)
         Assert.Empty(db.Query("Select * From TableNoForOrder").Rows)
         Assert.Equal(0, CInt(db.Query("Select Status From TableNo Where TableID = 5").Rows(0)(0)))
     End Sub
@@ -207,6 +210,7 @@ Public Class SplitBillTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        clsUtilData.POSHasKDSSystem = False
         db.Dispose()
     End Sub
 End Class

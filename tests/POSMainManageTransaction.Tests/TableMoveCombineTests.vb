@@ -219,9 +219,10 @@ Public Class TableMoveCombineTests
 
     ''' <summary>The bill whose orders went to another bill: closed as moved (status 7, no order) and copied to the real tables.</summary>
     Private Sub AssertClosedByMove(ByVal transID As Integer)
-        Assert.Equal({7, 0}, {CInt(Bill(transID)("TransactionStatusID")), CInt(Bill(transID)("HasOrder"))})
+        Assert.Empty(db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows)
         Assert.Equal(0, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", transID).Rows.Count)
-        Assert.Equal(7, CInt(db.Query("Select TransactionStatusID From OrderTransaction Where TransactionID = @p0", transID).Rows(0)(0)))
+        Dim real As DataRow = db.Query("Select TransactionStatusID, HasOrder From OrderTransaction Where TransactionID = @p0", transID).Rows(0)
+        Assert.Equal({7, 0}, {CInt(real("TransactionStatusID")), CInt(real("HasOrder"))})
         Assert.Empty(Links(transID))
     End Sub
 

@@ -195,9 +195,11 @@ Public Class WebServiceBillTests
 
         Assert.True(manager.WebService_Payment(bill, FrontDatabase.ComputerID + 1, 1, "Tablet", 0, 0, 0, 0, "", "", resultID, resultText), resultText)
 
-        Dim paid As DataRow = db.Query("Select TransactionStatusID, ReceiptID From OrderTransactionFront").Rows(0)
+        ' The paid bill has moved to the real tables.
+        Assert.Empty(db.Query("Select * From OrderTransactionFront").Rows)
+        Dim paid As DataRow = db.Query("Select TransactionStatusID, ReceiptID From OrderTransaction").Rows(0)
         Assert.Equal({2, 1}, {CInt(paid("TransactionStatusID")), CInt(paid("ReceiptID"))})
-        Assert.Equal({"1:80.0000:Tablet"}, db.Query("Select Concat(PayTypeID, ':', PayPrice, ':', PaidBy) From PayDetailFront").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+        Assert.Equal({"1:80.0000:Tablet"}, db.Query("Select Concat(PayTypeID, ':', PayPrice, ':', PaidBy) From PayDetail").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
         Assert.Equal(0, CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = 5").Rows(0)(0)))
         Assert.Equal({2, 1}, {CInt(db.Query("Select TabletComputerID From PayDetailFromTabletLink").Rows(0)(0)), CInt(db.Query("Select CashierComputerID From PayDetailFromTabletLink").Rows(0)(0))})
     End Sub
