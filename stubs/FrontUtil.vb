@@ -56,6 +56,17 @@ Namespace FrontUtil
             Public CodeStartPosition As Integer = -1
         End Class
 
+        ''' <summary>
+        ''' Where a staff card or barcode read holds the user name and the password: start (0 for the first character) and
+        ''' length (0: to the end) in the text the read gives (a card's code, a barcode as it is).
+        ''' </summary>
+        Public Class StaffBarCodeReaderSetting_Data
+            Public UserNameStartPosition As Integer
+            Public UserNameLength As Integer
+            Public PasswordStartPosition As Integer
+            Public PasswordLength As Integer
+        End Class
+
         ''' <summary>One sale mode of ordering from the web API.</summary>
         Public Class OrderingFromWebAPISaleMode_Data
             Public APISaleType As Integer
@@ -155,7 +166,7 @@ Namespace FrontUtil
         ''' <summary>Magnetic card reader format; Nothing when none is set.</summary>
         Public Shared POSMagneticReaderProperty As Object
         ''' <summary>Staff card reader format; Nothing when none is set.</summary>
-        Public Shared POSStaffBarCodeReaderSetting As Object
+        Public Shared POSStaffBarCodeReaderSetting As StaffBarCodeReaderSetting_Data
         Public Shared POSReceiptPrinter As POSTypeClass.ReceiptPrinterDetail_Data
         ''' <summary>
         ''' The link to the export system (AOT, TR Cloud ...), set by the host to the export
@@ -242,7 +253,9 @@ Namespace FrontUtil
                                                     ByVal transactionID As Integer, ByVal computerID As Integer,
                                                     ByVal fromComputerID As Integer, ByVal staffID As Integer,
                                                     ByVal tableID As Integer, ByVal messageText As String)
-            Throw New NotImplementedException()
+            ' The print manager is another program: a plain stand-in.
+            StandInLog.Write("clsUtilData.SendMessageToPrintManager", "TransactionID=" & transactionID, "ComputerID=" & computerID, _
+                             "FromComputerID=" & fromComputerID, "StaffID=" & staffID, "TableID=" & tableID, "Message=" & messageText)
         End Sub
 
         Public Shared Sub SetAllPropertyBySaleMode(ByVal saleMode As Integer)

@@ -141,7 +141,8 @@ Namespace POSAuthorizeAndMessageModule
         ''' </summary>
         Public Shared Sub SetAuthorizeStaffData(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,
                                                 ByVal staffID As Integer, ByRef authorizeData As POSTypeClass.Data_POSAuthorize)
-            Throw New NotImplementedException()
+            If authorizeData Is Nothing Then authorizeData = New POSTypeClass.Data_POSAuthorize()
+            authorizeData.AuthorizeStaffID = staffID
         End Sub
 
 #End Region

@@ -1,7 +1,6 @@
 ' Stand-in for the maker's POSBitSlot library (the time-slot bookings of spa products), rebuilt from its
 ' callers in src/.
-' This is the project's own data logic, not a device or another system: it is not written yet and throws
-' NotImplementedException.
+' Spa slot booking is a calculation engine that would outgrow its callers: a plain stand-in (one line to StandInLog).
 
 Namespace POSBitSlot
 
@@ -11,7 +10,8 @@ Namespace POSBitSlot
                                                              ByVal sqlTrans As MySqlTransaction, ByVal transactionID As Integer,
                                                              ByVal computerID As Integer, ByVal saleDate As Date,
                                                              ByVal noRangeInHour As Integer, ByVal noMinuteInRange As Integer)
-            Throw New NotImplementedException()
+            StandInLog.Write("BitSlotControl.ClearSlotTimeForCompleteSpaProduct", "TransactionID=" & transactionID, "ComputerID=" & computerID, _
+                             "SaleDate=" & saleDate.ToString("yyyy-MM-dd"))
         End Sub
 
     End Class

@@ -1,7 +1,7 @@
 ' Stand-in for the maker's POSCalculateGPOrderModule library (sale and gross-profit figures of each order
 ' line), rebuilt from its callers in src/.
-' This is the project's own computation, not a device or another system: it is not written yet and throws
-' NotImplementedException.
+' CalculateOrderDetailForGP is a calculation engine that would outgrow its callers: a plain stand-in (one line to
+' StandInLog). CheckAndReCalculateForMissingGP is not written yet and throws NotImplementedException.
 
 Namespace POSCalculateGPOrderModule
 
@@ -12,7 +12,10 @@ Namespace POSCalculateGPOrderModule
                                                          ByVal shopID As Integer, ByVal shopVAT As Decimal, ByVal serviceCharge As Decimal,
                                                          ByVal serviceChargeType As Integer, ByVal isFrontTable As Boolean,
                                                          ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSCalculateGPOrder.CalculateOrderDetailForGP", "TransactionID=" & transactionID, "ComputerID=" & computerID, _
+                             "SaleDate=" & saleDate.ToString("yyyy-MM-dd"), "ShopID=" & shopID)
+            resultText = ""
+            Return True
         End Function
 
         Public Shared Function CheckAndReCalculateForMissingGP(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,

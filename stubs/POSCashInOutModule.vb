@@ -56,14 +56,22 @@ Namespace POSCashInOutModule
         End Sub
 
         Public Sub DeleteCashInCashOutDataFromTransaction(ByVal transactionID As Integer, ByVal computerID As Integer, ByRef resultText As String)
-            Throw New NotImplementedException()
+            StubSql.Execute(_conn, "Delete From CashInOutDetail Where TransactionID = @p0 AND TransactionComputerID = @p1", transactionID, computerID)
+            resultText = ""
         End Sub
 
         Public Sub InsertCashInCashOutDataFromTransaction(ByVal productIDList() As Integer, ByVal sessionID As Integer, ByVal computerID As Integer,
                                                           ByVal priceList() As Decimal, ByVal saleDate As Date, ByVal note As String,
                                                           ByVal cashType As Integer, ByVal isFromTransaction As Boolean,
                                                           ByVal transactionID As Integer, ByVal transactionComputerID As Integer)
-            Throw New NotImplementedException()
+            ' One entry of cashType for each product and its price, noted with the product's name; one from a bill carries the bill.
+            For i As Integer = 0 To productIDList.Length - 1
+                StubSql.Execute(_conn, "Insert Into CashInOutDetail(CashType, ShopID, ComputerID, SessionID, SaleDate, CashAmount, Note, StaffID, InsertDateTime, " & _
+                                "ProductID, TransactionID, TransactionComputerID) Values(@p0, @p1, @p2, @p3, @p4, @p5, Concat(@p6, IfNull((Select ProductName " & _
+                                "From Products Where ProductID = @p7), '')), @p8, Now(), @p7, @p9, @p10)", cashType, FrontUtil.clsUtilData.POSShopID, computerID, _
+                                sessionID, saleDate.Date, priceList(i), note, productIDList(i), _staffID, If(isFromTransaction, transactionID, 0), _
+                                If(isFromTransaction, transactionComputerID, 0))
+            Next
         End Sub
 
     End Class

@@ -217,8 +217,21 @@ Namespace POSDBSQLFront
                                              "Where r.TransactionID = @p0 AND r.ComputerID = @p1", transID, transComID)
         End Sub
 
+        ''' <summary>
+        ''' The lines already on the bill that orders are moved to, one row for each product (by OtherFoodName when it has
+        ''' none) and set type of its live orders (not void or cancelled): their TotalAmount, their first line (MinOrderDetailID)
+        ''' with its Price and SubmitOrderDateTime (Date.MinValue while not sent), and AlreadyProcess 0 for the caller to mark.
+        ''' </summary>
         Public Shared Function GetOrderProductForCopyOrderTo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
-            Throw New NotImplementedException()
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select g.ProductID, g.OtherFoodName, g.ProductSetType, g.TotalAmount, g.MinOrderDetailID, od.Price, od.SubmitOrderDateTime, " & _
+                "0 As AlreadyProcess From (Select ProductID, OtherFoodName, ProductSetType, Sum(Amount) As TotalAmount, Min(OrderDetailID) As MinOrderDetailID " & _
+                "From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID Not In (@p2, @p3) Group By ProductID, OtherFoodName, ProductSetType) g " & _
+                "Join OrderDetailFront od On od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID = g.MinOrderDetailID Order By g.MinOrderDetailID", _
+                transID, transComID, CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+            For Each row As DataRow In dt.Rows
+                If IsDBNull(row("SubmitOrderDateTime")) Then row("SubmitOrderDateTime") = Date.MinValue
+            Next
+            Return dt
         End Function
 
         Public Shared Function GetTableName(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal tableID As Integer) As String
@@ -275,11 +288,26 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function IsEVoucherProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productID As Integer) As Boolean
-            Throw New NotImplementedException()
+            ' A product sold as e-vouchers has its ProductEVoucherSetting row.
+            Return StubSql.Query(objCnn, "Select ProductID From ProductEVoucherSetting Where ProductID = @p0", productID).Rows.Count > 0
         End Function
 
+        ''' <summary>
+        ''' The pairs of a product of productIDListFrom and one of productIDListTo (IDs separated by commas) that may not be on
+        ''' one bill (ProductCanNotOrderTogether, a pair either way round): ForOrderProductName is the one of the first list,
+        ''' ProductName the other.
+        ''' </summary>
         Public Shared Function NotOrderTogether_GetProductCanNotOrderTogetherWithGroupOfProduct(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal productIDListFrom As String, ByVal productIDListTo As String) As DataTable
-            Throw New NotImplementedException()
+            If productIDListFrom.Trim() = "" OrElse productIDListTo.Trim() = "" Then Return New DataTable()
+            Dim values As New List(Of Object)
+            Dim fromList As String = StubSql.InList(productIDListFrom, values)
+            Dim toList As String = StubSql.InList(productIDListTo, values)
+            Return StubSql.Query(objCnn, "Select f.ProductName As ForOrderProductName, t.ProductName From ProductCanNotOrderTogether n " & _
+                "Join Products f On f.ProductID = n.ProductID Join Products t On t.ProductID = n.NotTogetherProductID " & _
+                "Where n.ProductID In (" & fromList & ") AND n.NotTogetherProductID In (" & toList & ") Union All " & _
+                "Select f.ProductName, t.ProductName From ProductCanNotOrderTogether n " & _
+                "Join Products f On f.ProductID = n.NotTogetherProductID Join Products t On t.ProductID = n.ProductID " & _
+                "Where n.NotTogetherProductID In (" & fromList & ") AND n.ProductID In (" & toList & ")", values.ToArray())
         End Function
 
         Public Shared Function OrderFromWebAPI_ClearOrderingCodeAndRequestForQROrdering(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String) As Integer
@@ -329,7 +357,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function ProductionProgram_GetPayment(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException()
+            ' The production program pays with the shop's stock-document pay types (as ProductionProgram_GetDocumentTypeForPayment).
+            Return StubSql.Query(objCnn, "Select PayTypeID As TypeID From PayType Where ProductLevelID = @p0 " & _
+                                 "AND (SaleDocumentTypeID Is Not Null OR VoidDocumentTypeID Is Not Null) Order By PayTypeID", shopID)
         End Function
 
         Public Shared Function SetBeginTimeInTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal beginTime As String) As Integer
@@ -498,7 +528,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function DeleteUseVoucherCoupon(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal voucherTypeID As Integer, ByVal voucherID As Integer, ByVal voucherComputerID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The voucher or coupon is free again: its use on a bill (PayByVoucherFront row) goes.
+            Return StubSql.Execute(objCnn, "Delete From PayByVoucherFront Where VoucherTypeID = @p0 AND VoucherID = @p1 AND VoucherComputerID = @p2", _
+                                   voucherTypeID, voucherID, voucherComputerID)
         End Function
 
     End Class

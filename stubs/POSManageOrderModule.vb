@@ -987,7 +987,10 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Function Discount_ConvertNPromotionOrderToBonusProduct(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal isConvert As Boolean) As Boolean
-            Throw New NotImplementedException()
+            ' Promotion orders and bonus products are the promotion engine's, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.Discount_ConvertNPromotionOrderToBonusProduct", "TransactionID=" & transDetail.TransactionID, _
+                             "ComputerID=" & transDetail.ComputerID, "IsConvert=" & isConvert)
+            Return True
         End Function
 
         Public Function InsertPricePromotionAndBonusProductIntoOrderPromotionDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
@@ -998,7 +1001,8 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub SCDDiscount_CheckTransactionForSCDDetail(ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            ' The senior-citizen discount is the discount engine's, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.SCDDiscount_CheckTransactionForSCDDetail", "TransactionID=" & transDetail.TransactionID, "ComputerID=" & transDetail.ComputerID)
         End Sub
 
         Public Function DiscountDialog(ByVal discountType As POSTypeClass.DiscountType, ByVal priceGroupID As Integer,
@@ -1064,7 +1068,9 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Sub CheckAndResetPromotionPackageCurrentMemberAndReCalculateDiscount(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal memberID As Integer)
-            Throw New NotImplementedException()
+            ' Promotion packages are the promotion engine's, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.CheckAndResetPromotionPackageCurrentMemberAndReCalculateDiscount", "TransactionID=" & transDetail.TransactionID, _
+                             "ComputerID=" & transDetail.ComputerID, "MemberID=" & memberID)
         End Sub
 
 #End Region
@@ -1072,7 +1078,12 @@ Namespace POSManageOrderModule
 #Region "Other income and other receipt"
 
         Public Function OtherIncome_AddOtherIncomeForPayment(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The bill's other incomes not saved yet (IncomeID -1) are saved with their name and amount.
+            Dim newIncomes As New List(Of POSTypeClass.Data_AddEditOtherIncome)
+            For Each income As POSTypeClass.Data_OtherIncome In transDetail.OtherIncomeList
+                If income.IncomeID = -1 Then newIncomes.Add(New POSTypeClass.Data_AddEditOtherIncome With {.IncomeName = income.IncomeName, .IncomeAmount = income.IncomeAmount})
+            Next
+            Return OtherIncome_AddOrUpdateOtherIncomeFromList(transDetail, newIncomes, resultText)
         End Function
 
         ''' <summary>
@@ -1114,7 +1125,7 @@ Namespace POSManageOrderModule
             transDetail.OtherIncomeList = New List(Of POSTypeClass.Data_OtherIncome)()
             transDetail.TransactionSummary.fOtherIncomeSummary = 0
             For Each row As DataRow In ListOtherIncome(transDetail).Rows
-                transDetail.OtherIncomeList.Add(New POSTypeClass.Data_OtherIncome With {.IncomeID = CInt(row("IncomeID"))})
+                transDetail.OtherIncomeList.Add(New POSTypeClass.Data_OtherIncome With {.IncomeID = CInt(row("IncomeID")), .IncomeName = row("IncomeName").ToString(), .IncomeAmount = CDec(row("IncomeAmount"))})
                 transDetail.TransactionSummary.fOtherIncomeSummary += CDec(row("IncomeAmount"))
             Next
         End Sub
@@ -1134,7 +1145,11 @@ Namespace POSManageOrderModule
         End Function
 
         Public Function OtherReceipt_ResetExcludeVATAndServiceCharge(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal skipCalculate As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The bill's VAT and service charge are worked out by the price and discount engine, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.OtherReceipt_ResetExcludeVATAndServiceCharge", "TransactionID=" & transDetail.TransactionID, _
+                             "ComputerID=" & transDetail.ComputerID, "SkipCalculate=" & skipCalculate)
+            resultText = ""
+            Return True
         End Function
 
 #End Region
@@ -1150,11 +1165,14 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub Buffet_ManageOrderDataAfterPaidTransaction(ByVal transactionID As Integer, ByVal computerID As Integer, ByRef resultText As String)
-            Throw New NotImplementedException()
+            ' How orders added to a paid buffet bill are priced and linked is the promotion and discount engine's, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.Buffet_ManageOrderDataAfterPaidTransaction", "TransactionID=" & transactionID, "ComputerID=" & computerID)
+            resultText = ""
         End Sub
 
         Public Sub Buffet_ResetOrderLinkToNormalForOrderDataAfterPaidTransaction(ByVal transactionID As Integer, ByVal computerID As Integer, ByRef resultText As String)
-            Throw New NotImplementedException()
+            StandInLog.Write("POSManageOrderModule.Buffet_ResetOrderLinkToNormalForOrderDataAfterPaidTransaction", "TransactionID=" & transactionID, "ComputerID=" & computerID)
+            resultText = ""
         End Sub
 
         Public Function Buffet_CheckLinkAndOrderDiscountDetailAfterPaidTransactionAtEndDay(ByRef resultText As String) As Boolean
@@ -1268,7 +1286,8 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub InsertKDSRefreshDataForDisplayQueueAndSendMessage(ByVal transactionID As Integer, ByVal computerID As Integer)
-            Throw New NotImplementedException()
+            ' Telling the kitchen and queue display screens to refresh: devices, a plain stand-in.
+            StandInLog.Write("POSManageOrderModule.InsertKDSRefreshDataForDisplayQueueAndSendMessage", "TransactionID=" & transactionID, "ComputerID=" & computerID)
         End Sub
 
         Public Function GetTransactionOrderAndProcessList(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal isClosed As Boolean,

@@ -37,7 +37,11 @@ Namespace POSOrderProcessSQL
         End Function
 
         Public Shared Function KDS_InsertNewKDSTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The bill goes on the kitchen display as a new incomplete transaction started now by the logged-in staff (a row it had is replaced).
+            StubSql.Execute(objCnn, "Delete From KDSTransactionDetailFront Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID)
+            Return StubSql.Execute(objCnn, "Insert Into KDSTransactionDetailFront(TransactionID, ComputerID, TransactionName, StartStaffID, StartDateTime, KDSStatus, SaleDate, ShopID) " & _
+                                   "Select TransactionID, ComputerID, TransactionName, @p2, Now(), @p3, SaleDate, ShopID From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                   transID, transComID, FrontUtil.clsUtilData.POSStaffData.iStaffID, CInt(POSTypeClass.Data_KDSTransactionDetail.DataKitchenDisplayTransactionStatus.InComplete))
         End Function
 
         Public Shared Function KDS_MoveKDSOrderProcessDetailToNewKDSOrderProcessDetailFront(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal fromOrderDetailID As Integer, ByVal fromTableID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer, ByVal toOrderDetailID As Integer, ByVal toTableID As Integer, ByVal moveAmount As Decimal, ByVal saleDate As Date, ByVal isForSplitTransaction As Boolean, ByVal fromSplitName As String, ByVal toSplitName As String) As Integer
@@ -47,7 +51,8 @@ Namespace POSOrderProcessSQL
         End Function
 
         Public Shared Function KDS_UpdateTransactionReferenceNoAndIsPaidInHeader(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal transactionReferenceNo As String, ByVal isPaid As Integer) As Integer
-            Throw New NotImplementedException()
+            Return StubSql.Execute(objCnn, "Update KDS_OrderProcessHeaderFront Set TransactionReferenceNo = @p2, IsPaid = @p3 Where TransactionID = @p0 AND ComputerID = @p1", _
+                                   transID, transComID, transactionReferenceNo, isPaid)
         End Function
 
     End Class

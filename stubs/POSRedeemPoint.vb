@@ -6,7 +6,9 @@ Namespace POSRedeemPoint
     Public Class POSRewardAndRedeemPoint
 
         Public Shared Function SetTransactionIDForDiscountFromRedeem(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal fromTransID As Integer, ByVal fromTransComID As Integer, ByVal toTransID As Integer, ByVal toTransComID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The bill's discounts paid with redeemed points follow its orders to the bill it joins.
+            Return StubSql.Execute(conn, "Update DiscountFromRedeemPoint Set TransactionID = @p2, ComputerID = @p3 Where TransactionID = @p0 AND ComputerID = @p1", _
+                                   fromTransID, fromTransComID, toTransID, toTransComID)
         End Function
 
         Public Shared Function MemberTotalRewardPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As Decimal
@@ -28,14 +30,20 @@ Namespace POSRedeemPoint
 
         Public Shared Function Prepaid_CheckCanPayTransaction(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                               ByVal transDetail As POSTypeClass.Data_TransactionDetail) As Boolean
-            Throw New NotImplementedException()
+            ' A bill that tops up a prepaid card (OrderPrepaidTopupInfoFront rows) tops up its member's: it is not paid without one.
+            If transDetail.CustomerDetail.iMemberID <> 0 OrElse StubSql.Query(conn, "Select OrderDetailID From OrderPrepaidTopupInfoFront " & _
+                    "Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID).Rows.Count = 0 Then Return True
+            POSAuthorizeAndMessageModule.POSFrontAuthorizeAndMessage.MessageDialog("Set the member whose prepaid card this bill tops up before paying.", "Prepaid", MessageBoxIcon.Exclamation)
+            Return False
         End Function
 
         Public Shared Sub SetOffLineMemberForCalculateRewardPoint(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                   ByVal transactionID As Integer, ByVal computerID As Integer,
                                                                   ByVal memberCode As String, ByVal shopID As Integer, ByVal staffID As Integer,
                                                                   ByVal updateComputerID As Integer, ByVal reasonText As String)
-            Throw New NotImplementedException()
+            ' The member code given to the bill for its reward points while members are offline (the last one given counts).
+            StubSql.Execute(conn, "Replace Into OfflineMemberForRewardPoint(TransactionID, ComputerID, MemberCode, ShopID, StaffID, UpdateComputerID, ReasonText, UpdateDateTime) " & _
+                            "Values(@p0, @p1, @p2, @p3, @p4, @p5, @p6, Now())", transactionID, computerID, memberCode, shopID, staffID, updateComputerID, reasonText)
         End Sub
 
         Public Shared Function InsertRewardPointWhenActivateMembner(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,

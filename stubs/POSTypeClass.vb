@@ -523,8 +523,11 @@ Namespace POSTypeClass
         Public VoucherDetailList As New List(Of VoucherDetail_Data)
     End Class
 
+    ''' <summary>An other income of the bill; IncomeID -1 for one the front end added that is not saved yet.</summary>
     Public Class Data_OtherIncome
         Public IncomeID As Integer
+        Public IncomeName As String = ""
+        Public IncomeAmount As Decimal
     End Class
 
     Public Class Data_OrderDetail

@@ -126,10 +126,17 @@ Namespace pRoMiSeUtil
         End Function
 
         Public Shared Sub ExtractStaffUserNamePasswordTextFromReadingSetting(ByVal extractedText As String, ByVal inputText As String,
-                                                                             ByVal staffBarCodeReaderSetting As Object,
+                                                                             ByVal staffBarCodeReaderSetting As FrontUtil.clsUtilData.StaffBarCodeReaderSetting_Data,
                                                                              ByRef userName As String, ByRef password As String)
-            Throw New NotImplementedException()
+            ' The parts of the text the read gives (extractedText) where the setting places them.
+            userName = TextPart(extractedText, staffBarCodeReaderSetting.UserNameStartPosition, staffBarCodeReaderSetting.UserNameLength)
+            password = TextPart(extractedText, staffBarCodeReaderSetting.PasswordStartPosition, staffBarCodeReaderSetting.PasswordLength)
         End Sub
+
+        ''' <summary>length characters of text from start (0 first); length 0: to the end; "" past the end.</summary>
+        Private Shared Function TextPart(ByVal text As String, ByVal start As Integer, ByVal length As Integer) As String
+            Return If(length = 0, Mid(text, start + 1), Mid(text, start + 1, length))
+        End Function
 
         Public Shared Function MaterialParsingToCodeAmountAndPrice(ByVal barcodeReadingSetting As FrontUtil.clsUtilData.BarcodeReadingSetting_Data,
                                                                    ByVal barCode As String, ByRef productCode As String,

@@ -11,6 +11,9 @@ CREATE TABLE IF NOT EXISTS `CashInOutDetail` (
   `Note` VARCHAR(255) NULL,
   `StaffID` INT NULL DEFAULT 0,
   `InsertDateTime` DATETIME NULL,
+  `ProductID` INT NULL DEFAULT 0,
+  `TransactionID` INT NULL DEFAULT 0,
+  `TransactionComputerID` INT NULL DEFAULT 0,
   PRIMARY KEY (`CashInOutID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -297,6 +300,17 @@ CREATE TABLE IF NOT EXISTS `DepositTransaction` (
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- DiscountFromRedeemPoint: a discount on a bill paid with a member's redeemed points.
+CREATE TABLE IF NOT EXISTS `DiscountFromRedeemPoint` (
+  `RedeemID` INT NOT NULL AUTO_INCREMENT,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `RedeemPoint` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `DiscountAmount` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  PRIMARY KEY (`RedeemID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Document` (
   `DocumentID` INT NOT NULL DEFAULT 0,
   `ShopID` INT NOT NULL DEFAULT 0,
@@ -508,6 +522,15 @@ CREATE TABLE IF NOT EXISTS `KDS_OrderProcessDetailFront` (
   `ComputerID` INT NOT NULL DEFAULT 0,
   `OrderDetailID` INT NOT NULL DEFAULT 0,
   `TableID` INT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- KDS_OrderProcessHeaderFront: the kitchen display's header of each bill; its reference number and paid flag are set when it is paid.
+CREATE TABLE IF NOT EXISTS `KDS_OrderProcessHeaderFront` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `TransactionReferenceNo` VARCHAR(50) NULL,
+  `IsPaid` TINYINT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetail` (
@@ -824,6 +847,19 @@ CREATE TABLE IF NOT EXISTS `MoveTransactionOrderLink2` (
   `NewComputerID` INT NOT NULL,
   `NewOrderDetailID` INT NOT NULL,
   `NewOrderLinkID` INT NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OfflineMemberForRewardPoint: the member code given to a bill for its reward points while the member is offline.
+CREATE TABLE IF NOT EXISTS `OfflineMemberForRewardPoint` (
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `MemberCode` VARCHAR(100) NULL,
+  `ShopID` INT NULL DEFAULT 0,
+  `StaffID` INT NULL DEFAULT 0,
+  `UpdateComputerID` INT NULL DEFAULT 0,
+  `ReasonText` TEXT NULL,
+  `UpdateDateTime` DATETIME NULL,
+  PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `OrderBookRecordFront` (
@@ -1417,6 +1453,13 @@ CREATE TABLE IF NOT EXISTS `ProductBuffetSetting` (
   `ProductBuffetID` INT NOT NULL DEFAULT 0,
   `BuffetTime` INT NULL DEFAULT 0,
   PRIMARY KEY (`ProductBuffetID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- ProductCanNotOrderTogether: two products that may not be on one bill (either way round), when the shop checks it.
+CREATE TABLE IF NOT EXISTS `ProductCanNotOrderTogether` (
+  `ProductID` INT NOT NULL DEFAULT 0,
+  `NotTogetherProductID` INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (`ProductID`, `NotTogetherProductID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS `ProductDept` (
