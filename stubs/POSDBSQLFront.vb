@@ -223,13 +223,17 @@ Namespace POSDBSQLFront
         ''' with its Price and SubmitOrderDateTime (Date.MinValue while not sent), and AlreadyProcess 0 for the caller to mark.
         ''' </summary>
         Public Shared Function GetOrderProductForCopyOrderTo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer) As DataTable
-            Dim dt As DataTable = StubSql.Query(objCnn, "Select g.ProductID, g.OtherFoodName, g.ProductSetType, g.TotalAmount, g.MinOrderDetailID, od.Price, od.SubmitOrderDateTime, " & _
-                "0 As AlreadyProcess From (Select ProductID, OtherFoodName, ProductSetType, Sum(Amount) As TotalAmount, Min(OrderDetailID) As MinOrderDetailID " & _
-                "From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID Not In (@p2, @p3) Group By ProductID, OtherFoodName, ProductSetType) g " & _
-                "Join OrderDetailFront od On od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID = g.MinOrderDetailID Order By g.MinOrderDetailID", _
-                transID, transComID, CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+            ' Called under the move's table lock, which holds OrderDetailFront without an alias.
+            Dim dt As DataTable = StubSql.Query(objCnn, "Select ProductID, OtherFoodName, ProductSetType, Sum(Amount) As TotalAmount, Min(OrderDetailID) As MinOrderDetailID, " & _
+                "0 As AlreadyProcess From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID Not In (@p2, @p3) " & _
+                "Group By ProductID, OtherFoodName, ProductSetType Order By MinOrderDetailID", transID, transComID, CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
+            dt.Columns.Add("Price", GetType(Decimal))
+            dt.Columns.Add("SubmitOrderDateTime", GetType(Date))
             For Each row As DataRow In dt.Rows
-                If IsDBNull(row("SubmitOrderDateTime")) Then row("SubmitOrderDateTime") = Date.MinValue
+                Dim first As DataRow = StubSql.Query(objCnn, "Select Price, SubmitOrderDateTime From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                     transID, transComID, row("MinOrderDetailID")).Rows(0)
+                row("Price") = first("Price")
+                row("SubmitOrderDateTime") = If(IsDBNull(first("SubmitOrderDateTime")), Date.MinValue, first("SubmitOrderDateTime"))
             Next
             Return dt
         End Function

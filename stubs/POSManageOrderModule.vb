@@ -1083,6 +1083,7 @@ Namespace POSManageOrderModule
             For Each income As POSTypeClass.Data_OtherIncome In transDetail.OtherIncomeList
                 If income.IncomeID = -1 Then newIncomes.Add(New POSTypeClass.Data_AddEditOtherIncome With {.IncomeName = income.IncomeName, .IncomeAmount = income.IncomeAmount})
             Next
+            transDetail.OtherIncomeList.RemoveAll(Function(o) o.IncomeID = -1)
             Return OtherIncome_AddOrUpdateOtherIncomeFromList(transDetail, newIncomes, resultText)
         End Function
 
@@ -1122,12 +1123,15 @@ Namespace POSManageOrderModule
         End Sub
 
         Private Sub LoadOtherIncome(ByVal transDetail As POSTypeClass.Data_TransactionDetail)
+            ' Other incomes the front end added and payment has not saved yet (IncomeID -1) stay on the bill.
+            Dim unsaved As List(Of POSTypeClass.Data_OtherIncome) = If(transDetail.OtherIncomeList, New List(Of POSTypeClass.Data_OtherIncome)).FindAll(Function(o) o.IncomeID = -1)
             transDetail.OtherIncomeList = New List(Of POSTypeClass.Data_OtherIncome)()
             transDetail.TransactionSummary.fOtherIncomeSummary = 0
             For Each row As DataRow In ListOtherIncome(transDetail).Rows
                 transDetail.OtherIncomeList.Add(New POSTypeClass.Data_OtherIncome With {.IncomeID = CInt(row("IncomeID")), .IncomeName = row("IncomeName").ToString(), .IncomeAmount = CDec(row("IncomeAmount"))})
                 transDetail.TransactionSummary.fOtherIncomeSummary += CDec(row("IncomeAmount"))
             Next
+            transDetail.OtherIncomeList.AddRange(unsaved)
         End Sub
 
         Public Function OtherIncome_AddOrUpdateOtherIncomeFromList(ByRef transDetail As POSTypeClass.Data_TransactionDetail,

@@ -119,6 +119,60 @@ Public Class MoveOrderTests
         Assert.Equal({"1:2:2"}, Lines(toBill))
     End Sub
 
+    <Fact>
+    Public Sub MoveOrderToOtherTable_RefusesAProductThatMayNotBeOnOneBillWithTheTargetsOrders()
+        ' The front end checks products that may not be ordered together: iced tea may not be with fried rice.
+        clsUtilData.POSCheckProductCanOrderTogetherFeature = True
+        db.Execute("Insert Into ProductCanNotOrderTogether(ProductID, NotTogetherProductID) Values(2, 1)")
+        Try
+            Dim manager = db.NewManager()
+            Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
+            AddOrder(fromBill, 1, 1, 3, 50)
+            Dim toBill As Data_TransactionDetail = db.OpenBill(manager, 2)
+            AddOrder(toBill, 1, 2, 2, 20)
+            Dim resultText As String = ""
+
+            Assert.False(manager.MoveOrderToOtherTable(1, {NewMove(1, 1)}.ToList(), 2, New Data_TableDetail, resultText))
+
+            Assert.Equal("ไม่อนุญาตให้ย้าย Fried rice ไปร่วมกับ Iced tea", resultText)
+            Assert.Equal({"1:1:3"}, Lines(fromBill))
+            Assert.Equal({"1:2:2"}, Lines(toBill))
+        Finally
+            clsUtilData.POSCheckProductCanOrderTogetherFeature = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MoveOrderToOtherTable_DialogMovesAWholeEVoucherOrderWithoutAskingTheAmount()
+        ' The shop sells e-vouchers (the front end's setting), fried rice among them.
+        clsUtilData.POSEVoucherSetting.HasEVoucherFeature = True
+        db.Execute("Insert Into ProductEVoucherSetting(ProductID) Values(1)")
+        Try
+            Dim manager = db.NewManager()
+            Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
+            AddOrder(fromBill, 1, 1, 3, 50)
+            AddOrder(fromBill, 2, 2, 1, 20)
+            db.AddTable(2)
+            Dim amountAsked As Boolean = True
+            Dim afterMoveTableID As Integer
+            Dim resultText As String = ""
+
+            Assert.True(Answering(Function() manager.MoveOrderToOtherTable(1, 2, afterMoveTableID, resultText),
+                Answer("frmMoveOrderToOtherTable", Sub(f)
+                                                       Dim fromTable = Control(Of XPTable.Models.Table)(f, "xptMoveOrderFrom")
+                                                       Dim friedRice As Integer = fromTable.TableModel.Rows.Cast(Of XPTable.Models.Row)().First(Function(r) r.Cells(1).Text = "Fried rice").Index
+                                                       amountAsked = Shows("frmMoveOrderAmount", Sub() ClickCell(fromTable, friedRice, 3))
+                                                       Control(Of Button)(f, "xcmdSubmitMoveOrder").PerformClick()
+                                                   End Sub)), resultText)
+
+            Assert.False(amountAsked)
+            Assert.Equal({"2:2:1"}, Lines(fromBill))
+            Assert.Equal({"1:1:3"}, Lines(CInt(db.Query("Select TransactionID From TableNoForOrder Where TableNo = 2").Rows(0)(0))))
+        Finally
+            clsUtilData.POSEVoucherSetting.HasEVoucherFeature = False
+        End Try
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     Private Sub AddOrder(ByVal bill As Data_TransactionDetail, ByVal orderID As Integer, ByVal productID As Integer, ByVal amount As Decimal, ByVal price As Decimal)

@@ -52,6 +52,42 @@ Public Class TableMoveCombineTests
     End Sub
 
     <Fact>
+    Public Sub MoveTableFromTransactionDetail_WithProperty127TheOrderHistoryTellsWhatTheTargetHadAlready()
+        ' Program property 127: the history of moved orders gives the amount of each product already on the target.
+        db.Execute("Insert Into ProgramProperty(PropertyID, PropertyValue) Values(127, 1)")
+        db.LoadFrontState()
+        Dim fromID As Integer = OpenTable(1, 1, 50D)
+        Dim toID As Integer = OpenTable(2, 2, 30D)
+        ' The target also holds an order of product 20 not sent yet, which nothing moved matches.
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
+                   "Values(3, @p0, 1, 20, 1, 40, 40, 2, 1)", toID)
+
+        Assert.True(manager.MoveTableFromTransactionDetail(BillDetail(1), 2, resultText), resultText)
+
+        ' "FromOrderDetailID:ProductID:ToOrderDetailID:ToAmountBeforeMove:MoveAmount"
+        Assert.Equal({"1:10:4:2:1", "0:20:3:1:0"}, db.Query("Select FromOrderDetailID, ProductID, ToOrderDetailID, ToAmountBeforeMove, MoveAmount From HistoryOfMoveOrderDetail " &
+                     "Where FromTransactionID = @p0 AND ToTransactionID = @p1 Order By FromOrderDetailID Desc", fromID, toID).Rows.Cast(Of DataRow)().
+                     Select(Function(r) String.Join(":", r.ItemArray.Select(Function(v) If(TypeOf v Is Decimal, CDec(v).ToString("0.##"), v.ToString())))))
+    End Sub
+
+    <Fact>
+    Public Sub MoveTableFromTransactionDetail_TakesTheDiscountsFromRedeemedPointsToTheJoinedBill()
+        ' Discounts paid with redeemed points (the front end's setting): one on the bill that joins table 2's.
+        clsUtilData.POSDiscountFromRedeemPoint = True
+        Try
+            Dim fromID As Integer = OpenTable(1, 1, 50D)
+            Dim toID As Integer = OpenTable(2, 1, 30D)
+            db.Execute("Insert Into DiscountFromRedeemPoint(TransactionID, ComputerID, MemberID, RedeemPoint, DiscountAmount) Values(@p0, 1, 7, 100, 10)", fromID)
+
+            Assert.True(manager.MoveTableFromTransactionDetail(BillDetail(1), 2, resultText), resultText)
+
+            Assert.Equal(toID, CInt(db.Query("Select TransactionID From DiscountFromRedeemPoint").Rows(0)(0)))
+        Finally
+            clsUtilData.POSDiscountFromRedeemPoint = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MoveTableFromTableID_RefusesATableInUseOnAnotherComputer()
         Dim transID As Integer = OpenTable(1, 1, 50D)
         OpenTable(2, 1, 30D)
