@@ -72,6 +72,19 @@ Public Class FeatureJobTests
     End Sub
 
     <Fact>
+    Public Sub RetrieveUserNamePasswordFromInputText_TakesThePartsWhereTheStaffReaderSettingPlacesThem()
+        Dim userName As String = "", password As String = ""
+        ' The staff card reader setting (the front end's): the user name is the code's first 2 characters, the password the rest.
+        clsUtilData.POSStaffBarCodeReaderSetting = New clsUtilData.StaffBarCodeReaderSetting_Data With {.UserNameLength = 2, .PasswordStartPosition = 2}
+        Try
+            Global.POSMainManageTransaction.POSMainManageTransaction.RetrieveUserNamePasswordFromInputText(";S199?", userName, password)
+        Finally
+            clsUtilData.POSStaffBarCodeReaderSetting = Nothing
+        End Try
+        Assert.Equal({"S1", "99"}, {userName, password})
+    End Sub
+
+    <Fact>
     Public Sub SearchProduct_FindsByBarCodeAndByCodeOrNameWithTheSaleModePrice()
         db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductBarCode) Values(11, 'P11', 'Green curry', '885001'), " &
                    "(12, 'P12', 'Red curry', '885002'), (13, 'P13', 'Old curry', '885003')")

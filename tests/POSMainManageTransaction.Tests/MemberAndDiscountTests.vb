@@ -35,6 +35,32 @@ Public Class MemberAndDiscountTests
     End Sub
 
     <Fact>
+    Public Sub Member_SetOfflineMemberForCalculateRewardPoint_RecordsTheCodeUnderTheAuthorizingStaffAndReason()
+        ' Offline members for reward points (the front end's setting); staff 2 may record one.
+        clsUtilData.POSHasOfflineMemberForReward = True
+        db.Execute("Insert Into Staffs(StaffID, StaffCode, StaffFirstName, StaffPassword, StaffRoleID) Values(2, 'S2', 'Manee', 'pw2', 2)")
+        db.Execute("Insert Into PermissionItem(PermissionItemID, PermissionName) Values(5, 'OfflineMemberForRewardPoint')")
+        db.Execute("Insert Into StaffPermission(StaffRoleID, PermissionItemID) Values(2, 5)")
+        Try
+            Dim detail = db.OpenBill(manager, 5)
+            Dim resultText As String = ""
+
+            Assert.True(Answering(Function() Global.POSMainManageTransaction.POSMainManageTransaction.Member_SetOfflineMemberForCalculateRewardPoint(db.DbUtil, db.Conn, "M100", detail, resultText),
+                                  Answer("frmPOSAuthorize", Sub(f)
+                                                                Control(Of TextBox)(f, "txtStaffCode").Text = "S2"
+                                                                Control(Of TextBox)(f, "txtPassword").Text = "pw2"
+                                                                Control(Of TextBox)(f, "txtReason").Text = "Card at home"
+                                                                Control(Of Button)(f, "btnOK").PerformClick()
+                                                            End Sub)), resultText)
+
+            Dim row As DataRow = db.Query("Select TransactionID, MemberCode, StaffID, ReasonText From OfflineMemberForRewardPoint").Rows.Cast(Of DataRow)().Single()
+            Assert.Equal(detail.TransactionID & ":M100:2:Card at home", String.Join(":", row.ItemArray))
+        Finally
+            clsUtilData.POSHasOfflineMemberForReward = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ListPromotion_MemberPromotion_ListsTheGroupsPromotionsRunningToday()
         db.Execute("Insert Into MemberGroupPromotion(MemberGroupID, FromDate, ToDate, PriceGroupID) Values" &
                    "(3, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day, 4), (3, CurDate() - Interval 9 Day, CurDate() - Interval 5 Day, 5), " &

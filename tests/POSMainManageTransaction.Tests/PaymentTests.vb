@@ -136,6 +136,82 @@ Public Class PaymentTests
         Assert.Empty(Payments())
     End Sub
 
+    <Fact>
+    Public Sub FastPayTransaction_RefusesABillToppingUpAPrepaidCardUntilItHasAMember()
+        ' Prepaid cards (the front end's setting): order 1 of the bill tops up a card.
+        clsUtilData.POSHasPrepaidCardFeature = True
+        Try
+            Dim detail As Data_TransactionDetail = BillOfTable5()
+            db.Execute("Insert Into OrderPrepaidTopupInfoFront(TransactionID, ComputerID, OrderDetailID) Values(@p0, @p1, 1)", detail.TransactionID, detail.ComputerID)
+
+            Assert.False(Answering(Function() manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), Press("frmPOSMessage", "btnOK")))
+            Assert.Equal("", resultText)
+            Assert.Empty(Payments())
+
+            db.Execute("Update OrderTransactionFront Set MemberDiscountID = 7")
+            detail = db.Refresh(manager, 5)
+            Assert.True(manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), resultText)
+            AssertPaidWithReceipt(1)
+        Finally
+            clsUtilData.POSHasPrepaidCardFeature = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FastPayTransaction_SavesTheOtherIncomeTheFrontEndAddedToTheBill()
+        Dim detail As Data_TransactionDetail = BillOfTable5()
+        detail.OtherIncomeList.Add(New Data_OtherIncome With {.IncomeID = -1, .IncomeName = "Corkage", .IncomeAmount = 15D})
+
+        Assert.True(manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), resultText)
+
+        Assert.Equal({"Corkage:15.0000"}, db.Query("Select Concat(IncomeName, ':', IncomeAmount) From OtherIncomeDetailFront Where TransactionID = @p0", detail.TransactionID).
+                     Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()))
+        Assert.Equal(15D, CDec(Bill()("OtherIncome")))
+        AssertPaidWithReceipt(1)
+    End Sub
+
+    <Fact>
+    Public Sub PayTransaction_TheProductionProgramEndsTheProductionWithTheShopsStockDocumentPayType()
+        ' The front end built as the production program; pay type 30 makes the shop's stock documents.
+        clsUtilData.POSFrontProgramFor = clsUtilData.ProgramFor.k_Production_Program
+        db.Execute("Insert Into PayType(PayTypeID, ProductLevelID, PayTypeName, SaleDocumentTypeID) Values(30, @p0, 'Production', 50)", FrontDatabase.ShopID)
+        Try
+            Dim detail As Data_TransactionDetail = BillOfTable5()
+
+            Assert.True(Answering(Function() manager.PayTransaction(detail, paymentResult, payComplete, resultText), Press("frmPOSConfirm", "btnYes")), resultText)
+
+            Assert.Equal({"30:80.0000:0.0000"}, Payments())
+            Assert.Equal("ProductionProgram", db.Query("Select PaidBy From PayDetailFront").Rows(0)(0))
+            AssertPaidWithReceipt(1)
+        Finally
+            clsUtilData.POSFrontProgramFor = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FastPayTransaction_PutsThePaidBillOnTheKitchenDisplayWithItsReceipt()
+        ' A kitchen display shop (checker system 3) whose paid eat-in bills go to it (the front end's sale-mode setting).
+        db.Execute("Update ProductLevel Set HasCheckerSystem = 3")
+        db.LoadFrontState()
+        clsUtilData.POSKDSSaleModeProperty = New DataTable()
+        clsUtilData.POSKDSSaleModeProperty.Columns.Add("SaleMode", GetType(Integer))
+        clsUtilData.POSKDSSaleModeProperty.Columns.Add("InsertDataToKDSTransactionAfterPaid", GetType(Integer))
+        clsUtilData.POSKDSSaleModeProperty.Rows.Add(1, 1)
+        Try
+            Dim detail As Data_TransactionDetail = BillOfTable5()
+            db.Execute("Insert Into KDS_OrderProcessHeaderFront(TransactionID, ComputerID) Values(@p0, @p1)", detail.TransactionID, detail.ComputerID)
+
+            Assert.True(manager.FastPayTransaction(detail, paymentResult, payComplete, resultText), resultText)
+
+            Dim kds As DataRow = db.Query("Select * From KDSTransactionDetailFront").Rows.Cast(Of DataRow)().Single()
+            Assert.Equal({detail.TransactionID, 1, FrontDatabase.StaffID}, {CInt(kds("TransactionID")), CInt(kds("KDSStatus")), CInt(kds("StartStaffID"))})
+            Dim saleDate As Date = CDate(Bill()("SaleDate"))
+            Assert.Equal({"00108" & saleDate.ToString("yyyyMM") & "1", "1"}, db.Query("Select TransactionReferenceNo, IsPaid From KDS_OrderProcessHeaderFront").Rows(0).ItemArray.Select(Function(v) v.ToString()))
+        Finally
+            clsUtilData.POSKDSSaleModeProperty = New DataTable()
+        End Try
+    End Sub
+
     '---- helpers ----------------------------------------------------------------------------
 
     ''' <summary>A bill for 2 guests on table 5 with two orders of product 10 sent to the kitchen (2 x 25 and 1 x 30), read as the front end reads it.</summary>

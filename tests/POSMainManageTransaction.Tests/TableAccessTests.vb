@@ -129,6 +129,18 @@ Public Class TableAccessTests
     End Sub
 
     <Fact>
+    Public Sub CloseTable_FreesTheVoucherPaidOnABillWithoutOrders()
+        Dim transID As Integer = OpenTable(2)
+        ' A voucher paid on the bill before anything was ordered, and one used on another bill.
+        db.Execute("Insert Into PayByVoucherFront(TransactionID, ComputerID, VoucherTypeID, VoucherID, VoucherComputerID) Values(@p0, 1, 1, 7, 1), (99, 1, 1, 8, 1)", transID)
+
+        Assert.True(manager.CloseTable(2, resultText), resultText)
+
+        Assert.Equal({8}, db.Query("Select VoucherID From PayByVoucherFront").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
+        Assert.Equal(0, CInt(db.Query("Select Status From TableNo Where TableID = 2").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub CloseTable_RefusesAnAvailableTable()
         db.AddTable(1)
 

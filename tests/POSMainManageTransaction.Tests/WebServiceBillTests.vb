@@ -159,6 +159,20 @@ Public Class WebServiceBillTests
     End Sub
 
     <Fact>
+    Public Sub WebService_PrintBillDetail_OnAComputerThatAlwaysAsksRecordsTheStaffWithTheReasonSent()
+        ' Computer whose every bill print needs authorization (PrintBillDetail 4): the web service's staff holds it and sends the reason.
+        db.Execute("Update ComputerName Set PrintBillDetail = 4")
+        db.LoadFrontState()
+        db.GrantPermission("POS_CheckBill")
+        db.GrantPermission("Print_ReceiptMorethanOnce", 2)
+        Dim bill As Data_TransactionDetail = BillOfTable5()
+
+        Assert.True(manager.WebService_PrintBillDetail(bill, New Data_POSAuthorize With {.ReasonText = "Guest asked", .AllReasonText = "Guest asked"}, resultID, resultText), resultText)
+
+        Assert.Equal({FrontDatabase.StaffID.ToString(), "Guest asked"}, db.Query("Select PrintStaffID, PrintReason From HistoryOfPrintBillDetail").Rows(0).ItemArray.Select(Function(v) v.ToString()))
+    End Sub
+
+    <Fact>
     Public Sub WebService_PrintBillDetail_RefusesAStaffWithoutThePermissionAndABillWithoutOrders()
         Dim bill As Data_TransactionDetail = BillOfTable5()
         Assert.False(manager.WebService_PrintBillDetail(bill, New Data_POSAuthorize, resultID, resultText))
