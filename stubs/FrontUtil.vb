@@ -235,7 +235,15 @@ Namespace FrontUtil
         End Function
 
         Public Shared Sub RefreshCurrentDepositCashAmount(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection)
-            Throw New NotImplementedException()
+            ' The cash held is counted again from the cash payments (pay type 1) of the bills paid in the current session on
+            ' this computer (front and real rows, each once); deposits are kept nowhere but here, so none are counted yet.
+            POSDepositCashSetting.CurrentCashSaleAmount = CDec(StubSql.Query(objCnn, "Select IfNull(Sum(PayPrice), 0) From (" & _
+                "Select p.TransactionID, p.ComputerID, p.PayDetailID, p.PayPrice From PayDetailFront p Join OrderTransactionFront t On t.TransactionID = p.TransactionID " & _
+                "AND t.ComputerID = p.ComputerID Where t.SessionID = @p0 AND t.CloseComputerID = @p1 AND t.TransactionStatusID = @p2 AND p.PayTypeID = 1 Union " & _
+                "Select p.TransactionID, p.ComputerID, p.PayDetailID, p.PayPrice From PayDetail p Join OrderTransaction t On t.TransactionID = p.TransactionID " & _
+                "AND t.ComputerID = p.ComputerID Where t.SessionID = @p0 AND t.CloseComputerID = @p1 AND t.TransactionStatusID = @p2 AND p.PayTypeID = 1) cash",
+                POSCurrentSessionID, POSComputerID, CInt(POSTypeClass.TransactionStatus.PaySuccess)).Rows(0)(0))
+            POSDepositCashSetting.CurrentDepositAmount = 0
         End Sub
 
         Public Shared Sub SendMessageToPrintManager(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection,

@@ -1,7 +1,8 @@
 ' Stand-in for the maker's POSCalculateGPOrderModule library (sale and gross-profit figures of each order
 ' line), rebuilt from its callers in src/.
-' This is the project's own computation, not a device or another system: it is not written yet and throws
-' NotImplementedException.
+' The GP cost engine would outgrow its callers: CheckAndReCalculateForMissingGP is a PLAIN STAND-IN (no GP is
+' recalculated; one line to the stand-in log, StandInLog in stubs/POSPrintReceiptModule.vb); CalculateOrderDetailForGP
+' is not written yet and throws NotImplementedException.
 
 Namespace POSCalculateGPOrderModule
 
@@ -17,7 +18,9 @@ Namespace POSCalculateGPOrderModule
 
         Public Shared Function CheckAndReCalculateForMissingGP(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                ByVal saleDate As Date, ByVal shopID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSCalculateGPOrder.CheckAndReCalculateForMissingGP", "SaleDate=" & saleDate.ToString("yyyy-MM-dd"), "ShopID=" & shopID)
+            resultText = ""
+            Return True
         End Function
 
     End Class

@@ -1,7 +1,7 @@
 ' Stand-in for the maker's POSCalculateTransactionTime library (working out, from the day's transactions,
 ' how long each step of a sale took), rebuilt from its callers in src/.
-' This is the project's own data logic, not a device or another system: it is not written yet and throws
-' NotImplementedException.
+' PLAIN STAND-IN: a calculation engine that would outgrow its caller; nothing is calculated. The call returns
+' True and appends one line naming it and its key values to the stand-in log (StandInLog, stubs/POSPrintReceiptModule.vb).
 
 Namespace POSCalculateTransactionTime
 
@@ -10,7 +10,10 @@ Namespace POSCalculateTransactionTime
         Public Shared Function CalculateAllTransactionProcessTime(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                   ByVal shopID As Integer, ByVal fromDate As Date, ByVal toDate As Date,
                                                                   ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSCalculateTransactionTime.CalculateAllTransactionProcessTime", "ShopID=" & shopID,
+                             "FromDate=" & fromDate.ToString("yyyy-MM-dd"), "ToDate=" & toDate.ToString("yyyy-MM-dd"))
+            resultText = ""
+            Return True
         End Function
 
     End Class

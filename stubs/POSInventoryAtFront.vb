@@ -14,18 +14,28 @@ Namespace POSInventoryAtFront
             _conn = conn
         End Sub
 
+        ''' <summary>PLAIN STAND-IN (the inventory engine's stock counts): no count is made; one stand-in log line.</summary>
         Public Function AutoDailyWeeklyStockCountMaterial(ByVal stockDate As Date, ByVal inventoryID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSInventoryAtFront.AutoDailyWeeklyStockCountMaterial", "StockDate=" & stockDate.ToString("yyyy-MM-dd"), "InventoryID=" & inventoryID)
+            resultText = ""
+            Return True
         End Function
 
+        ''' <summary>PLAIN STAND-IN (the inventory engine's stock counts): no count is made; one stand-in log line.</summary>
         Public Function AutoCreateDailyWeeklyStockCountForMajor(ByVal stockDate As Date, ByVal shopID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSInventoryAtFront.AutoCreateDailyWeeklyStockCountForMajor", "StockDate=" & stockDate.ToString("yyyy-MM-dd"), "ShopID=" & shopID)
+            resultText = ""
+            Return True
         End Function
 
-        ''' <summary>documentNoList and stockInventoryIDList are comma-separated lists.</summary>
+        ''' <summary>documentNoList and stockInventoryIDList are comma-separated lists.
+        ''' PLAIN STAND-IN (the inventory engine's average cost): no cost is written; one stand-in log line.</summary>
         Public Function SetAvgCostIntoDocDetailForStockOnlyPayment(ByVal documentNoList As String, ByVal saleDate As Date,
                                                                    ByVal stockInventoryIDList As String, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSInventoryAtFront.SetAvgCostIntoDocDetailForStockOnlyPayment", "DocumentTypes=" & documentNoList,
+                             "SaleDate=" & saleDate.ToString("yyyy-MM-dd"), "StockInventoryIDs=" & stockInventoryIDList)
+            resultText = ""
+            Return True
         End Function
 
         ''' <summary>Stock counts (types 24, 30, 7 as in HasStockCountDocument) of this inventory still at status 1, not approved (2).</summary>

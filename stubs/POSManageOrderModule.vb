@@ -978,7 +978,14 @@ Namespace POSManageOrderModule
         Public Sub CheckAndReInsertMissingOrderDiscountDetailData()
             ' Discount rows can only go missing when orders are added after payment (buffet mode).
             If FrontUtil.clsUtilData.POSBuffet_AddOrderAfterPaidTransaction = 0 Then Return
-            Throw New NotImplementedException()
+            ' Each order that a paid bill of the shop still in the front tables counts and that has no discount-detail row gets
+            ' one, as POSPayment.InsertOrderDiscountDetailForPaidTransaction writes them at payment.
+            StubSql.Execute(_conn, "Insert Into OrderDiscountDetailFront(TransactionID, ComputerID, OrderDetailID) Select od.TransactionID, od.ComputerID, od.OrderDetailID " & _
+                "From OrderDetailFront od Join OrderTransactionFront ot On ot.TransactionID = od.TransactionID AND ot.ComputerID = od.ComputerID " & _
+                "Left Join OrderDiscountDetailFront dd On dd.TransactionID = od.TransactionID AND dd.ComputerID = od.ComputerID AND dd.OrderDetailID = od.OrderDetailID " & _
+                "Where ot.ShopID = @p0 AND ot.TransactionStatusID In (@p1, @p2) AND od.OrderStatusID Not In (@p3, @p4) AND dd.OrderDetailID Is Null", _
+                FrontUtil.clsUtilData.POSShopID, CInt(POSTypeClass.TransactionStatus.PaySuccess), CInt(POSTypeClass.TransactionStatus.OtherReceiptPaidSuccess), _
+                CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
         End Sub
 
         Public Sub ReCheckBonusProductListInOrderDetail(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal saleDate As Date)

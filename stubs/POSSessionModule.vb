@@ -251,8 +251,13 @@ Namespace POSSessionModule
 
         Public CheckStockCountBeforeEndDayType As StockCountBeforeEndDayType
 
+        ''' <summary>The property text's fields are separated by "|" (as the table zone property's); the first is the
+        ''' stock count type's number. A field that is not a number leaves it 0, no stock count needed.</summary>
         Public Shared Function SetSessionEndDayProperty(ByVal propertyText As String) As SessionEndDayProperty_Data
-            Throw New NotImplementedException()
+            Dim data As New SessionEndDayProperty_Data()
+            Dim stockCountType As Integer
+            If Integer.TryParse(propertyText.Split("|"c)(0).Trim(), stockCountType) Then data.CheckStockCountBeforeEndDayType = CType(stockCountType, StockCountBeforeEndDayType)
+            Return data
         End Function
 
     End Class

@@ -79,19 +79,48 @@ Namespace TransferTransAndGenSaleDoc
         Public Shared Sub TransferOrderProcessFromOneDayFromFrontToRealTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                              ByVal sqlTrans As MySqlTransaction, ByVal saleDate As String,
                                                                              ByVal shopID As Integer)
-            Throw New NotImplementedException()
+            ' The checker system's rows of the day's bills of the shop.
+            MoveRowsToRealTable(conn, "OrderProcessDetailFront", "OrderProcessDetail", DayBillsWhere, StubSql.FromSqlLiteral(saleDate), shopID)
         End Sub
 
         Public Shared Sub TransferKDSOrderProcessHeaderAndDetailFromFrontToRealTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                                      ByVal sqlTrans As MySqlTransaction, ByVal saleDate As String,
                                                                                      ByVal shopID As Integer)
-            Throw New NotImplementedException()
+            ' The kitchen display's headers of the day and shop, after the rows of their orders.
+            Const dayHeaders As String = " Where SaleDate = @p0 AND ShopID = @p1"
+            MoveRowsToRealTable(conn, "KDS_OrderProcessDetailFront", "KDS_OrderProcessDetail",
+                                " Where (TransactionID, ComputerID) In (Select TransactionID, ComputerID From KDSTransactionDetailFront" & dayHeaders & ")",
+                                StubSql.FromSqlLiteral(saleDate), shopID)
+            MoveRowsToRealTable(conn, "KDSTransactionDetailFront", "KDSTransactionDetail", dayHeaders, StubSql.FromSqlLiteral(saleDate), shopID)
         End Sub
 
         Public Shared Sub TransferEVoucherUseInfoFromFrontToRealTable(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                       ByVal sqlTrans As MySqlTransaction, ByVal saleDate As String,
                                                                       ByVal shopID As Integer)
-            Throw New NotImplementedException()
+            ' The e-vouchers used on the day's bills of the shop.
+            MoveRowsToRealTable(conn, "EVoucher_UseInfoFront", "EVoucher_UseInfo", DayBillsWhere, StubSql.FromSqlLiteral(saleDate), shopID)
+        End Sub
+
+        ''' <summary>The bills (front or real) of sale date @p0 and shop @p1.</summary>
+        Private Const DayBillsWhere As String = " Where (TransactionID, ComputerID) In (Select TransactionID, ComputerID From OrderTransactionFront " & _
+            "Where SaleDate = @p0 AND ShopID = @p1 Union Select TransactionID, ComputerID From OrderTransaction Where SaleDate = @p0 AND ShopID = @p1)"
+
+        ''' <summary>Moves the front table's rows that whereClause (@p0 saleDate, @p1 shopID) picks to the real table, copied as
+        ''' TransferTransactionFromFrontToRealTable copies a transaction's rows (the columns both have; the real rows of those
+        ''' transactions replaced), then deleted from the front table.</summary>
+        Private Shared Sub MoveRowsToRealTable(ByVal conn As MySqlConnection, ByVal frontTable As String, ByVal realTable As String,
+                                               ByVal whereClause As String, ByVal saleDate As Object, ByVal shopID As Integer)
+            Dim columns As New List(Of String)
+            For Each col As DataRow In StubSql.Query(conn, "Select f.COLUMN_NAME From information_schema.COLUMNS f Join information_schema.COLUMNS r " & _
+                    "On r.TABLE_SCHEMA = f.TABLE_SCHEMA AND r.TABLE_NAME = @p1 AND r.COLUMN_NAME = f.COLUMN_NAME " & _
+                    "Where f.TABLE_SCHEMA = Database() AND f.TABLE_NAME = @p0 Order By f.ORDINAL_POSITION", frontTable, realTable).Rows
+                columns.Add("`" & col(0).ToString() & "`")
+            Next
+            Dim columnList As String = String.Join(", ", columns)
+            StubSql.Execute(conn, "Delete From `" & realTable & "` Where (TransactionID, ComputerID) In (Select TransactionID, ComputerID From `" & _
+                            frontTable & "`" & whereClause & ")", saleDate, shopID)
+            StubSql.Execute(conn, "Insert Into `" & realTable & "`(" & columnList & ") Select " & columnList & " From `" & frontTable & "`" & whereClause, saleDate, shopID)
+            StubSql.Execute(conn, "Delete From `" & frontTable & "`" & whereClause, saleDate, shopID)
         End Sub
 
     End Class

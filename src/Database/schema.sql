@@ -342,6 +342,9 @@ CREATE TABLE IF NOT EXISTS `EVoucher_UseInfoFront` (
   `ComputerID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- EVoucher_UseInfo: the real table the day's EVoucher_UseInfoFront rows move to at end of day.
+CREATE TABLE IF NOT EXISTS `EVoucher_UseInfo` LIKE `EVoucher_UseInfoFront`;
+
 CREATE TABLE IF NOT EXISTS `FeatureOnComputerHistory` (
   `ShopID` INT NULL DEFAULT 0,
   `TableID` INT NULL DEFAULT 0,
@@ -509,6 +512,9 @@ CREATE TABLE IF NOT EXISTS `KDS_OrderProcessDetailFront` (
   `OrderDetailID` INT NOT NULL DEFAULT 0,
   `TableID` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- KDS_OrderProcessDetail: the real table the day's KDS_OrderProcessDetailFront rows move to at end of day.
+CREATE TABLE IF NOT EXISTS `KDS_OrderProcessDetail` LIKE `KDS_OrderProcessDetailFront`;
 
 CREATE TABLE IF NOT EXISTS `KDS_PrintJobOrderDetail` (
   `KDSDate` DATE NULL
@@ -948,6 +954,9 @@ CREATE TABLE IF NOT EXISTS `OrderProcessDetailFront` (
   `FinishDateTime` DATETIME NULL,
   `ProcessStatus` INT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- OrderProcessDetail: the real table the day's OrderProcessDetailFront rows move to at end of day.
+CREATE TABLE IF NOT EXISTS `OrderProcessDetail` LIKE `OrderProcessDetailFront`;
 
 CREATE TABLE IF NOT EXISTS `OrderProductSetLinkDetailFront` (
   `OrderDetailID` INT NOT NULL DEFAULT 0,

@@ -116,6 +116,85 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub Session_OpenOrGetCurrentSession_CountsTheCashHeldAgainFromTheSessionsCashPaymentsWhenOnlyTheSessionCounts()
+        db.OpenSession(500)
+        clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data With {.HasDepositCashFeature = True, .CalculateOnlyInCurrentSession = True,
+                                                                                        .CurrentCashSaleAmount = 9000, .CurrentDepositAmount = 3000}
+        ' Bill 1 paid 200 cash and 50 by card in session 1; bill 2 paid 120 cash, still also in the front tables; bill 3 in session 2.
+        For Each table As String In {"OrderTransaction", "OrderTransactionFront"}
+            db.Execute("Insert Into " & table & "(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID, SessionID, CloseComputerID) " &
+                       "Values(2, 1, 1, @p0, 2, 1, 1)", today)
+        Next
+        db.Execute("Insert Into OrderTransaction(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID, SessionID, CloseComputerID) " &
+                   "Values(1, 1, 1, @p0, 2, 1, 1), (3, 1, 1, @p0, 2, 2, 1)", today)
+        db.Execute("Insert Into PayDetail(TransactionID, ComputerID, PayDetailID, PayTypeID, PayPrice) Values(1, 1, 1, 1, 200), (1, 1, 2, 2, 50), (2, 1, 1, 1, 120), (3, 1, 1, 1, 1000)")
+        db.Execute("Insert Into PayDetailFront(TransactionID, ComputerID, PayDetailID, PayTypeID, PayPrice) Values(2, 1, 1, 1, 120)")
+
+        Assert.True(manager.Session_OpenOrGetCurrentSession())
+
+        Assert.Equal(320D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
+        Assert.Equal(0D, clsUtilData.POSDepositCashSetting.CurrentDepositAmount)
+    End Sub
+
+    <Fact>
+    Public Sub Session_EndCurrentDay_WithCheckerSystem2_MovesTheDaysOrderProcessRowsToTheRealTable()
+        db.Execute("Update ProductLevel Set HasCheckerSystem = 2")
+        db.LoadFrontState()
+        AddDayAndYesterdayBills()
+        db.Execute("Insert Into OrderProcessDetailFront(TransactionID, ComputerID, OrderDetailID, ShopID, ProcessStatus) Values(1, 1, 1, 1, 2), (1, 1, 2, 1, 1), (9, 1, 1, 1, 2)")
+
+        EndTheDay()
+
+        Assert.Equal({"1-1-2", "1-2-1"}, Rows("Select Concat(TransactionID, '-', OrderDetailID, '-', ProcessStatus) From OrderProcessDetail Order By OrderDetailID"))
+        Assert.Equal({"9"}, Rows("Select TransactionID From OrderProcessDetailFront"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_AutoCloseEndDay_WithCheckerSystem3_MovesThatDaysKitchenDisplayHeadersAndRowsToTheRealTables()
+        db.Execute("Update ProductLevel Set HasCheckerSystem = 3")
+        db.LoadFrontState()
+        Dim yesterday As Date = today.AddDays(-1)
+        db.Execute("Insert Into KDSTransactionDetailFront(TransactionID, ComputerID, ShopID, SaleDate, KDSStatus, TransactionName) Values(4, 1, 1, @p0, 3, 'Q4'), (5, 1, 1, @p1, 1, 'Q5')",
+                   yesterday, today)
+        db.Execute("Insert Into KDS_OrderProcessDetailFront(TransactionID, ComputerID, OrderDetailID, TableID) Values(4, 1, 1, 2), (4, 1, 2, 2), (5, 1, 1, 3)")
+        Dim resultText As String = ""
+
+        Assert.True(manager.Session_AutoCloseEndDay(yesterday, resultText), resultText)
+
+        Assert.Equal({"4-3"}, Rows("Select Concat(TransactionID, '-', KDSStatus) From KDSTransactionDetail"))
+        Assert.Equal({"4-1", "4-2"}, Rows("Select Concat(TransactionID, '-', OrderDetailID) From KDS_OrderProcessDetail Order By OrderDetailID"))
+        Assert.Equal({"5"}, Rows("Select TransactionID From KDSTransactionDetailFront"))
+        Assert.Equal({"5"}, Rows("Select TransactionID From KDS_OrderProcessDetailFront"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_EndCurrentDay_WithEVouchers_MovesTheDaysVoucherUseToTheRealTable()
+        clsUtilData.POSEVoucherSetting = New clsUtilData.EVoucherSetting_Data With {.HasEVoucherFeature = True}
+        AddDayAndYesterdayBills()
+        db.Execute("Insert Into EVoucher_UseInfoFront(TransactionID, ComputerID) Values(1, 1), (9, 1)")
+
+        EndTheDay()
+
+        Assert.Equal({"1"}, Rows("Select TransactionID From EVoucher_UseInfo"))
+        Assert.Equal({"9"}, Rows("Select TransactionID From EVoucher_UseInfoFront"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_EndCurrentDay_WaitsForTheDaysStockCountWhenTheEndDayPropertyAsksForIt()
+        db.Execute("Insert Into ProgramProperty(PropertyID, PropertyTextValue) Values(@p0, '1|')",
+                   CInt(POSSessionModule.POSProgramPropertyEnum.SmallmartProgramKeyEnum.SessionEndDayPropertyData))
+        db.LoadFrontState()
+        db.OpenSession()
+        Dim resultText As String = ""
+
+        Assert.False(manager.Session_EndCurrentDay(resultText))
+        Assert.Contains("ยังไม่ได้มีการนับสต๊อกสินค้าในวันนี้", resultText)
+
+        db.Execute("Insert Into Document(DocumentID, ShopID, DocumentDate, DocumentStatus, DocumentTypeID, ProductLevelID) Values(1, 1, @p0, 2, 24, 0)", today)
+        EndTheDay()
+    End Sub
+
+    <Fact>
     Public Sub Session_DisplayCurrentSale_ShowsTheSessionsBillsAndTotal()
         db.OpenSession(500)
         AddPaidBill(250)
@@ -219,6 +298,26 @@ Public Class SessionTests
                    CInt(db.Query("Select Count(*) + 1 From OrderTransaction").Rows(0)(0)), FrontDatabase.ComputerID, FrontDatabase.ShopID, today, paid)
     End Sub
 
+    ''' <summary>Bill 1 of today and bill 9 of yesterday, both paid and in the real tables.</summary>
+    Private Sub AddDayAndYesterdayBills()
+        db.Execute("Insert Into OrderTransaction(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID) Values(1, 1, 1, @p0, 2), (9, 1, 1, @p1, 2)",
+                   today, today.AddDays(-1))
+    End Sub
+
+    ''' <summary>Ends today through the public class (the session open, the permission given and the question confirmed); no
+    ''' end-of-day job logs an error.</summary>
+    Private Sub EndTheDay()
+        If clsUtilData.POSCurrentSessionID = 0 Then db.OpenSession()
+        db.GrantPermission("POS_EndDay")
+        Dim resultText As String = ""
+        Assert.True(Answering(Function() manager.Session_EndCurrentDay(resultText), Press("frmPOSConfirm", "btnYes")), resultText)
+        Assert.Equal(0, db.Query("Select * From ErrorDetail").Rows.Count)
+    End Sub
+
+    Private Function Rows(ByVal sql As String) As String()
+        Return db.Query(sql).Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray()
+    End Function
+
     Private Sub AddAccount(ByVal sessionID As Integer, ByVal sessionDate As Date, ByVal status As String)
         db.Execute("Insert Into SessionBankAccount(AccountID, ShopID, SessionID, ComputerID, SessionDate, OpenSessionAmount, TotalSaleAmount, AccountStatus) Values(@p0, @p1, @p0, @p2, @p3, 0, @p4, @p5)",
                    sessionID, FrontDatabase.ShopID, FrontDatabase.ComputerID, sessionDate, sessionID * 100, status)
@@ -233,6 +332,7 @@ Public Class SessionTests
         standInLog.Dispose()
         clsUtilData.POSPTTProperty = Nothing
         clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data()
+        clsUtilData.POSEVoucherSetting = New clsUtilData.EVoucherSetting_Data()
         clsUtilData.POSCurrentSessionID = 0
         clsUtilData.POSCurrentSessionDate = Nothing
         db.Dispose()
