@@ -1165,7 +1165,11 @@ Namespace POSManageOrderModule
         End Sub
 
         Public Function Buffet_CheckLinkAndOrderDiscountDetailAfterPaidTransactionAtEndDay(ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The links of orders added to paid buffet bills are the promotion and discount engine's, a plain stand-in; their
+            ' discount-detail rows were checked before the day ended (CheckAndReInsertMissingOrderDiscountDetailData).
+            StandInLog.Write("POSManageOrderModule.Buffet_CheckLinkAndOrderDiscountDetailAfterPaidTransactionAtEndDay", "ShopID=" & FrontUtil.clsUtilData.POSShopID)
+            resultText = ""
+            Return True
         End Function
 
         Public Sub SetNoCustomerByBuffetProductForBuffetShop(ByVal transactionID As Integer, ByVal computerID As Integer)

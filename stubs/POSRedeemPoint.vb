@@ -65,7 +65,13 @@ Namespace POSRedeemPoint
         Public Shared Sub VoidHoldPaymentByRedeemWhenEndDay(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                             ByVal sessionDate As Date, ByVal shopID As Integer, ByVal staffID As Integer,
                                                             ByVal computerID As Integer)
-            Throw New NotImplementedException()
+            ' Points redeemed on a bill (DiscountFromRedeemPoint) are held until the bill is paid: those on the bills of the
+            ' shop and day (front or real) that were not paid are voided, so the bill no longer carries them.
+            StubSql.Execute(conn, "Delete r From DiscountFromRedeemPoint r Join (Select TransactionID, ComputerID, TransactionStatusID From OrderTransactionFront " & _
+                            "Where SaleDate = @p0 AND ShopID = @p1 Union Select TransactionID, ComputerID, TransactionStatusID From OrderTransaction " & _
+                            "Where SaleDate = @p0 AND ShopID = @p1) b On b.TransactionID = r.TransactionID AND b.ComputerID = r.ComputerID " & _
+                            "Where b.TransactionStatusID Not In (@p2, @p3)", sessionDate.Date, shopID,
+                            CInt(POSTypeClass.TransactionStatus.PaySuccess), CInt(POSTypeClass.TransactionStatus.OtherReceiptPaidSuccess))
         End Sub
 
     End Class

@@ -297,6 +297,17 @@ CREATE TABLE IF NOT EXISTS `DepositTransaction` (
   PRIMARY KEY (`TransactionID`, `ComputerID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- DiscountFromRedeemPoint: a discount on a bill paid with a member's redeemed points.
+CREATE TABLE IF NOT EXISTS `DiscountFromRedeemPoint` (
+  `RedeemID` INT NOT NULL AUTO_INCREMENT,
+  `TransactionID` INT NOT NULL DEFAULT 0,
+  `ComputerID` INT NOT NULL DEFAULT 0,
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `RedeemPoint` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `DiscountAmount` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  PRIMARY KEY (`RedeemID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `Document` (
   `DocumentID` INT NOT NULL DEFAULT 0,
   `ShopID` INT NOT NULL DEFAULT 0,

@@ -195,6 +195,35 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub Session_EndCurrentDay_WithBuffetOrdersAfterPayment_GivesAPaidBillsLaterOrdersTheirDiscountRows()
+        clsUtilData.POSBuffet_AddOrderAfterPaidTransaction = 1
+        ' Bill 6, paid yesterday and still in the front tables: order 1 paid, order 2 added after payment, order 3 voided.
+        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID, ReceiptID) Values(6, 1, 1, @p0, 2, 6)", today.AddDays(-1))
+        db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, Amount, Price, OrderStatusID) Values(1, 6, 1, 1, 100, 1), (2, 6, 1, 1, 50, 1), (3, 6, 1, 1, 70, @p0)",
+                   CInt(OrderStatus.Void))
+        db.Execute("Insert Into OrderDiscountDetailFront(TransactionID, ComputerID, OrderDetailID) Values(6, 1, 1)")
+
+        EndTheDay()
+
+        Assert.Equal({"1", "2"}, Rows("Select OrderDetailID From OrderDiscountDetailFront Where TransactionID = 6 Order By OrderDetailID"))
+    End Sub
+
+    <Fact>
+    Public Sub Session_EndCurrentDay_WithRedeemPoints_VoidsThePointsHeldOnTheDaysUnpaidBills()
+        clsUtilData.POSHasRedeemPoint = True
+        clsUtilData.POSCurrentInterface = ShopType.Restaurant
+        ' Bill 1 paid today; bill 3 held today (dine-in without a table, so it does not stop the day); bill 8 held yesterday.
+        AddDayAndYesterdayBills()
+        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, ShopID, SaleDate, TransactionStatusID, TableID, SaleMode) Values(3, 1, 1, @p0, @p2, 0, 1), (8, 1, 1, @p1, @p2, 0, 1)",
+                   today, today.AddDays(-1), CInt(TransactionStatus.HoldOrder))
+        db.Execute("Insert Into DiscountFromRedeemPoint(TransactionID, ComputerID, MemberID, RedeemPoint, DiscountAmount) Values(1, 1, 5, 100, 10), (3, 1, 5, 200, 20), (8, 1, 5, 300, 30)")
+
+        EndTheDay()
+
+        Assert.Equal({"1", "8"}, Rows("Select TransactionID From DiscountFromRedeemPoint Order By TransactionID"))
+    End Sub
+
+    <Fact>
     Public Sub Session_DisplayCurrentSale_ShowsTheSessionsBillsAndTotal()
         db.OpenSession(500)
         AddPaidBill(250)
@@ -333,6 +362,9 @@ Public Class SessionTests
         clsUtilData.POSPTTProperty = Nothing
         clsUtilData.POSDepositCashSetting = New clsUtilData.DepositCashSetting_Data()
         clsUtilData.POSEVoucherSetting = New clsUtilData.EVoucherSetting_Data()
+        clsUtilData.POSBuffet_AddOrderAfterPaidTransaction = 0
+        clsUtilData.POSHasRedeemPoint = False
+        clsUtilData.POSCurrentInterface = Nothing
         clsUtilData.POSCurrentSessionID = 0
         clsUtilData.POSCurrentSessionDate = Nothing
         db.Dispose()
