@@ -1,7 +1,7 @@
 ' Stand-in for the maker's POSCalculateGPOrderModule library (sale and gross-profit figures of each order
 ' line), rebuilt from its callers in src/.
-' CalculateOrderDetailForGP is a calculation engine that would outgrow its callers: a plain stand-in (one line to
-' StandInLog). CheckAndReCalculateForMissingGP is not written yet and throws NotImplementedException.
+' The GP cost engine would outgrow its callers: CalculateOrderDetailForGP and CheckAndReCalculateForMissingGP are
+' PLAIN STAND-INS (no GP is calculated; one line each to the stand-in log, StandInLog).
 
 Namespace POSCalculateGPOrderModule
 
@@ -20,7 +20,9 @@ Namespace POSCalculateGPOrderModule
 
         Public Shared Function CheckAndReCalculateForMissingGP(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                                ByVal saleDate As Date, ByVal shopID As Integer, ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            StandInLog.Write("POSCalculateGPOrder.CheckAndReCalculateForMissingGP", "SaleDate=" & saleDate.ToString("yyyy-MM-dd"), "ShopID=" & shopID)
+            resultText = ""
+            Return True
         End Function
 
     End Class

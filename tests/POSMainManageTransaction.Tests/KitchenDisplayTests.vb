@@ -167,7 +167,8 @@ Public Class KitchenDisplayTests
 
         Assert.True(db.NewManager().KDS_PickupTransaction(kds, resultText), resultText)
 
-        Dim row As DataRow = db.Query("Select * From KDSTransactionDetail Where TransactionID = @p0 AND ComputerID = @p1", kds.TransactionID, kds.ComputerID).Rows(0)
+        ' The display row stays in the front table for the day's list; the end of day moves it.
+        Dim row As DataRow = db.Query("Select * From KDSTransactionDetailFront Where TransactionID = @p0 AND ComputerID = @p1", kds.TransactionID, kds.ComputerID).Rows(0)
         Assert.Equal(8, CInt(row("KDSStatus")))
         Assert.Equal(FrontDatabase.StaffID, CInt(row("PickupStaffID")))
         Assert.False(IsDBNull(row("PickupDateTime")))
@@ -184,7 +185,7 @@ Public Class KitchenDisplayTests
 
         Assert.True(manager.KDS_CancelTransaction(kds, resultText), resultText)
 
-        Dim row As DataRow = db.Query("Select * From KDSTransactionDetail Where TransactionID = @p0 AND ComputerID = @p1", kds.TransactionID, kds.ComputerID).Rows(0)
+        Dim row As DataRow = db.Query("Select * From KDSTransactionDetailFront Where TransactionID = @p0 AND ComputerID = @p1", kds.TransactionID, kds.ComputerID).Rows(0)
         Assert.Equal(4, CInt(row("KDSStatus")))
         Assert.Equal(FrontDatabase.StaffID, CInt(row("CancelStaffID")))
         Assert.Equal(4, kds.KDSStatus)
