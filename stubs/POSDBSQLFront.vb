@@ -380,7 +380,12 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function UpdateTransactionFromReserveDetail(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal staffID As Integer, ByVal transactionName As String, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal saleDate As Date, ByVal openTime As String, ByVal tableID As Integer, ByVal shopID As Integer, ByVal memberID As Integer, ByVal memberPriceGroupID As Integer) As Integer
-            Throw New NotImplementedException()
+            ' The reservation's bill opened now: the values AddNewTransaction writes, and the table. Runs under the lock of
+            ' LockTableForOpenReserveTable, so it touches OrderTransactionFront only.
+            Return StubSql.Execute(objCnn, "Update OrderTransactionFront Set OpenStaffID = @p2, TransactionName = @p3, SaleMode = @p4, NoCustomer = @p5, " & _
+                                   "NoCustomerWhenOpen = @p5, SaleDate = @p6, OpenTime = @p7, TableID = @p8, ShopID = @p9, MemberDiscountID = @p10, MemberPriceGroupID = @p11 " & _
+                                   "Where TransactionID = @p0 AND ComputerID = @p1", transID, transComID, staffID, transactionName, saleMode, noOfCustomer, saleDate.Date, _
+                                   StubSql.FromSqlLiteral(openTime), tableID, shopID, memberID, memberPriceGroupID)
         End Function
 
         Public Shared Function UpdateTransactionStatus(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal transComID As Integer, ByVal isFrontTable As Boolean, ByVal transactionStatus As Integer) As Integer

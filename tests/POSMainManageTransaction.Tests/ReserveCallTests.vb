@@ -200,6 +200,23 @@ Public Class ReserveCallTests
     End Sub
 
     <Fact>
+    Public Sub OpenNewTransactionFromReserveTable_OpensTheBillAlreadyLinkedToTheReservation()
+        Dim reserveID As Integer = AddReservation(3, 12)
+        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, TransactionName, NoCustomer, OpenStaffID, TransactionStatusID) Values(9, @p0, 'Booked', 2, 0, 1)", FrontDatabase.ComputerID)
+        db.Execute("Insert Into ReserveLink(ReserveID, ProductLevelID, TransactionID, ComputerID) Values(@p0, @p1, 9, @p2)", reserveID, FrontDatabase.ShopID, FrontDatabase.ComputerID)
+        Dim transID, comID As Integer
+        Dim tableState As TableStatus
+
+        Assert.True(manager.OpenNewTransactionFromReserveTable(reserveID, FrontDatabase.ShopID, 3, 6, 1, transID, comID, tableState, resultText), resultText)
+
+        Assert.Equal({9, FrontDatabase.ComputerID}, {transID, comID})
+        Dim bill As DataRow = Assert.Single(db.Query("Select * From OrderTransactionFront").Rows.Cast(Of DataRow)())
+        Assert.Equal({"Malee  Sukjai", "6", FrontDatabase.StaffID.ToString(), "3"}, {bill("TransactionName").ToString(), bill("NoCustomer").ToString(), bill("OpenStaffID").ToString(), bill("TableID").ToString()})
+        Assert.Equal(1, Status(reserveID))
+        Assert.Equal(1, db.Query("Select * From TableNoForOrder Where TransactionID = 9 AND TableNo = 3").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub OpenNewTransactionFromReserveTable_RefusesACancelledReservation()
         Dim reserveID As Integer = AddReservation(3, 12)
         db.Execute("Update ReserveDetail Set ReserveStatusID = 4 Where ReserveID = @p0", reserveID)
