@@ -916,6 +916,13 @@ Namespace POSManageOrderModule
             Next
             transDetail.TransactionSummary.fGrandTotalPrice = transDetail.TransactionSummary.fSubTotalPrice
             LoadOtherIncome(transDetail)
+            ' The bill's member discount: its member and the member's price group, as the bill row keeps them.
+            Dim bill As DataTable = StubSql.Query(_conn, "Select IfNull(MemberDiscountID, 0), IfNull(MemberPriceGroupID, 0) From OrderTransactionFront " & _
+                                                  "Where TransactionID = @p0 AND ComputerID = @p1", transDetail.TransactionID, transDetail.ComputerID)
+            If bill.Rows.Count > 0 Then
+                transDetail.TransactionDiscountDetail.MemberDiscountID = CInt(bill.Rows(0)(0))
+                transDetail.TransactionDiscountDetail.MemberPriceGroupID = CInt(bill.Rows(0)(1))
+            End If
         End Sub
 
         Public Function RefreshDepositTransactionOrder(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal splitNo As Integer,
@@ -1060,7 +1067,10 @@ Namespace POSManageOrderModule
         End Function
 
         Public Sub ResetMemberDiscount(ByRef transDetail As POSTypeClass.Data_TransactionDetail)
-            Throw New NotImplementedException()
+            ' Taking the member's discount off the orders belongs to the discount engine, a plain stand-in; the caller clears
+            ' the bill's member and reloads its discount detail.
+            StandInLog.Write("POSManageOrderModule.ResetMemberDiscount", "TransactionID=" & transDetail.TransactionID, "ComputerID=" & transDetail.ComputerID, _
+                             "MemberDiscountID=" & transDetail.TransactionDiscountDetail.MemberDiscountID)
         End Sub
 
         Public Sub CheckAndResetPromotionPackageCurrentMemberAndReCalculateDiscount(ByRef transDetail As POSTypeClass.Data_TransactionDetail, ByVal memberID As Integer)

@@ -114,6 +114,27 @@ Public Class MemberAndDiscountTests
     End Sub
 
     <Fact>
+    Public Sub MemberRedeemPoint_OnAMembersBillOpensWithTheMember_WhoCanThenBeCleared()
+        db.OpenBill(manager, 5)
+        db.Execute("Update OrderTransactionFront Set MemberDiscountID = 7")
+        Dim detail As Data_TransactionDetail = db.Refresh(manager, 5)
+        Dim typed As String = Nothing
+        Dim refresh As Boolean
+        Dim resultText As String = ""
+
+        Answering(Sub() manager.MemberRedeemPoint(detail, refresh),
+                  Answer("frmRedeemPoint", Sub(f)
+                                               typed = Control(Of TextBox)(f, "txtMemberCode").Text
+                                               Control(Of Button)(f, "btnCancel").PerformClick()
+                                           End Sub))
+        Assert.True(manager.Member_SetMemberToTransaction(0, detail, resultText), resultText)
+
+        Assert.Equal("M007", typed)
+        Assert.Equal(0, CInt(db.Query("Select MemberDiscountID From OrderTransactionFront").Rows(0)(0)))
+        Assert.Equal(0, detail.TransactionDiscountDetail.MemberDiscountID)
+    End Sub
+
+    <Fact>
     Public Sub MemberRedeemPoint_WritesTheRedeemedPointsAsANegativeRow()
         db.Execute("Insert Into MemberRewardPoint(MemberID, RewardPoint) Values(7, 120)")
         Dim typed As String = Nothing
