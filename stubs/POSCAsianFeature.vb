@@ -1,10 +1,12 @@
 ' Stand-in for the maker's POSCAsianFeature library (the GARLARIA counter-service invoices and member
 ' privileges: their web services, their tables, and the data classes the forms fill), rebuilt from its
 ' callers in src/.
-' The web-service calls of POSCACFeature are PLAIN STAND-INS: nothing is sent or fetched; each appends one
-' line to the stand-in log (StandInLog, stubs/POSPrintReceiptModule.vb), returns True and leaves its ByRef
-' results as the caller gave them. The GARLARIA_* data classes, the JSON reader of the counter-service
-' texts (JavaScriptSerializer) and CACSQL (the SQL on the GARLARIA_ tables of src/Database/schema.sql) are real.
+' The counter-service web-service calls of POSCACFeature are PLAIN STAND-INS: nothing is sent or fetched; each
+' appends one line to the stand-in log (StandInLog, stubs/POSPrintReceiptModule.vb), returns True and leaves its
+' ByRef results as the caller gave them. The member-privilege service is a small working replacement keeping its
+' members and their privileges in its own rows (GARLARIA_Member, GARLARIA_MemberPrivilege). The GARLARIA_* data
+' classes, the JSON reader of the counter-service texts (JavaScriptSerializer) and CACSQL (the SQL on the
+' GARLARIA_ tables of src/Database/schema.sql) are real.
 
 Namespace POSCAsianFeature
 
@@ -117,27 +119,107 @@ Namespace POSCAsianFeature
             invoiceDetail.InvoiceOrderList = json.Deserialize(Of List(Of GARLARIA_InvoiceOrderDetail))(invoiceOrderJsonText)
         End Sub
 
-        ''' <summary>Stand-in: sends nothing; returns True with errorText as the caller gave it.</summary>
+        ''' <summary>Records the uses with the privilege service: each privilege's amount left drops by the amount used.
+        ''' False with errorText, and nothing recorded, when a privilege no longer holds that much.</summary>
         Public Shared Function SendUseMemberPrivilege(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                       ByVal usePrivilegeList As List(Of GARLARIA_PrivilegeOrderDetail), ByRef errorText As String) As Boolean
-            StandInLog.Write("POSCACFeature.SendUseMemberPrivilege", "Privileges=" & If(usePrivilegeList Is Nothing, 0, usePrivilegeList.Count))
+            For Each use As GARLARIA_PrivilegeOrderDetail In usePrivilegeList
+                If StubSql.Query(conn, "Select PrivilegeRequestID From GARLARIA_MemberPrivilege Where PrivilegeRequestID = @p0 AND PrivilegeCurrentAmount >= @p1",
+                                 use.PrivilegeRequestID, use.UseAmount).Rows.Count = 0 Then
+                    errorText = "Privilege " & use.PrivilegeName & " has not " & use.UseAmount & " left"
+                    Return False
+                End If
+            Next
+            For Each use As GARLARIA_PrivilegeOrderDetail In usePrivilegeList
+                StubSql.Execute(conn, "Update GARLARIA_MemberPrivilege Set PrivilegeCurrentAmount = PrivilegeCurrentAmount - @p1 Where PrivilegeRequestID = @p0",
+                                use.PrivilegeRequestID, use.UseAmount)
+            Next
             Return True
         End Function
 
-        ''' <summary>Stand-in: searches nothing; returns True with memberInfo and errorText as the caller gave them.</summary>
+        ''' <summary>The member picked in the service's member search (frmGARLARIASearchMember), with the privileges the
+        ''' member holds; False with an empty errorText when the search is closed with no member picked.</summary>
         Public Shared Function SearchGARLARIAMemberInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection,
                                                         ByRef memberInfo As GARLARIA_MemberAndPrivilegeInfo, ByRef errorText As String) As Boolean
-            StandInLog.Write("POSCACFeature.SearchGARLARIAMemberInfo")
+            Using f As New frmGARLARIASearchMember(conn)
+                If f.ShowDialog() <> DialogResult.OK Then Return False
+                memberInfo = ReadMemberInfo(conn, f.SelectedMemberID)
+            End Using
             Return True
         End Function
 
-        ''' <summary>Stand-in: fetches nothing; returns True with memberInfo and errorText as the caller gave them.</summary>
+        ''' <summary>The service's member of the code, with the privileges the member holds; False with errorText when the
+        ''' service has no such member.</summary>
         Public Shared Function GetGARLARIAMemberInfo(ByVal dbUtil As POSMySQL.POSControl.CDBUtil, ByVal conn As MySqlConnection, ByVal memberCode As String,
                                                      ByRef memberInfo As GARLARIA_MemberAndPrivilegeInfo, ByRef errorText As String) As Boolean
-            StandInLog.Write("POSCACFeature.GetGARLARIAMemberInfo", "MemberCode=" & memberCode)
+            Dim member As DataTable = StubSql.Query(conn, "Select MemberID From GARLARIA_Member Where MemberCode = @p0", memberCode)
+            If member.Rows.Count = 0 Then
+                errorText = "Member " & memberCode & " not found"
+                Return False
+            End If
+            memberInfo = ReadMemberInfo(conn, CInt(member.Rows(0)(0)))
             Return True
         End Function
 
+        Private Shared Function ReadMemberInfo(ByVal conn As MySqlConnection, ByVal memberID As Integer) As GARLARIA_MemberAndPrivilegeInfo
+            Dim row As DataRow = StubSql.Query(conn, "Select * From GARLARIA_Member Where MemberID = @p0", memberID).Rows(0)
+            Dim info As New GARLARIA_MemberAndPrivilegeInfo With {.MemberID = memberID, .MemberCode = row("MemberCode").ToString(),
+                .MemberName = row("MemberName").ToString(), .Telephone = row("Telephone").ToString()}
+            If Not IsDBNull(row("ExpireDate")) Then info.ExpireDate = CDate(row("ExpireDate"))
+            For Each p As DataRow In StubSql.Query(conn, "Select * From GARLARIA_MemberPrivilege Where MemberID = @p0 Order By PrivilegeRequestID", memberID).Rows
+                Dim privilege As New GARLARIA_MemberPrivilegeData With {.PrivilegeRequestID = p("PrivilegeRequestID").ToString(), .PrivilegeID = p("PrivilegeID").ToString(),
+                    .PrivilegeName = p("PrivilegeName").ToString(), .PrivilegeCurrentAmount = CInt(p("PrivilegeCurrentAmount"))}
+                If Not IsDBNull(p("ExpireDate")) Then privilege.ExpireDate = CDate(p("ExpireDate"))
+                info.PrivilegeList.Add(privilege)
+            Next
+            Return info
+        End Function
+
+    End Class
+
+    ''' <summary>The privilege service's member search: btnSearch lists in lstMember the members whose code, name or
+    ''' telephone holds the text of txtSearch; btnOK picks the selected one.</summary>
+    Friend Class frmGARLARIASearchMember
+        Inherits Form
+
+        Friend WithEvents txtSearch As TextBox
+        Friend WithEvents btnSearch As Button
+        Friend WithEvents lstMember As ListBox
+        Friend WithEvents btnOK As Button
+        Friend WithEvents btnCancel As Button
+        Private ReadOnly _conn As MySqlConnection
+        Friend SelectedMemberID As Integer
+
+        Public Sub New(ByVal conn As MySqlConnection)
+            _conn = conn
+            Me.Name = "frmGARLARIASearchMember"
+            Me.Text = "Search member"
+            Me.FormBorderStyle = FormBorderStyle.FixedDialog
+            Me.StartPosition = FormStartPosition.CenterScreen
+            Me.ShowInTaskbar = False
+            Me.ClientSize = New Size(360, 260)
+            txtSearch = New TextBox() With {.Name = "txtSearch", .Location = New Point(12, 12), .Size = New Size(240, 24)}
+            btnSearch = New Button() With {.Name = "btnSearch", .Text = "Search", .Location = New Point(258, 10), .Size = New Size(90, 28)}
+            lstMember = New ListBox() With {.Name = "lstMember", .Location = New Point(12, 46), .Size = New Size(336, 160)}
+            btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .Location = New Point(162, 216), .Size = New Size(90, 32)}
+            btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(258, 216), .Size = New Size(90, 32)}
+            Me.Controls.AddRange(New Control() {txtSearch, btnSearch, lstMember, btnOK, btnCancel})
+            Me.AcceptButton = btnSearch
+            Me.CancelButton = btnCancel
+        End Sub
+
+        Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSearch.Click
+            lstMember.DisplayMember = "Text"
+            lstMember.ValueMember = "MemberID"
+            lstMember.DataSource = StubSql.Query(_conn, "Select MemberID, Concat(MemberCode, '  ', MemberName) As Text From GARLARIA_Member " &
+                                                 "Where Concat_WS(' ', MemberCode, MemberName, Telephone) Like @p0 Order By MemberCode", "%" & txtSearch.Text.Trim() & "%")
+        End Sub
+
+        Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
+            If lstMember.SelectedValue Is Nothing Then Exit Sub
+            SelectedMemberID = CInt(lstMember.SelectedValue)
+            Me.DialogResult = DialogResult.OK
+        End Sub
     End Class
 
     ''' <summary>SQL on the counter-service invoice and member-privilege tables.</summary>

@@ -418,6 +418,27 @@ CREATE TABLE IF NOT EXISTS `GARLARIA_MemberPrivilegeUseDetail` (
   PRIMARY KEY (`TransactionID`, `ComputerID`, `OrderID`, `PrivilegeID`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- The member-privilege service's own rows (its replacement in stubs/POSCAsianFeature.vb): its members and the
+-- privileges each member holds, with the amount left.
+CREATE TABLE IF NOT EXISTS `GARLARIA_Member` (
+  `MemberID` INT NOT NULL DEFAULT 0,
+  `MemberCode` VARCHAR(50) NULL,
+  `MemberName` VARCHAR(200) NULL,
+  `Telephone` VARCHAR(50) NULL,
+  `ExpireDate` DATE NULL,
+  PRIMARY KEY (`MemberID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS `GARLARIA_MemberPrivilege` (
+  `PrivilegeRequestID` VARCHAR(50) NOT NULL DEFAULT '',
+  `MemberID` INT NULL DEFAULT 0,
+  `PrivilegeID` VARCHAR(50) NULL,
+  `PrivilegeName` VARCHAR(200) NULL,
+  `ExpireDate` DATE NULL,
+  `PrivilegeCurrentAmount` INT NULL DEFAULT 0,
+  PRIMARY KEY (`PrivilegeRequestID`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE IF NOT EXISTS `HistoryOfChangeDetailSubmitOrder` (
   `TransactionID` INT NULL DEFAULT 0,
   `ComputerID` INT NULL DEFAULT 0,

@@ -94,6 +94,43 @@ Public Class CounterServiceTests
         Assert.Equal(0L, CLng(db.Query("Select Count(*) From OrderTransactionFront").Rows(0)(0)))
     End Sub
 
+    <Fact>
+    Public Sub GARLARIA_MemberUsePrivilege_SellsTheUsedPrivilegeAndRecordsItsUse()
+        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.Execute("Insert Into GARLARIA_Member(MemberID, MemberCode, MemberName, Telephone) Values(7, 'G007', 'Ann Lee', '0811111111')")
+        db.Execute("Insert Into GARLARIA_MemberPrivilege(PrivilegeRequestID, MemberID, PrivilegeID, PrivilegeName, PrivilegeCurrentAmount) " &
+                   "Values('R1', 7, 'P1', 'Free coffee', 3), ('R2', 7, 'P2', 'Free cake', 1)")
+        Dim listed As String = Nothing
+        Dim message As String = Nothing
+        Dim manager = db.NewManager()
+
+        Answering(Sub() manager.GARLARIA_MemberUsePrivilege(),
+                  Answer("frmGARLARIAUsePrivilege", Sub(f)
+                                                        Dim code = Control(Of TextBox)(f, "txtMemberCode")
+                                                        code.Text = "G007"
+                                                        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(code, {New KeyPressEventArgs(ChrW(13))})
+                                                        Dim privileges = Control(Of XPTable.Models.Table)(f, "xptMemberPrivilege")
+                                                        listed = Control(Of Label)(f, "txtMemberName").Text & ": " & String.Join(", ", privileges.TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text & " " & r.Cells(2).Text))
+                                                        ClickCell(privileges, 0, 3)
+                                                        ClickCell(privileges, 0, 3)
+                                                        Control(Of Button)(f, "xcmdUsePrivilege").PerformClick()
+                                                        Control(Of Button)(f, "xcmdClose").PerformClick()
+                                                    End Sub),
+                  Answer("frmPOSMessage", Sub(m)
+                                              message = Control(Of Label)(m, "lblMessage").Text
+                                              Control(Of Button)(m, "btnOK").PerformClick()
+                                          End Sub))
+
+        Assert.Equal("Ann Lee: Free coffee 3, Free cake 1", listed)
+        Assert.Equal("ทำรายการเรียกใช้ privilege เรียบร้อยแล้ว", message)
+        Dim bill As DataRow = db.Query("Select * From OrderTransactionFront").Rows(0)
+        Assert.Equal({2, 7}, {CInt(bill("TransactionStatusID")), CInt(bill("MemberDiscountID"))})
+        Dim use As DataRow = db.Query("Select * From GARLARIA_MemberPrivilegeUseDetail").Rows(0)
+        Assert.Equal({bill("TransactionID").ToString(), "G007", "R1", "P1", "2", "1"},
+                     {use("TransactionID").ToString(), use("MemberCode").ToString(), use("PrivilegeRequestID").ToString(), use("PrivilegeID").ToString(), use("UseAmount").ToString(), use("RemainAmount").ToString()})
+        Assert.Equal({1, 1}, db.Query("Select PrivilegeCurrentAmount From GARLARIA_MemberPrivilege Order By PrivilegeRequestID").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray())
+    End Sub
+
 
     Public Sub Dispose() Implements IDisposable.Dispose
         standInLog.Dispose()

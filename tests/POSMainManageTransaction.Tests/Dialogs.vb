@@ -61,6 +61,16 @@ Public Module Dialogs
         Return shown
     End Function
 
+    ''' <summary>Presses the button cell of a row the way a mouse click does (down and up over the cell).</summary>
+    Public Sub ClickCell(ByVal table As XPTable.Models.Table, ByVal row As Integer, ByVal column As Integer)
+        Dim x As Integer = table.ColumnModel.Columns.Cast(Of XPTable.Models.Column)().Take(column).Sum(Function(c) c.Width) + table.ColumnModel.Columns(column).Width \ 2
+        Dim y As Integer = table.ColumnModel.HeaderHeight + row * table.TableModel.RowHeight + table.TableModel.RowHeight \ 2
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+        For Each handler As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(table, {e})
+        Next
+    End Sub
+
     Public Function Control(Of T As Control)(ByVal f As Form, ByVal name As String) As T
         Return CType(f.Controls.Find(name, True)(0), T)
     End Function

@@ -186,16 +186,6 @@ Public Class OrderFromWebAPITests
         Return String.Join(";", Control(Of XPTable.Models.Table)(f, "xptRequestOrderingCode").TableModel.Rows.Cast(Of XPTable.Models.Row)().Select(Function(r) r.Cells(1).Text & "|" & r.Cells(2).Text))
     End Function
 
-    ''' <summary>Presses the button cell of a row the way a mouse click does (down and up over the cell).</summary>
-    Private Shared Sub ClickCell(ByVal table As XPTable.Models.Table, ByVal row As Integer, ByVal column As Integer)
-        Dim x As Integer = table.ColumnModel.Columns.Cast(Of XPTable.Models.Column)().Take(column).Sum(Function(c) c.Width) + table.ColumnModel.Columns(column).Width \ 2
-        Dim y As Integer = table.ColumnModel.HeaderHeight + row * table.TableModel.RowHeight + table.TableModel.RowHeight \ 2
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
-        For Each handler As String In {"OnMouseDown", "OnMouseUp"}
-            GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(table, {e})
-        Next
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         clsUtilData.POSOrderingFromWebAPIFeature = False
         db.Dispose()
