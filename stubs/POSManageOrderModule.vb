@@ -250,6 +250,28 @@ Namespace POSManageOrderModule
             row("LastTransactionID") = fromTransactionID
             row("LastComputerID") = fromComputerID
             InsertOrderRow(row)
+            ' A flexible set takes its chosen items along: each the target's next line at amount x its amount per set, linked to the new set line.
+            If productSet = 6 OrElse productSet = 7 Then
+                For Each link As DataRow In StubSql.Query(_conn, "Select * From OrderProductSetLinkDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderLinkID = @p2", _
+                                                          fromTransactionID, fromComputerID, orderID).Rows
+                    Dim item As DataRow = StubSql.Query(_conn, "Select * From OrderDetailFront Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                                        fromTransactionID, fromComputerID, link("OrderDetailID")).Rows(0)
+                    item("OrderDetailID") = NewOrderDetailID(toTransactionID, toComputerID)
+                    item("TransactionID") = toTransactionID
+                    item("ComputerID") = toComputerID
+                    item("Amount") = amount * CDec(link("AmountInFlexiblePerUnit"))
+                    item("OrderTableID") = toTableID
+                    item("LastTransactionID") = fromTransactionID
+                    item("LastComputerID") = fromComputerID
+                    InsertOrderRow(item)
+                    link("OrderDetailID") = item("OrderDetailID")
+                    link("TransactionID") = toTransactionID
+                    link("ComputerID") = toComputerID
+                    link("OrderLinkID") = newID
+                    StubSql.Execute(_conn, "Insert Into OrderProductSetLinkDetailFront(" & String.Join(", ", link.Table.Columns.Cast(Of DataColumn)().Select(Function(c) "`" & c.ColumnName & "`")) & _
+                                    ") Values(" & String.Join(", ", Enumerable.Range(0, link.Table.Columns.Count).Select(Function(i) "@p" & i)) & ")", link.ItemArray)
+                Next
+            End If
             POSDBSQLFront.POSManageTransactionHistory.InsertMoveOrderHistory(_dbUtil, _conn, FrontUtil.clsUtilData.dtHistoryOfMoveOrderDetailField, fromTransactionID, fromComputerID, _
                 orderID, fromTableID, productID, row("OtherFoodName").ToString(), fromAmount, CDec(row("Price")), toTransactionID, toComputerID, newID, toTableID, 0D, amount, _
                 staffID, computerID, If(IsDBNull(row("SubmitOrderDateTime")), Date.MinValue, CDate(row("SubmitOrderDateTime"))), moveDateTime, functionID, reasonText)
@@ -440,14 +462,26 @@ Namespace POSManageOrderModule
         End Class
 
         Public Function GetFlexibleAddProductType(ByVal productID As Integer) As FlexibleAddProductType
-            Throw New NotImplementedException()
+            ' How the flexible set is added (Products.FlexibleAddProductType); 0 for a product with no flexible add.
+            Dim dt As DataTable = StubSql.Query(_conn, "Select IfNull(FlexibleAddProductType, 0) From Products Where ProductID = @p0", productID)
+            Return CType(If(dt.Rows.Count = 0, 0, CInt(dt.Rows(0)(0))), FlexibleAddProductType)
         End Function
 
         Public Function UpdateAmountOfFlexibleProductWhenMoveOrder(ByVal fromTransactionID As Integer, ByVal fromComputerID As Integer,
                                                                    ByVal orderDetail As POSTypeClass.Data_OrderDetail, ByVal fromTableID As Integer,
                                                                    ByVal saleDate As Date, ByVal moveAmount As Decimal, ByVal staffID As Integer,
                                                                    ByRef resultText As String) As Boolean
-            Throw New NotImplementedException()
+            ' The part of a flexible set left on its bill: the set line gets moveAmount (the amount that stays, as the other set
+            ' types get it in UpdateAmountInOrderDetail) and each chosen item moveAmount x its amount per set.
+            StubSql.Execute(_conn, "Update OrderDetailFront Set Amount = @p3 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                            fromTransactionID, fromComputerID, orderDetail.iOrderID, moveAmount)
+            For Each link As DataRow In StubSql.Query(_conn, "Select OrderDetailID, AmountInFlexiblePerUnit From OrderProductSetLinkDetailFront " & _
+                                                      "Where TransactionID = @p0 AND ComputerID = @p1 AND OrderLinkID = @p2", fromTransactionID, fromComputerID, orderDetail.iOrderID).Rows
+                StubSql.Execute(_conn, "Update OrderDetailFront Set Amount = @p3 Where TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", _
+                                fromTransactionID, fromComputerID, link("OrderDetailID"), moveAmount * CDec(link("AmountInFlexiblePerUnit")))
+            Next
+            resultText = ""
+            Return True
         End Function
 
         Public Function DeleteOrderInTransaction(ByVal deleteOrderID() As Integer, ByRef transDetail As POSTypeClass.Data_TransactionDetail,

@@ -1475,6 +1475,7 @@ CREATE TABLE IF NOT EXISTS `Products` (
   `CommRate` DECIMAL(18,4) NULL DEFAULT 0,
   `Deleted` TINYINT NULL DEFAULT 0,
   `DurationTime` INT NULL DEFAULT 0,
+  `FlexibleAddProductType` INT NULL DEFAULT 0,
   `HasServiceCharge` TINYINT NULL DEFAULT 0,
   `IsOutOfStock` TINYINT NULL DEFAULT 0,
   `PrinterID` VARCHAR(100) NULL,

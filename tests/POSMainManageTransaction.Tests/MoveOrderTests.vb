@@ -46,6 +46,29 @@ Public Class MoveOrderTests
     End Sub
 
     <Fact>
+    Public Sub MoveOrderToOtherTable_ByListMovesPartOfAFlexibleSetWithItsItems()
+        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductSet, ProductActivate) Values(20, 'SET1', 'Lunch set', 6, 1), (21, 'D1', 'Soup', -6, 1)")
+        Dim manager = db.NewManager()
+        Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
+        AddOrder(fromBill, 1, 20, 3, 100)
+        AddOrder(fromBill, 2, 21, 6, 0)
+        db.Execute("Update OrderDetailFront Set ProductSetType = If(OrderDetailID = 1, 6, -6)")
+        db.Execute("Insert Into OrderProductSetLinkDetailFront(OrderDetailID, TransactionID, ComputerID, OrderLinkID, AmountInFlexiblePerUnit, ProductID) Values(2, @p0, @p1, 1, 2, 21)",
+                   fromBill.TransactionID, fromBill.ComputerID)
+        Dim toBill As Data_TransactionDetail = db.OpenBill(manager, 2)
+        AddOrder(toBill, 1, 2, 2, 20)
+        Dim afterMove As New Data_TableDetail
+        Dim resultText As String = ""
+
+        Assert.True(manager.MoveOrderToOtherTable(1, New List(Of Data_OrderAndAmount) From {NewMove(1, 1)}, 2, afterMove, resultText), resultText)
+
+        Assert.Equal({"1:20:2", "2:21:4"}, Lines(fromBill))
+        Assert.Equal({"1:2:2", "2:20:1", "3:21:2"}, Lines(toBill))
+        Assert.Equal({"3:2:2"}, db.Query("Select Concat(OrderDetailID, ':', OrderLinkID, ':', Round(AmountInFlexiblePerUnit)) From OrderProductSetLinkDetailFront Where TransactionID = @p0",
+                                        toBill.TransactionID).Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MoveOrderToOtherTable_ByListMovingEveryOrderMovesTheBill()
         Dim manager = db.NewManager()
         Dim fromBill As Data_TransactionDetail = db.OpenBill(manager, 1)
