@@ -31,18 +31,7 @@ Namespace TransferTransAndGenSaleDoc
             Dim sqlTrans As MySqlTransaction = conn.BeginTransaction()
             Try
                 For Each pair As DataRow In pairs.Rows
-                    Dim columns As New List(Of String)
-                    For Each col As DataRow In StubSql.Query(conn, "Select f.COLUMN_NAME From information_schema.COLUMNS f Join information_schema.COLUMNS r " & _
-                            "On r.TABLE_SCHEMA = f.TABLE_SCHEMA AND r.TABLE_NAME = @p1 AND r.COLUMN_NAME = f.COLUMN_NAME " & _
-                            "Where f.TABLE_SCHEMA = Database() AND f.TABLE_NAME = @p0 Order By f.ORDINAL_POSITION", pair("FrontTable"), pair("RealTable")).Rows
-                        columns.Add("`" & col(0).ToString() & "`")
-                    Next
-                    If Not (columns.Contains("`TransactionID`") AndAlso columns.Contains("`ComputerID`")) Then Continue For
-                    Dim columnList As String = String.Join(", ", columns)
-                    StubSql.Execute(conn, "Delete From `" & pair("RealTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
-                    StubSql.Execute(conn, "Insert Into `" & pair("RealTable").ToString() & "`(" & columnList & ") Select " & columnList & _
-                                    " From `" & pair("FrontTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
-                    StubSql.Execute(conn, "Delete From `" & pair("FrontTable").ToString() & "` Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
+                    MoveRowsToRealTable(conn, pair("FrontTable").ToString(), pair("RealTable").ToString(), " Where TransactionID = @p0 AND ComputerID = @p1", transactionID, computerID)
                 Next
                 StubSql.Execute(conn, "Update OrderTransaction Set UpdateDate = @p2 Where TransactionID = @p0 AND ComputerID = @p1", _
                                 transactionID, computerID, StubSql.FromSqlLiteral(updateDateTime))
@@ -113,22 +102,23 @@ Namespace TransferTransAndGenSaleDoc
         Private Const DayBillsWhere As String = " Where (TransactionID, ComputerID) In (Select TransactionID, ComputerID From OrderTransactionFront " & _
             "Where SaleDate = @p0 AND ShopID = @p1 Union Select TransactionID, ComputerID From OrderTransaction Where SaleDate = @p0 AND ShopID = @p1)"
 
-        ''' <summary>Moves the front table's rows that whereClause (@p0 saleDate, @p1 shopID) picks to the real table, copied as
-        ''' TransferTransactionFromFrontToRealTable copies a transaction's rows (the columns both have; the real rows of those
-        ''' transactions replaced), then deleted from the front table.</summary>
+        ''' <summary>Moves the front table's rows that whereClause (on @p0 and @p1) picks to the real table, in the columns both
+        ''' have: the real rows of those transactions are replaced, then the rows leave the front table. A table whose rows
+        ''' are not a transaction's (no TransactionID and ComputerID in both) is left as it is.</summary>
         Private Shared Sub MoveRowsToRealTable(ByVal conn As MySqlConnection, ByVal frontTable As String, ByVal realTable As String,
-                                               ByVal whereClause As String, ByVal saleDate As Object, ByVal shopID As Integer)
+                                               ByVal whereClause As String, ByVal p0 As Object, ByVal p1 As Object)
             Dim columns As New List(Of String)
             For Each col As DataRow In StubSql.Query(conn, "Select f.COLUMN_NAME From information_schema.COLUMNS f Join information_schema.COLUMNS r " & _
                     "On r.TABLE_SCHEMA = f.TABLE_SCHEMA AND r.TABLE_NAME = @p1 AND r.COLUMN_NAME = f.COLUMN_NAME " & _
                     "Where f.TABLE_SCHEMA = Database() AND f.TABLE_NAME = @p0 Order By f.ORDINAL_POSITION", frontTable, realTable).Rows
                 columns.Add("`" & col(0).ToString() & "`")
             Next
+            If Not (columns.Contains("`TransactionID`") AndAlso columns.Contains("`ComputerID`")) Then Return
             Dim columnList As String = String.Join(", ", columns)
             StubSql.Execute(conn, "Delete From `" & realTable & "` Where (TransactionID, ComputerID) In (Select TransactionID, ComputerID From `" & _
-                            frontTable & "`" & whereClause & ")", saleDate, shopID)
-            StubSql.Execute(conn, "Insert Into `" & realTable & "`(" & columnList & ") Select " & columnList & " From `" & frontTable & "`" & whereClause, saleDate, shopID)
-            StubSql.Execute(conn, "Delete From `" & frontTable & "`" & whereClause, saleDate, shopID)
+                            frontTable & "`" & whereClause & ")", p0, p1)
+            StubSql.Execute(conn, "Insert Into `" & realTable & "`(" & columnList & ") Select " & columnList & " From `" & frontTable & "`" & whereClause, p0, p1)
+            StubSql.Execute(conn, "Delete From `" & frontTable & "`" & whereClause, p0, p1)
         End Sub
 
     End Class
