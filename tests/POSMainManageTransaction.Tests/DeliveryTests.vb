@@ -255,10 +255,8 @@ Public Class DeliveryTests
     Public Sub DisplayDeliveryTransactionListFromCustomerID_ListsTheCustomersPaidDeliveriesNewestFirst()
         ' Two delivery bills to customer 5's address, each paid in cash and moved to the real tables as the front end does.
         db.Execute("Insert Into CustomerAddress(CustomerAddressID, CustomerID, AddressName) Values(11, 5, 'Home')")
-        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, VATType, PrinterID) Values(10, 'P10', 'Pizza', 1, 1, '')")
-        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) Values(10, 3, 1, 250, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)")
-        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
-        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.AddProduct(10, "P10", "Pizza", 250, saleMode:=3)
+        db.AddCashAndReceipt()
         Dim paid As New List(Of Integer)
         For amount As Integer = 1 To 2
             Dim bill As New Data_TransactionDetail

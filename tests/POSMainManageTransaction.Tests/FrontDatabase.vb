@@ -78,6 +78,21 @@ Public Class FrontDatabase
         clsUtilData.POSCurrentSessionDate = today
     End Sub
 
+    ''' <summary>Cash as pay type 1 and the receipt document (type 8, header RC): what a cash payment needs.</summary>
+    Public Sub AddCashAndReceipt()
+        Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+    End Sub
+
+    ''' <summary>An active product at price in saleMode, from yesterday to tomorrow.</summary>
+    Public Sub AddProduct(ByVal productID As Integer, ByVal code As String, ByVal name As String, ByVal price As Decimal,
+                          Optional ByVal productSet As Integer = 0, Optional ByVal saleMode As Integer = 1)
+        Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductSet, ProductActivate, VATType, PrinterID) Values(@p0, @p1, @p2, @p3, 1, 1, '1')",
+                productID, code, name, productSet)
+        Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) " &
+                "Values(@p0, @p1, 1, @p2, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)", productID, saleMode, price)
+    End Sub
+
     Public Sub AddTable(ByVal tableID As Integer, Optional ByVal deleted As Integer = 0)
         Execute("Insert Into TableNo(TableID, TableName, ZoneID, Capacity, Deleted) Values(@p0, @p1, 1, 4, @p2)", tableID, "T" & tableID, deleted)
     End Sub

@@ -173,8 +173,7 @@ Public Class IncomeCashAndSearchTests
 
     <Fact>
     Public Sub ViewOrderDetail_ByTable_RefusesATableWhoseBillWasPaidMovedAndClosed()
-        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
-        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.AddCashAndReceipt()
         Dim manager = db.NewManager()
         Dim bill As Data_TransactionDetail = db.OpenBill(manager, 5)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &

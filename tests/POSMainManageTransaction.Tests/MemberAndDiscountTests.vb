@@ -116,8 +116,7 @@ Public Class MemberAndDiscountTests
     <Fact>
     Public Sub CRMFeature_APaidBillIsLoggedForTheCRMSync()
         clsUtilData.POSCRMFeature = True
-        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
-        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        db.AddCashAndReceipt()
         Dim bill As Data_TransactionDetail = db.OpenBill(manager, 5)
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) Values(1, @p0, @p1, 0, 1, 80, 80, 1, 1)", bill.TransactionID, bill.ComputerID)
         db.Execute("Update OrderTransactionFront Set HasOrder = 1")

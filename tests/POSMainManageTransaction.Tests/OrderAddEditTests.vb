@@ -14,7 +14,7 @@ Public Class OrderAddEditTests
         Dim status As TableStatus
         Assert.True(manager.OpenNewTransactionFromEmptyTable(5, 2, "Guest", 0, transID, comID, status, resultText), resultText)
         Assert.True(manager.RefreshTransactionDetail(5, detail, resultText), resultText)
-        AddProduct(10, "P10", "Fried rice", 45)
+        db.AddProduct(10, "P10", "Fried rice", 45)
     End Sub
 
     <Fact>
@@ -139,8 +139,8 @@ Public Class OrderAddEditTests
 
     <Fact>
     Public Sub EditOrderForFlexibleProduct_SetsTheSetAndItemAmounts()
-        AddProduct(20, "SET1", "Lunch set", 100, productSet:=6)
-        AddProduct(21, "D1", "Iced tea", 0, productSet:=-6)
+        db.AddProduct(20, "SET1", "Lunch set", 100, productSet:=6)
+        db.AddProduct(21, "D1", "Iced tea", 0, productSet:=-6)
         AddOrder(1, 20, 6, 1)
         AddOrder(2, 21, -6, 1)
         db.Execute("Insert Into OrderProductSetLinkDetailFront(OrderDetailID, TransactionID, ComputerID, OrderLinkID, AmountInFlexiblePerUnit, ProductID) " &
@@ -166,13 +166,6 @@ Public Class OrderAddEditTests
         Assert.False(manager.EditOrderForFlexibleProduct(1, detail, resultText))
 
         Assert.Equal("รายการที่เลือกไม่ใช่สินค้าแบบ Flexible", resultText)
-    End Sub
-
-    Private Sub AddProduct(ByVal productID As Integer, ByVal code As String, ByVal name As String, ByVal price As Decimal, Optional ByVal productSet As Integer = 0)
-        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductSet, ProductActivate, VATType, PrinterID) Values(@p0, @p1, @p2, @p3, 1, 1, '1')",
-                   productID, code, name, productSet)
-        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) " &
-                   "Values(@p0, 1, 1, @p1, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)", productID, price)
     End Sub
 
     Private Sub AddOrder(ByVal orderID As Integer, ByVal productID As Integer, ByVal productSetType As Integer, ByVal amount As Decimal)

@@ -127,8 +127,7 @@ Public Class ReprintVoidCloneTests
         Assert.Equal(yesterday, CDate(db.Query("Select SaleDate From OrderTransactionFront Where TransactionID = @p0", detail.TransactionID).Rows(0)(0)))
 
         ' Paid, the copy is a receipt of that day, whose end-day totals are counted again.
-        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
-        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        db.AddCashAndReceipt()
         Assert.True(manager.FastPayTransaction(detail, New Data_PaymentResult, False, resultText), resultText)
         Assert.Equal({"1:100"}, db.Query("Select TotalReceipt, TotalSalePrice From SessionEndDayDetail Where SessionDate = @p0", yesterday).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0)) & ":" & CInt(r(1))))
     End Sub

@@ -81,10 +81,8 @@ Public Class SessionTests
 
     <Fact>
     Public Sub Session_EndCurrentDay_EndsADayOfPaidBillsWhoseTablesWereClosed()
-        db.Execute("Insert Into Products(ProductID, ProductCode, ProductName, ProductActivate, VATType, PrinterID) Values(10, 'P10', 'Pad Thai', 1, 1, '')")
-        db.Execute("Insert Into ProductPrice(ProductID, SaleMode, MainPrice, ProductPrice, FromDate, ToDate) Values(10, 1, 1, 60, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)")
-        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
-        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
+        db.AddProduct(10, "P10", "Pad Thai", 60)
+        db.AddCashAndReceipt()
         db.GrantPermission("POS_CloseSession")
         db.GrantPermission("POS_EndDay", 2)
         db.OpenSession(500)

@@ -200,8 +200,7 @@ Public Class WebServiceBillTests
 
     <Fact>
     Public Sub WebService_Payment_PaysTheBillFromTheTabletAndFreesTheTable()
-        db.Execute("Insert Into DocumentType(DocumentTypeID, LangID, ShopID, ComputerID, DocumentTypeHeader) Values(8, 1, 0, 0, 'RC')")
-        db.Execute("Insert Into PayType(PayTypeID, PayTypeName, IsStockOnly) Values(1, 'Cash', 0)")
+        db.AddCashAndReceipt()
         db.OpenSession()
         Dim bill As Data_TransactionDetail = BillOfTable5()
         ' The tablet (computer 2) pays through its cashier computer.
