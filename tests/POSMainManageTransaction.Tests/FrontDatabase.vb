@@ -93,6 +93,28 @@ Public Class FrontDatabase
                 "Values(@p0, @p1, 1, @p2, CurDate() - Interval 1 Day, CurDate() + Interval 1 Day)", productID, saleMode, price)
     End Sub
 
+    ''' <summary>The bill's row in the front tables.</summary>
+    Public Function Bill(ByVal transID As Integer) As DataRow
+        Return Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows(0)
+    End Function
+
+    ''' <summary>The bill's order lines in the front tables as "OrderDetailID:Amount".</summary>
+    Public Function Lines(ByVal transID As Integer) As String()
+        Return Query("Select OrderDetailID, Amount From OrderDetailFront Where TransactionID = @p0 Order By OrderDetailID", transID).Rows.Cast(Of DataRow)().
+            Select(Function(r) r(0).ToString() & ":" & CDec(r(1)).ToString("0.##")).ToArray()
+    End Function
+
+    ''' <summary>The tables the bill sits on now (its links of the latest history track).</summary>
+    Public Function Links(ByVal transID As Integer) As Integer()
+        Return Query("Select TableNo From TableNoForOrder Where TransactionID = @p0 AND HistoryTrack = " &
+                     "(Select Max(HistoryTrack) From TableNoForOrder Where TransactionID = @p0) Order By InputID", transID).
+            Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+    End Function
+
+    Public Function TableStatusOf(ByVal tableID As Integer) As Integer
+        Return CInt(Query("Select Status From TableNo Where TableID = @p0", tableID).Rows(0)(0))
+    End Function
+
     Public Sub AddTable(ByVal tableID As Integer, Optional ByVal deleted As Integer = 0)
         Execute("Insert Into TableNo(TableID, TableName, ZoneID, Capacity, Deleted) Values(@p0, @p1, 1, 4, @p2)", tableID, "T" & tableID, deleted)
     End Sub

@@ -16,13 +16,13 @@ Public Class SplitBillTests
         Dim link As DataRow = db.Query("Select * From SplitOrderTransactionFront").Rows(0)
         Dim splitID As Integer = CInt(link("SplitTransactionID"))
         Assert.Equal({transID, 1, 1, 1}, {CInt(link("OriginalTransactionID")), CInt(link("SplitNo")), CInt(link("SplitTransactionStatusID")), CInt(link("SplitStaffID"))})
-        Dim split As DataRow = Bill(splitID)
+        Dim split As DataRow = db.Bill(splitID)
         Assert.Equal("T5-1", split("TransactionName"))
         Assert.Equal(15, CInt(split("TransactionStatusID")))
-        Assert.Equal(1, CInt(Bill(transID)("IsSplitTransaction")))
-        Assert.Equal(1, CInt(Bill(transID)("NoCustomer")))
-        Assert.Equal({"1:2"}, Lines(transID))
-        Assert.Equal({"1:1", "2:1"}, Lines(splitID))
+        Assert.Equal(1, CInt(db.Bill(transID)("IsSplitTransaction")))
+        Assert.Equal(1, CInt(db.Bill(transID)("NoCustomer")))
+        Assert.Equal({"1:2"}, db.Lines(transID))
+        Assert.Equal({"1:1", "2:1"}, db.Lines(splitID))
         Assert.Equal(2, db.Query("Select * From HistoryOfMoveOrderDetail Where FromTransactionID = @p0 AND ToTransactionID = @p1", transID, splitID).Rows.Count)
     End Sub
 
@@ -36,7 +36,7 @@ Public Class SplitBillTests
 
         Assert.Equal("เนื่องจากใบเสร็จนี้มีการคืนสินค้าหรือเปลี่ยนสินค้า โปรแกรมไม่อนุญาตให้ทำการแยกใบเสร็จได้", resultText)
         Assert.Empty(db.Query("Select * From SplitOrderTransactionFront").Rows)
-        Assert.Equal({"1:3"}, Lines(transID))
+        Assert.Equal({"1:3"}, db.Lines(transID))
     End Sub
 
     <Fact>
@@ -49,15 +49,15 @@ Public Class SplitBillTests
         Assert.True(manager.Split_MoveSplitOrderBetweenSplitTransaction(split1, 1, Orders(1, 1D), 2, FrontDatabase.StaffID, resultText), resultText)
 
         Dim split2 As Integer = SplitID(2)
-        Assert.Equal("T5-2", Bill(split2)("TransactionName"))
-        Assert.Equal({"1:1"}, Lines(split2))
-        Assert.Equal({"1:1"}, Lines(transID))
+        Assert.Equal("T5-2", db.Bill(split2)("TransactionName"))
+        Assert.Equal({"1:1"}, db.Lines(split2))
+        Assert.Equal({"1:1"}, db.Lines(transID))
         ' Split 1 was emptied: its link and bill are gone and its guest is back on the original (2 guests, kept at
         ' least 1 as each split took one).
         Assert.Empty(db.Query("Select * From SplitOrderTransactionFront Where SplitNo = 1").Rows)
         Assert.Empty(db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", split1).Rows)
-        Assert.Equal(2, CInt(Bill(transID)("NoCustomer")))
-        Assert.Equal(1, CInt(Bill(transID)("IsSplitTransaction")))
+        Assert.Equal(2, CInt(db.Bill(transID)("NoCustomer")))
+        Assert.Equal(1, CInt(db.Bill(transID)("IsSplitTransaction")))
     End Sub
 
     <Fact>
@@ -68,7 +68,7 @@ Public Class SplitBillTests
         Assert.False(manager.Split_MoveSplitOrderBetweenSplitTransaction(transID, 1, Orders(1, 1D), 2, FrontDatabase.StaffID, resultText))
 
         Assert.Equal("Split Transaction Not Found.", resultText)
-        Assert.Equal({"1:1"}, Lines(transID))
+        Assert.Equal({"1:1"}, db.Lines(transID))
     End Sub
 
     <Fact>
@@ -84,8 +84,8 @@ Public Class SplitBillTests
 
         Assert.Empty(db.Query("Select * From SplitOrderTransactionFront").Rows)
         Assert.Empty(db.Query("Select * From OrderTransactionFront Where TransactionID In (@p0, @p1)", splits(0), splits(1)).Rows)
-        Assert.Equal({"1:1", "3:1", "4:1", "5:1"}, Lines(transID))
-        Dim original As DataRow = Bill(transID)
+        Assert.Equal({"1:1", "3:1", "4:1", "5:1"}, db.Lines(transID))
+        Dim original As DataRow = db.Bill(transID)
         Assert.Equal(0, CInt(original("IsSplitTransaction")))
         Assert.Equal(4, CInt(original("NoCustomer")))
     End Sub
@@ -106,8 +106,8 @@ Public Class SplitBillTests
         Assert.Equal(1, db.Query("Select * From OrderDetail Where TransactionID = @p0", split.TransactionID).Rows.Count)
         Assert.Empty(db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", split.TransactionID).Rows)
         Assert.Empty(db.Query("Select * From SplitOrderTransactionFront").Rows)
-        Assert.Equal(0, CInt(Bill(transID)("IsSplitTransaction")))
-        Assert.Equal({"1:1"}, Lines(transID))
+        Assert.Equal(0, CInt(db.Bill(transID)("IsSplitTransaction")))
+        Assert.Equal({"1:1"}, db.Lines(transID))
     End Sub
 
     <Fact>
@@ -121,7 +121,7 @@ Public Class SplitBillTests
 
         Assert.False(isMoveOriginal)
         Assert.Empty(db.Query("Select * From OrderTransaction").Rows)
-        Assert.Equal(15, CInt(Bill(split.TransactionID)("TransactionStatusID")))
+        Assert.Equal(15, CInt(db.Bill(split.TransactionID)("TransactionStatusID")))
     End Sub
 
     <Fact>
@@ -134,7 +134,7 @@ Public Class SplitBillTests
         Assert.True(manager.Split_MoveCompleteTransactionAfterPayment(split, isMoveOriginal, resultText), resultText)
 
         Assert.False(isMoveOriginal)
-        Assert.Equal(1, CInt(Bill(transID)("IsSplitTransaction")))
+        Assert.Equal(1, CInt(db.Bill(transID)("IsSplitTransaction")))
         Assert.Equal(1, db.Query("Select * From SplitOrderTransactionFront Where SplitNo = 2").Rows.Count)
     End Sub
 
@@ -197,16 +197,6 @@ Public Class SplitBillTests
             list.Add(New Data_OrderAndAmount With {.iOrderID = CInt(idAndAmount(i)), .fAddAmount = idAndAmount(i + 1)})
         Next
         Return list
-    End Function
-
-    Private Function Bill(ByVal id As Integer) As DataRow
-        Return db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", id).Rows(0)
-    End Function
-
-    ''' <summary>The bill's order lines as "OrderDetailID:Amount".</summary>
-    Private Function Lines(ByVal id As Integer) As String()
-        Return db.Query("Select OrderDetailID, Amount From OrderDetailFront Where TransactionID = @p0 Order By OrderDetailID", id).Rows.Cast(Of DataRow)() _
-            .Select(Function(r) r("OrderDetailID").ToString() & ":" & CDec(r("Amount")).ToString("0.##")).ToArray()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

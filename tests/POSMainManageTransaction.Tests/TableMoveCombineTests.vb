@@ -24,8 +24,8 @@ Public Class TableMoveCombineTests
 
         AssertTable(1, 0, Nothing)
         AssertTable(2, 1, "Guest")
-        Assert.Equal(2, CInt(Bill(transID)("TableID")))
-        Assert.Equal({2}, Links(transID))
+        Assert.Equal(2, CInt(db.Bill(transID)("TableID")))
+        Assert.Equal({2}, db.Links(transID))
         AssertHistory(transID, 1, transID, 2, 8, 100D)
         Assert.Equal({1, 2}, db.Query("Select TableID From OrderProcessDetailFront Order By OrderDetailID").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
     End Sub
@@ -34,7 +34,7 @@ Public Class TableMoveCombineTests
     Public Sub MoveTableFromTransactionDetail_JoinsTheBillOnAnOccupiedTable()
         Dim fromID As Integer = OpenTable(1, 1, 50D)
         Dim toID As Integer = OpenTable(2, 1, 30D)
-        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim detail As Data_TransactionDetail = db.Refresh(manager, 1)
 
         Assert.True(manager.MoveTableFromTransactionDetail(detail, 2, resultText), resultText)
 
@@ -42,8 +42,8 @@ Public Class TableMoveCombineTests
         Assert.Equal(2, detail.TableID)
         Assert.Equal(80D, detail.TransactionSummary.fSubTotalPrice)
         AssertTable(1, 0, Nothing)
-        Assert.Equal(1, TableStatusOf(2))
-        Assert.Equal(4, CInt(Bill(toID)("NoCustomer")))
+        Assert.Equal(1, db.TableStatusOf(2))
+        Assert.Equal(4, CInt(db.Bill(toID)("NoCustomer")))
         Assert.Equal(2, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", toID).Rows.Count)
         AssertClosedByMove(fromID)
         AssertHistory(fromID, 1, toID, 2, 8, 50D)
@@ -62,7 +62,7 @@ Public Class TableMoveCombineTests
         db.Execute("Insert Into OrderDetailFront(OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, RetailPrice, OrderStatusID, SaleMode) " &
                    "Values(3, @p0, 1, 20, 1, 40, 40, 2, 1)", toID)
 
-        Assert.True(manager.MoveTableFromTransactionDetail(BillDetail(1), 2, resultText), resultText)
+        Assert.True(manager.MoveTableFromTransactionDetail(db.Refresh(manager, 1), 2, resultText), resultText)
 
         ' "FromOrderDetailID:ProductID:ToOrderDetailID:ToAmountBeforeMove:MoveAmount"
         Assert.Equal({"1:10:4:2:1", "0:20:3:1:0"}, db.Query("Select FromOrderDetailID, ProductID, ToOrderDetailID, ToAmountBeforeMove, MoveAmount From HistoryOfMoveOrderDetail " &
@@ -79,7 +79,7 @@ Public Class TableMoveCombineTests
             Dim toID As Integer = OpenTable(2, 1, 30D)
             db.Execute("Insert Into DiscountFromRedeemPoint(TransactionID, ComputerID, MemberID, RedeemPoint, DiscountAmount) Values(@p0, 1, 7, 100, 10)", fromID)
 
-            Assert.True(manager.MoveTableFromTransactionDetail(BillDetail(1), 2, resultText), resultText)
+            Assert.True(manager.MoveTableFromTransactionDetail(db.Refresh(manager, 1), 2, resultText), resultText)
 
             Assert.Equal(toID, CInt(db.Query("Select TransactionID From DiscountFromRedeemPoint").Rows(0)(0)))
         Finally
@@ -96,7 +96,7 @@ Public Class TableMoveCombineTests
         Assert.False(manager.MoveTableFromTableID(1, 2, resultText))
 
         Assert.Equal("โต๊ะตัวนี้กำลังถูกใช้งานโดยPOS 2(T2) จึงไม่สามารถดำเนินการต่อได้", resultText)
-        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(1, CInt(db.Bill(transID)("TableID")))
         Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
         Assert.Equal(0, CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = 1").Rows(0)(0)))
     End Sub
@@ -108,10 +108,10 @@ Public Class TableMoveCombineTests
 
         Assert.True(manager.CombineTableFromTableID(1, 2, resultText), resultText)
 
-        Assert.Equal(1, TableStatusOf(1))
+        Assert.Equal(1, db.TableStatusOf(1))
         AssertTable(2, 1, "Guest")
-        Assert.Equal({1, 2}, Links(transID))
-        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal({1, 2}, db.Links(transID))
+        Assert.Equal(1, CInt(db.Bill(transID)("TableID")))
         AssertHistory(transID, 1, transID, 2, 9, 50D)
     End Sub
 
@@ -126,11 +126,11 @@ Public Class TableMoveCombineTests
 
         Assert.True(manager.CombineTableFromTableID(1, {2, 3}, resultText), resultText)
 
-        Assert.Equal({1, 2, 3}, Links(toID).OrderBy(Function(t) t))
+        Assert.Equal({1, 2, 3}, db.Links(toID).OrderBy(Function(t) t))
         AssertTable(1, 1, "Guest")
-        Assert.Equal(1, TableStatusOf(2))
+        Assert.Equal(1, db.TableStatusOf(2))
         AssertTable(3, 1, "Guest")
-        Assert.Equal(1, CInt(Bill(toID)("TableID")))
+        Assert.Equal(1, CInt(db.Bill(toID)("TableID")))
         Assert.Equal(2, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", toID).Rows.Count)
         AssertClosedByMove(fromID)
         AssertHistory(fromID, 1, toID, 2, 9, 50D)
@@ -146,7 +146,7 @@ Public Class TableMoveCombineTests
 
         Assert.True(manager.CombineTableFromTableID(1, 1, resultText), resultText)
 
-        Assert.Equal({1}, Links(transID))
+        Assert.Equal({1}, db.Links(transID))
         Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
     End Sub
 
@@ -155,14 +155,14 @@ Public Class TableMoveCombineTests
         Dim firstID As Integer = OpenTable(1, 1, 50D)
         Dim secondID As Integer = OpenTable(2, 1, 30D)
         db.AddTable(3)
-        Dim detail As Data_TransactionDetail = BillDetail(2)
+        Dim detail As Data_TransactionDetail = db.Refresh(manager, 2)
 
         Assert.True(manager.CombineTableFromTransactionDetail(detail, {1, 3}, resultText), resultText)
 
         Assert.Equal(firstID, detail.TransactionID)
         Assert.Equal(1, detail.TableID)
         Assert.Equal(80D, detail.TransactionSummary.fSubTotalPrice)
-        Assert.Equal({1, 2, 3}, Links(firstID).OrderBy(Function(t) t))
+        Assert.Equal({1, 2, 3}, db.Links(firstID).OrderBy(Function(t) t))
         AssertClosedByMove(secondID)
     End Sub
 
@@ -172,10 +172,10 @@ Public Class TableMoveCombineTests
 
         Assert.True(manager.SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, 1, resultText), resultText)
 
-        Assert.Equal({2, 3}, Links(transID))
+        Assert.Equal({2, 3}, db.Links(transID))
         AssertTable(1, 0, Nothing)
         AssertTable(2, 1, "Guest")
-        Assert.Equal(2, CInt(Bill(transID)("TableID")))
+        Assert.Equal(2, CInt(db.Bill(transID)("TableID")))
         AssertHistory(transID, 1, 0, 0, 33, 50D)
     End Sub
 
@@ -185,11 +185,11 @@ Public Class TableMoveCombineTests
 
         Assert.True(manager.SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, {1, 2, 3}, resultText), resultText)
 
-        Assert.Equal({1}, Links(transID))
-        Assert.Equal(1, TableStatusOf(1))
+        Assert.Equal({1}, db.Links(transID))
+        Assert.Equal(1, db.TableStatusOf(1))
         AssertTable(2, 0, Nothing)
         AssertTable(3, 0, Nothing)
-        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(1, CInt(db.Bill(transID)("TableID")))
     End Sub
 
     <Fact>
@@ -198,8 +198,8 @@ Public Class TableMoveCombineTests
 
         Assert.True(manager.SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, 1, resultText), resultText)
 
-        Assert.Equal({1}, Links(transID))
-        Assert.Equal(1, TableStatusOf(1))
+        Assert.Equal({1}, db.Links(transID))
+        Assert.Equal(1, db.TableStatusOf(1))
         Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
     End Sub
 
@@ -232,34 +232,13 @@ Public Class TableMoveCombineTests
         Return transID
     End Function
 
-    Private Function BillDetail(ByVal tableID As Integer) As Data_TransactionDetail
-        Dim transDetail As New Data_TransactionDetail
-        Assert.True(manager.RefreshTransactionDetail(tableID, transDetail, resultText), resultText)
-        Return transDetail
-    End Function
-
-    Private Function Bill(ByVal transID As Integer) As DataRow
-        Return db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows(0)
-    End Function
-
-    ''' <summary>The tables the bill sits on now (its links of the latest history track).</summary>
-    Private Function Links(ByVal transID As Integer) As Integer()
-        Return db.Query("Select TableNo From TableNoForOrder Where TransactionID = @p0 AND HistoryTrack = " &
-                        "(Select Max(HistoryTrack) From TableNoForOrder Where TransactionID = @p0) Order By InputID", transID).
-            Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
-    End Function
-
-    Private Function TableStatusOf(ByVal tableID As Integer) As Integer
-        Return CInt(db.Query("Select Status From TableNo Where TableID = @p0", tableID).Rows(0)(0))
-    End Function
-
-    ''' <summary>The bill whose orders went to another bill: closed as moved (status 7, no order) and copied to the real tables.</summary>
+    ''' <summary>The bill whose orders went to another bill: closed as moved (status 7, no order) and moved to the real tables.</summary>
     Private Sub AssertClosedByMove(ByVal transID As Integer)
         Assert.Empty(db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows)
         Assert.Equal(0, db.Query("Select * From OrderDetailFront Where TransactionID = @p0", transID).Rows.Count)
         Dim real As DataRow = db.Query("Select TransactionStatusID, HasOrder From OrderTransaction Where TransactionID = @p0", transID).Rows(0)
         Assert.Equal({7, 0}, {CInt(real("TransactionStatusID")), CInt(real("HasOrder"))})
-        Assert.Empty(Links(transID))
+        Assert.Empty(db.Links(transID))
     End Sub
 
     Private Sub AssertTable(ByVal tableID As Integer, ByVal status As Integer, ByVal transName As String)

@@ -19,9 +19,9 @@ Public Class WebServiceTableTests
 
         Assert.True(web.WebService_MoveTableFromTableID(1, 2, Reason("Window seat"), resultID, resultText), resultText)
 
-        Assert.Equal(2, CInt(Bill(transID)("TableID")))
-        Assert.Equal({2}, Links(transID))
-        Assert.Equal({0, 1}, {TableStatusOf(1), TableStatusOf(2)})
+        Assert.Equal(2, CInt(db.Bill(transID)("TableID")))
+        Assert.Equal({2}, db.Links(transID))
+        Assert.Equal({0, 1}, {db.TableStatusOf(1), db.TableStatusOf(2)})
         Assert.Equal(0, CInt(db.Query("Select Sum(CurrentAccessComputer) From TableNo").Rows(0)(0)))
         Dim history As DataRow = db.Query("Select * From HistoryOfMoveTable").Rows(0)
         Assert.Equal({1, 2, 8}, {CInt(history("FromTableID")), CInt(history("ToTableID")), CInt(history("FrontFunctionID"))})
@@ -36,7 +36,7 @@ Public Class WebServiceTableTests
 
         Assert.Equal(99, resultID)
         Assert.Equal("ไม่สามารถให้ย้ายหรือรวมโต๊ะได้เพราะท่านไม่มีสิทธิ์", resultText)
-        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(1, CInt(db.Bill(transID)("TableID")))
     End Sub
 
     <Fact>
@@ -50,7 +50,7 @@ Public Class WebServiceTableTests
 
         Assert.Equal(99, resultID)
         Assert.Equal("มีเครื่องอื่นใช้งานโต๊ะตัวนี้อยู่ ไม่อนุญาตให้ทำการเปลี่ยนแปลงรายการได้", resultText)
-        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(1, CInt(db.Bill(transID)("TableID")))
         Assert.Equal(2, CInt(db.Query("Select CurrentAccessComputer From TableNo Where TableID = 1").Rows(0)(0)))
         Assert.Equal(0, db.Query("Select * From HistoryOfMoveTable").Rows.Count)
     End Sub
@@ -68,7 +68,7 @@ Public Class WebServiceTableTests
 
         Assert.Equal(99, resultID)
         Assert.Equal("ไม่สามารถให้แก้ไขรายการได้เพราะท่านไม่มีสิทธิ์", resultText)
-        Assert.Equal(1, CInt(Bill(transID)("TableID")))
+        Assert.Equal(1, CInt(db.Bill(transID)("TableID")))
     End Sub
 
     <Fact>
@@ -80,8 +80,8 @@ Public Class WebServiceTableTests
 
         Assert.True(web.WebService_CombineTableFromTableID(1, {2, 3}, Reason(""), resultID, resultText), resultText)
 
-        Assert.Equal({1, 2, 3}, Links(transID).OrderBy(Function(t) t))
-        Assert.Equal({1, 1, 1}, {TableStatusOf(1), TableStatusOf(2), TableStatusOf(3)})
+        Assert.Equal({1, 2, 3}, db.Links(transID).OrderBy(Function(t) t))
+        Assert.Equal({1, 1, 1}, {db.TableStatusOf(1), db.TableStatusOf(2), db.TableStatusOf(3)})
         Assert.Equal(2, db.Query("Select * From HistoryOfMoveTable Where FrontFunctionID = 9").Rows.Count)
     End Sub
 
@@ -94,9 +94,9 @@ Public Class WebServiceTableTests
 
         Assert.True(web.WebService_SplitCombinedTableFromTableID(transID, FrontDatabase.ComputerID, {1}, Reason(""), resultID, resultText), resultText)
 
-        Assert.Equal({2}, Links(transID))
-        Assert.Equal({0, 1}, {TableStatusOf(1), TableStatusOf(2)})
-        Assert.Equal(2, CInt(Bill(transID)("TableID")))
+        Assert.Equal({2}, db.Links(transID))
+        Assert.Equal({0, 1}, {db.TableStatusOf(1), db.TableStatusOf(2)})
+        Assert.Equal(2, CInt(db.Bill(transID)("TableID")))
     End Sub
 
     <Fact>
@@ -113,8 +113,8 @@ Public Class WebServiceTableTests
                                                          2, Reason("Guests moved"), afterMove, resultID, resultText), resultText)
 
         Assert.Equal(1, afterMove.iTableID)
-        Assert.Equal({"1:1", "2:1"}, Lines(fromID))
-        Assert.Equal({"1:1", "2:1"}, Lines(toID))
+        Assert.Equal({"1:1", "2:1"}, db.Lines(fromID))
+        Assert.Equal({"1:1", "2:1"}, db.Lines(toID))
         Dim history As DataRow = db.Query("Select * From HistoryOfMoveOrderDetail").Rows.Cast(Of DataRow)().Single()
         Assert.Equal({fromID, 1, toID, 2}, {CInt(history("FromTransactionID")), CInt(history("FromOrderDetailID")), CInt(history("ToTransactionID")), CInt(history("ToOrderDetailID"))})
         Assert.Equal("Guests moved", CStr(history("MoveReason")))
@@ -133,14 +133,14 @@ Public Class WebServiceTableTests
 
         Assert.Equal(99, resultID)
         Assert.Equal("Not allow to move item(s) in product set from iOrder.", resultText)
-        Assert.Equal({"1:1", "2:1"}, Lines(fromID))
-        Assert.Equal({"1:1"}, Lines(toID))
+        Assert.Equal({"1:1", "2:1"}, db.Lines(fromID))
+        Assert.Equal({"1:1"}, db.Lines(toID))
     End Sub
 
     <Fact>
     Public Sub WebService_DeleteOrderInTransaction_VoidsTheSentOrder()
         Dim transID As Integer = OpenTable(1, 50D)
-        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim detail As Data_TransactionDetail = db.Refresh(db.NewManager(), 1)
 
         Assert.True(web.WebService_DeleteOrderInTransaction({1}, Reason("Wrong dish"), detail, resultID, resultText), resultText)
 
@@ -153,11 +153,11 @@ Public Class WebServiceTableTests
     <Fact>
     Public Sub WebService_DeleteOrderWithAmountInTransaction_VoidsPartOfTheOrder()
         Dim transID As Integer = OpenTable(1, 50D, 3D)
-        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim detail As Data_TransactionDetail = db.Refresh(db.NewManager(), 1)
 
         Assert.True(web.WebService_DeleteOrderWithAmountInTransaction(1, 1D, Reason("Wrong dish"), detail, resultID, resultText), resultText)
 
-        Assert.Equal({"1:2", "2:1"}, Lines(transID))
+        Assert.Equal({"1:2", "2:1"}, db.Lines(transID))
         Assert.Equal(3, CInt(db.Query("Select OrderStatusID From OrderDetailFront Where OrderDetailID = 2").Rows(0)(0)))
         Assert.Equal(100D, detail.TransactionSummary.fSubTotalPrice)
     End Sub
@@ -168,7 +168,7 @@ Public Class WebServiceTableTests
         db.LoadFrontState()
         Dim transID As Integer = OpenTable(1, 50D)
         db.Execute("Update OrderTransactionFront Set NoPrintBillDetail = 1 Where TransactionID = @p0", transID)
-        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim detail As Data_TransactionDetail = db.Refresh(db.NewManager(), 1)
 
         Assert.False(web.WebService_DeleteOrderInTransaction({1}, Reason(""), detail, resultID, resultText))
 
@@ -180,7 +180,7 @@ Public Class WebServiceTableTests
     Public Sub WebService_SetSeatNoAndOrderGroupNo_SetThemOnTheOrders()
         Dim transID As Integer = OpenTable(1, 50D)
         AddOrder(transID, 2, 20D, 1D, 0)
-        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim detail As Data_TransactionDetail = db.Refresh(db.NewManager(), 1)
 
         Assert.True(web.WebService_SetSeatNoToOrderData(3, {2}, detail, resultID, resultText), resultText)
         Assert.True(web.WebService_SetOrderGroupNoToOrderData(4, {1, 2}, detail, resultID, resultText), resultText)
@@ -194,7 +194,7 @@ Public Class WebServiceTableTests
         Dim transID As Integer = OpenTable(1, 50D)
         db.Execute("Insert Into OtherIncomeDetailFront(TransactionID, ComputerID, IncomeName, IncomeAmount) Values(@p0, 1, 'Corkage', 10)", transID)
         Dim incomeID As Integer = CInt(db.Query("Select IncomeID From OtherIncomeDetailFront Where TransactionID = @p0", transID).Rows(0)(0))
-        Dim detail As Data_TransactionDetail = BillDetail(1)
+        Dim detail As Data_TransactionDetail = db.Refresh(db.NewManager(), 1)
         Dim incomes As New List(Of Data_AddEditOtherIncome) From {
             New Data_AddEditOtherIncome With {.IncomeID = incomeID, .IncomeName = "Corkage", .IncomeAmount = 15D},
             New Data_AddEditOtherIncome With {.IncomeName = "Delivery", .IncomeAmount = 20D}}
@@ -203,7 +203,7 @@ Public Class WebServiceTableTests
 
         Dim rows = db.Query("Select IncomeName, IncomeAmount From OtherIncomeDetailFront Where TransactionID = @p0 Order By IncomeID", transID).Rows.Cast(Of DataRow)()
         Assert.Equal({"Corkage:15", "Delivery:20"}, rows.Select(Function(r) r(0).ToString() & ":" & CDec(r(1)).ToString("0.##")).ToArray())
-        Assert.Equal(35D, CDec(Bill(transID)("OtherIncome")))
+        Assert.Equal(35D, CDec(db.Bill(transID)("OtherIncome")))
         Assert.Equal(35D, detail.TransactionSummary.fOtherIncomeSummary)
     End Sub
 
@@ -217,11 +217,11 @@ Public Class WebServiceTableTests
         db.LoadFrontState()
         Try
             web.WebService_Buffet_SetNoOfCustomerByBuffetProduct(transID, FrontDatabase.ComputerID)
-            Assert.Equal(2, CInt(Bill(transID)("NoCustomer")))
+            Assert.Equal(2, CInt(db.Bill(transID)("NoCustomer")))
 
             clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType = 1
             web.WebService_Buffet_SetNoOfCustomerByBuffetProduct(transID, FrontDatabase.ComputerID)
-            Assert.Equal(3, CInt(Bill(transID)("NoCustomer")))
+            Assert.Equal(3, CInt(db.Bill(transID)("NoCustomer")))
         Finally
             clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType = 0
         End Try
@@ -249,32 +249,6 @@ Public Class WebServiceTableTests
 
     Private Shared Function Reason(ByVal text As String) As Data_POSAuthorize
         Return New Data_POSAuthorize With {.AuthorizeStaffID = FrontDatabase.StaffID, .ReasonText = text, .AllReasonText = text}
-    End Function
-
-    Private Function BillDetail(ByVal tableID As Integer) As Data_TransactionDetail
-        Dim transDetail As New Data_TransactionDetail
-        Assert.True(db.NewManager().RefreshTransactionDetail(tableID, transDetail, resultText), resultText)
-        Return transDetail
-    End Function
-
-    Private Function Bill(ByVal transID As Integer) As DataRow
-        Return db.Query("Select * From OrderTransactionFront Where TransactionID = @p0", transID).Rows(0)
-    End Function
-
-    Private Function Links(ByVal transID As Integer) As Integer()
-        Return db.Query("Select TableNo From TableNoForOrder Where TransactionID = @p0 AND HistoryTrack = " &
-                        "(Select Max(HistoryTrack) From TableNoForOrder Where TransactionID = @p0) Order By InputID", transID).
-            Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
-    End Function
-
-    Private Function TableStatusOf(ByVal tableID As Integer) As Integer
-        Return CInt(db.Query("Select Status From TableNo Where TableID = @p0", tableID).Rows(0)(0))
-    End Function
-
-    ''' <summary>The bill's order lines as "OrderDetailID:Amount".</summary>
-    Private Function Lines(ByVal transID As Integer) As String()
-        Return db.Query("Select OrderDetailID, Amount From OrderDetailFront Where TransactionID = @p0 Order By OrderDetailID", transID).Rows.Cast(Of DataRow)().
-            Select(Function(r) r(0).ToString() & ":" & CDec(r(1)).ToString("0.##")).ToArray()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
