@@ -115,19 +115,22 @@ Namespace POSReprintAndVoidModule
 
         ''' <summary>
         ''' The lines of a bill as shown once paid: its orders that were not voided or cancelled, then its
-        ''' payments (PayDetailFront), each a Data_PaidOrderDetail.
+        ''' payments, each a Data_PaidOrderDetail; read from the front tables while the bill is there, else
+        ''' from the real ones that payment moves it to.
         ''' </summary>
         Public Function DisplayPaidOrderDetailList(ByVal transactionID As Integer, ByVal computerID As Integer) As List(Of POSTypeClass.Data_PaidOrderDetail)
             Dim result As New List(Of POSTypeClass.Data_PaidOrderDetail)
+            Dim front As String = If(StubSql.Query(_conn, "Select TransactionID From OrderTransactionFront Where TransactionID = @p0 AND ComputerID = @p1", _
+                                                   transactionID, computerID).Rows.Count > 0, "Front", "")
             Dim orders As DataTable = StubSql.Query(_conn, "Select od.OrderDetailID, od.ProductID, Coalesce(p.ProductName, od.OtherFoodName, '') As ProductName, od.Amount, od.Price " & _
-                                                    "From OrderDetailFront od Left Join Products p On p.ProductID = od.ProductID " & _
+                                                    "From OrderDetail" & front & " od Left Join Products p On p.ProductID = od.ProductID " & _
                                                     "Where od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderStatusID Not In (@p2, @p3) Order By od.OrderDetailID", _
                                                     transactionID, computerID, CInt(POSTypeClass.OrderStatus.Void), CInt(POSTypeClass.OrderStatus.Cancel))
             For Each row As DataRow In orders.Rows
                 result.Add(New POSTypeClass.Data_PaidOrderDetail With {.iOrderDetailID = CInt(row("OrderDetailID")), .iProductID = CInt(row("ProductID")), _
                            .szProductName = row("ProductName").ToString(), .fAmount = CDec(row("Amount")), .fTotalPrice = CDec(row("Amount")) * CDec(row("Price"))})
             Next
-            Dim payments As DataTable = StubSql.Query(_conn, "Select PayTypeID, PayPrice From PayDetailFront Where TransactionID = @p0 AND ComputerID = @p1 Order By PayDetailID", _
+            Dim payments As DataTable = StubSql.Query(_conn, "Select PayTypeID, PayPrice From PayDetail" & front & " Where TransactionID = @p0 AND ComputerID = @p1 Order By PayDetailID", _
                                                       transactionID, computerID)
             For Each row As DataRow In payments.Rows
                 result.Add(New POSTypeClass.Data_PaidOrderDetail With {.bIsPayment = True, .iPayTypeID = CInt(row("PayTypeID")), .fPayPrice = CDec(row("PayPrice"))})

@@ -347,21 +347,23 @@ Public Class IncomeCashAndSearchTests
 
     <Fact>
     Public Sub DisplayPaidOrderDetailAndPaymentList_ListsTheOrdersThenThePayments()
-        ' A paid bill (status 2): two orders and a voided one, paid by cash (1) and card (2).
-        db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, TransactionStatusID, SaleDate, ShopID, SaleMode) Values(30, 1, 2, CurDate(), @p0, 1)", FrontDatabase.ShopID)
-        Dim paid As New Data_TransactionDetail With {.TransactionID = 30, .ComputerID = 1}
-        AddOrder(paid, 1, 1, 2, 50)
-        AddOrder(paid, 2, 3, 1, 40, status:=CInt(OrderStatus.Void))
-        AddOrder(paid, 3, 0, 1, 10, "Fried egg")
-        db.Execute("Insert Into PayDetailFront(TransactionID, ComputerID, PayDetailID, PayTypeID, PayPrice) Values(30, 1, 1, 1, 60), (30, 1, 2, 2, 50)")
+        ' Two orders and a voided one, paid in cash; leaving the paid table moves the bill to the real tables.
+        db.AddCashAndReceipt()
+        db.AddProduct(4, "G01", "Green curry", 120D)
+        db.AddProduct(5, "S02", "Spring rolls", 65D)
+        Dim manager = db.NewManager()
+        Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
+        Dim resultText As String = ""
+        Assert.True(manager.AddNewProduct(4, 2D, 0, detail, resultText), resultText)
+        AddOrder(detail, 90, 3, 1, 40, status:=CInt(OrderStatus.Void))
+        Assert.True(manager.AddNewProduct(5, 3D, 0, detail, resultText), resultText)
+        Assert.True(manager.FastPayTransaction(detail, New Data_PaymentResult, False, resultText), resultText)
+        Assert.True(manager.LeaveTableAfterAccess(detail, resultText), resultText)
 
-        Dim lines As List(Of Data_PaidOrderDetail) = db.NewManager().DisplayPaidOrderDetailAndPaymentList(30, 1)
+        Dim lines As List(Of Data_PaidOrderDetail) = manager.DisplayPaidOrderDetailAndPaymentList(detail.TransactionID, detail.ComputerID)
 
-        Assert.Equal(4, lines.Count)
-        Assert.Equal({"Fried rice", "Fried egg"}, lines.Where(Function(l) Not l.bIsPayment).Select(Function(l) l.szProductName).ToArray())
-        Assert.Equal(100D, lines(0).fTotalPrice)
-        Assert.Equal({1, 2}, lines.Where(Function(l) l.bIsPayment).Select(Function(l) l.iPayTypeID).ToArray())
-        Assert.Equal(110D, lines.Where(Function(l) l.bIsPayment).Sum(Function(l) l.fPayPrice))
+        Assert.Equal({"Green curry=240", "Spring rolls=195", "cash 435"},
+                     lines.Select(Function(l) If(l.bIsPayment, If(l.iPayTypeID = 1, "cash ", "?") & CInt(l.fPayPrice), l.szProductName & "=" & CInt(l.fTotalPrice))).ToArray())
     End Sub
 
     '---- helpers ----------------------------------------------------------------------------
