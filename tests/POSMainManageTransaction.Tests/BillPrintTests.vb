@@ -74,15 +74,12 @@ Public Class BillPrintTests
     <Fact>
     Public Sub PrintBillDetail_RefusesAStaffWithoutTheCheckBillPermission()
         Dim detail As Data_TransactionDetail = BillWithOrders(5)
-        Dim shownText As String = Nothing
+        Dim shown As New List(Of String)
 
         Assert.False(Answering(Function() manager.PrintBillDetail(detail, resultText),
-                               Answer("frmPOSMessage", Sub(f)
-                                                           shownText = Control(Of Label)(f, "lblMessage").Text
-                                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                                       End Sub)))
+                               ReadMessage(shown)))
 
-        Assert.Equal("คุณไม่มีสิทธิ์ในการรับชำระเงิน", shownText)
+        Assert.Equal({"คุณไม่มีสิทธิ์ในการรับชำระเงิน"}, shown)
         Assert.Empty(History())
     End Sub
 

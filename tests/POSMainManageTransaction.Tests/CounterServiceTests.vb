@@ -22,7 +22,7 @@ Public Class CounterServiceTests
 
     <Fact>
     Public Sub GARLARIA_CounterServiceFeature_AsksForTheInvoiceNumberBeforeSearching()
-        Dim message As String = Nothing
+        Dim messages As New List(Of String)
         Dim manager = db.NewManager()
 
         Answering(Sub() manager.GARLARIA_CounterServiceFeature(),
@@ -31,12 +31,9 @@ Public Class CounterServiceTests
                                                   Control(Of Button)(f, "xcmdSearchInvoice").PerformClick()
                                                   Control(Of Button)(f, "cmdClose").PerformClick()
                                               End Sub),
-                  Answer("frmPOSMessage", Sub(m)
-                                              message = Control(Of Label)(m, "lblMessage").Text
-                                              Control(Of Button)(m, "btnOK").PerformClick()
-                                          End Sub))
+                  ReadMessage(messages))
 
-        Assert.Equal("กรุณาใส่หมายเลข Invoice No. ก่อน", message)
+        Assert.Equal({"กรุณาใส่หมายเลข Invoice No. ก่อน"}, messages)
         Assert.Empty(standInLog.Lines())
     End Sub
 
@@ -79,7 +76,7 @@ Public Class CounterServiceTests
 
     <Fact>
     Public Sub GARLARIA_MemberUsePrivilege_RefusesToSaveWithNoPrivilegePicked()
-        Dim message As String = Nothing
+        Dim messages As New List(Of String)
         Dim manager = db.NewManager()
 
         Answering(Sub() manager.GARLARIA_MemberUsePrivilege(),
@@ -87,12 +84,9 @@ Public Class CounterServiceTests
                                                         Control(Of Button)(f, "xcmdUsePrivilege").PerformClick()
                                                         Control(Of Button)(f, "xcmdClose").PerformClick()
                                                     End Sub),
-                  Answer("frmPOSMessage", Sub(m)
-                                              message = Control(Of Label)(m, "lblMessage").Text
-                                              Control(Of Button)(m, "btnOK").PerformClick()
-                                          End Sub))
+                  ReadMessage(messages))
 
-        Assert.Contains("คุณยังไม่ได้ใส่รายการที่ใช้", message)
+        Assert.Contains("คุณยังไม่ได้ใส่รายการที่ใช้", messages.Single())
         Assert.Equal(0L, CLng(db.Query("Select Count(*) From OrderTransactionFront").Rows(0)(0)))
     End Sub
 
@@ -103,7 +97,7 @@ Public Class CounterServiceTests
         db.Execute("Insert Into GARLARIA_MemberPrivilege(PrivilegeRequestID, MemberID, PrivilegeID, PrivilegeName, PrivilegeCurrentAmount) " &
                    "Values('R1', 7, 'P1', 'Free coffee', 3), ('R2', 7, 'P2', 'Free cake', 1)")
         Dim listed As String = Nothing
-        Dim message As String = Nothing
+        Dim messages As New List(Of String)
         Dim manager = db.NewManager()
 
         Answering(Sub() manager.GARLARIA_MemberUsePrivilege(),
@@ -118,13 +112,10 @@ Public Class CounterServiceTests
                                                         Control(Of Button)(f, "xcmdUsePrivilege").PerformClick()
                                                         Control(Of Button)(f, "xcmdClose").PerformClick()
                                                     End Sub),
-                  Answer("frmPOSMessage", Sub(m)
-                                              message = Control(Of Label)(m, "lblMessage").Text
-                                              Control(Of Button)(m, "btnOK").PerformClick()
-                                          End Sub))
+                  ReadMessage(messages))
 
         Assert.Equal("Ann Lee: Free coffee 3, Free cake 1", listed)
-        Assert.Equal("ทำรายการเรียกใช้ privilege เรียบร้อยแล้ว", message)
+        Assert.Equal({"ทำรายการเรียกใช้ privilege เรียบร้อยแล้ว"}, messages)
         ' The paid sale has moved to the real tables.
         Dim bill As DataRow = db.Query("Select * From OrderTransaction").Rows(0)
         Assert.Equal({2, 7}, {CInt(bill("TransactionStatusID")), CInt(bill("MemberDiscountID"))})

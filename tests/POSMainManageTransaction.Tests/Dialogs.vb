@@ -13,6 +13,14 @@ Public Module Dialogs
         Return Answer(formName, Sub(f) Control(Of Button)(f, buttonName).PerformClick())
     End Function
 
+    ''' <summary>An answer that adds the text of the message box (frmPOSMessage) to shown and presses its OK.</summary>
+    Public Function ReadMessage(ByVal shown As List(Of String)) As KeyValuePair(Of String, Action(Of Form))
+        Return Answer("frmPOSMessage", Sub(f)
+                                           shown.Add(Control(Of Label)(f, "lblMessage").Text)
+                                           Control(Of Button)(f, "btnOK").PerformClick()
+                                       End Sub)
+    End Function
+
     ''' <summary>Runs the call while the answers are given in turn, each to its dialog; every answer must be used.</summary>
     Public Function Answering(Of TResult)(ByVal callWithDialogs As Func(Of TResult), ByVal ParamArray answers() As KeyValuePair(Of String, Action(Of Form))) As TResult
         Dim nextAnswer As Integer = 0

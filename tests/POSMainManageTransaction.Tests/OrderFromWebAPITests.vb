@@ -134,18 +134,16 @@ Public Class OrderFromWebAPITests
     Public Sub DisplayRequestForQROrderingDetail_GivesTheTableACodeAndListsItAsCurrent()
         db.AddTable(5)
         AddRequest(5, 0)
-        Dim requested, message, afterwards, current As String
-        requested = "" : message = "" : afterwards = "" : current = ""
+        Dim requested, afterwards, current As String
+        requested = "" : afterwards = "" : current = ""
+        Dim messages As New List(Of String)
 
         Answering(Sub() db.NewManager().OrderFromWebAPI_DisplayRequestForQROrderingDetail(),
                   Answer("frmDisplayRequestOrderingCode", Sub(f)
                                                               requested = Rows(f)
                                                               ClickCell(Control(Of XPTable.Models.Table)(f, "xptRequestOrderingCode"), 0, 3)
                                                           End Sub),
-                  Answer("frmPOSMessage", Sub(f)
-                                              message = Control(Of Label)(f, "lblMessage").Text
-                                              Control(Of Button)(f, "btnOK").PerformClick()
-                                          End Sub),
+                  ReadMessage(messages),
                   Answer("frmDisplayRequestOrderingCode", Sub(f)
                                                               afterwards = Rows(f)
                                                               Control(Of Button)(f, "xcmdDisplayCurrentOrderingCode").PerformClick()
@@ -159,7 +157,7 @@ Public Class OrderFromWebAPITests
         Dim code As String = db.Query("Select OrderingCode From OrderingCodeForQROrdering Where TableID = 5 AND SaleDate = CurDate() AND ShopID = @p0", FrontDatabase.ShopID).Rows(0)(0).ToString()
         Assert.Matches("^[0-9]{3}$", code)
         Assert.StartsWith("T5|", requested)
-        Assert.EndsWith("T5 = " & code, message)
+        Assert.EndsWith("T5 = " & code, messages.Single())
         Assert.Equal("", afterwards)
         Assert.Equal("T5|" & code, current)
         Assert.Equal(0, db.Query("Select * From RequestReferenceForQROrdering").Rows.Count)

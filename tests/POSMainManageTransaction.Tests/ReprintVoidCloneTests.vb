@@ -180,10 +180,6 @@ Public Class ReprintVoidCloneTests
         Dim detail As Data_TransactionDetail = db.OpenBill(manager, 5)
         Dim resultText As String = "x"
         Dim messages As New List(Of String)
-        Dim pressOK As Action(Of Form) = Sub(f)
-                                             messages.Add(Control(Of Label)(f, "lblMessage").Text)
-                                             Control(Of Button)(f, "btnOK").PerformClick()
-                                         End Sub
         Dim choose As Func(Of Integer, Action(Of Form)) = Function(days) Sub(f)
                                                                              Control(Of DateTimePicker)(f, "dtpSelectSaleDate").Value = clsUtilData.POSCurrentDate.AddDays(days)
                                                                              Control(Of Button)(f, "xcmdSelectDate").PerformClick()
@@ -191,8 +187,8 @@ Public Class ReprintVoidCloneTests
 
         Assert.True(Answering(Function() manager.CloneOrderFromCompleteTransaction(detail, resultText), Authorizing(),
                               Press("frmSelectEditVoidTransactionType", "xcmdCreateNewBackSaleReceipt"),
-                              Answer("frmSelectDateForBackSale", choose(0)), Answer("frmPOSMessage", pressOK),
-                              Answer("frmSelectDateForBackSale", choose(-3)), Answer("frmPOSMessage", pressOK),
+                              Answer("frmSelectDateForBackSale", choose(0)), ReadMessage(messages),
+                              Answer("frmSelectDateForBackSale", choose(-3)), ReadMessage(messages),
                               Press("frmSelectDateForBackSale", "xcmdCancel")))
 
         Assert.Equal("", resultText)

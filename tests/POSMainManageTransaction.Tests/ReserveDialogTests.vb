@@ -60,14 +60,8 @@ Public Class ReserveDialogTests
                                                  Control(Of Button)(f, "xcmdSubmitReserve").PerformClick()
                                                  Control(Of Button)(f, "xcmdCancel").PerformClick()
                                              End Sub),
-                  Answer("frmPOSMessage", Sub(m)
-                                              messages.Add(Control(Of Label)(m, "lblMessage").Text)
-                                              Control(Of Button)(m, "btnOK").PerformClick()
-                                          End Sub),
-                  Answer("frmPOSMessage", Sub(m)
-                                              messages.Add(Control(Of Label)(m, "lblMessage").Text)
-                                              Control(Of Button)(m, "btnOK").PerformClick()
-                                          End Sub),
+                  ReadMessage(messages),
+                  ReadMessage(messages),
                   Press("frmDisplayReserveList", "xcmdClose"))
 
         Assert.Equal({"กรุณาใส่ชื่อลูกค้าที่ทำการจองก่อน", "สมาชิกคนนี้หมดอายุแล้ว กรุณาติดต่อเจ้าหน้าที่ก่อน"}, messages)
@@ -79,7 +73,7 @@ Public Class ReserveDialogTests
         AddReservation(1, "Anan")
         Dim isUpdate As Boolean
         Dim resultText As String = ""
-        Dim message As String = ""
+        Dim messages As New List(Of String)
         Dim icons As New List(Of Integer)
 
         Assert.True(Answering(Function() db.NewManager().ReserveTable(isUpdate, resultText),
@@ -90,10 +84,7 @@ Public Class ReserveDialogTests
                                                               End Sub),
                               Press("frmPOSConfirm", "btnYes"),
                               Press("frmPOSAuthorize", "btnOK"),
-                              Answer("frmPOSMessage", Sub(f)
-                                                          message = Control(Of Label)(f, "lblMessage").Text
-                                                          Control(Of Button)(f, "btnOK").PerformClick()
-                                                      End Sub),
+                              ReadMessage(messages),
                               Answer("frmDisplayReserveList", Sub(f)
                                                                   icons.Add(Control(Of ListView)(f, "lvwDisplayReserveList").Items(0).ImageIndex)
                                                                   Control(Of Button)(f, "xcmdCancelReserve").PerformClick()
@@ -108,7 +99,7 @@ Public Class ReserveDialogTests
                                                                   Control(Of Button)(f, "xcmdClose").PerformClick()
                                                               End Sub)), resultText)
 
-        Assert.Equal("กรุณาใส่เหตุผลในการยกเลิกการจองก่อน", message)
+        Assert.Equal({"กรุณาใส่เหตุผลในการยกเลิกการจองก่อน"}, messages)
         Assert.Equal({0, 2}, icons.ToArray())
         Assert.True(isUpdate)
         Dim row As DataRow = db.Query("Select * From ReserveDetail Where ReserveID = 1").Rows(0)

@@ -254,18 +254,15 @@ Public Class SessionTests
         AddPaidBill(250)
         AddPaidBill(120)
         db.GrantPermission("POS_ViewCurrentSaleAndSession")
-        Dim shown As String = Nothing
+        Dim shown As New List(Of String)
         Dim resultText As String = ""
 
         Assert.True(Answering(Function() manager.Session_DisplayCurrentSale(resultText),
-                              Answer("frmPOSMessage", Sub(f)
-                                                          shown = Control(Of Label)(f, "lblMessage").Text
-                                                          Control(Of Button)(f, "btnOK").PerformClick()
-                                                      End Sub)))
+                              ReadMessage(shown)))
 
-        Assert.Contains("Open amount: 500.00", shown)
-        Assert.Contains("Bills: 2", shown)
-        Assert.Contains("Total sale: 370.00", shown)
+        Assert.Contains("Open amount: 500.00", shown.Single())
+        Assert.Contains("Bills: 2", shown.Single())
+        Assert.Contains("Total sale: 370.00", shown.Single())
     End Sub
 
     <Fact>

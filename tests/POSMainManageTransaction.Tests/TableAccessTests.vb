@@ -41,15 +41,12 @@ Public Class TableAccessTests
     Public Sub SelectTableToAccess_ClosesAnInUseTableThatHasNoBill()
         db.AddTable(3)
         db.Execute("Update TableNo Set Status = 1 Where TableID = 3")
-        Dim shownText As String = Nothing
+        Dim shown As New List(Of String)
 
         Assert.False(Answering(Function() manager.SelectTableToAccess(3, resultText),
-                               Answer("frmPOSMessage", Sub(f)
-                                                           shownText = Control(Of Label)(f, "lblMessage").Text
-                                                           Control(Of Button)(f, "btnOK").PerformClick()
-                                                       End Sub)))
+                               ReadMessage(shown)))
 
-        Assert.StartsWith("ไม่พบรายการของโต๊ะที่เลือก", shownText)
+        Assert.StartsWith("ไม่พบรายการของโต๊ะที่เลือก", shown.Single())
         Assert.Equal(0, CInt(db.Query("Select Status From TableNo Where TableID = 3").Rows(0)(0)))
     End Sub
 
