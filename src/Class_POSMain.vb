@@ -77,6 +77,7 @@ Module InventoryModule
 
         ' Only a Yes result from the form asks the caller to exit.
         If frmList.ExitProgramResult = Windows.Forms.DialogResult.Yes Then exitProgram = True Else exitProgram = False
+        frmList.Dispose()
 
     End Sub
 
@@ -199,7 +200,7 @@ Class KDSSQL
                  "SELECT TransactionID, ComputerID, StartStaffID, StartDateTime, FinishStaffID, FinishDateTime,  " & _
                                                     "PickupStaffID, PickupDateTime, CancelStaffID, CancelDateTime, KDSStatus, SaleDate, ShopID " & _
                         "FROM KDSTransactionDetailFront Where SaleDate < " & beforeSaleDate & " AND ShopID = " & shopID
-        dbUtil.sqlExecute(strSQL, objCnn, objTrans)
+        Result = dbUtil.sqlExecute(strSQL, objCnn, objTrans)
 
         'Remove From KDSTransactionDetailFront
         strSQL = "Delete From KDSTransactionDetailFront Where " & _
