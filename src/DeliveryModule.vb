@@ -471,6 +471,7 @@ Module DeliveryModule
                     ' These defaults let the row still be added when its delivery fields cannot be
                     ' read.
                     intMemberDiscountID = 0
+                    intDispatchID = 0
                     intDeliveryQuoteTime = Data_DeliveryTransaction.DEFAULT_QUOTETIME
                     strDeliveryAddressName = ""
                     strDeliveryAddressArea = ""
