@@ -45,22 +45,23 @@ Module DepositCashModule
                 sessionIDDeposit = clsUtilData.POSCurrentSessionID
                 computerIDDeposit = clsUtilData.POSComputerID
             End If
-            Dim frmDepositCash As New frmDepositCash(clsVariable, clsUtilData.POSDepositCashSetting.DepositAmount, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount, depositDate, updateSkipTime, isDepositFor, sessionIDDeposit, computerIDDeposit)
-            frmDepositCash.ShowDialog()
-            If frmDepositCash.ClickCancel = False Then
-                If isDepositFor = DepositCashFor.force_to_close Then
-                    clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount = CDec(0)
-                    clsUtilData.POSDepositCashSetting.CurrentDepositAmount = CDec(0)
+            Using frmDepositCash As New frmDepositCash(clsVariable, clsUtilData.POSDepositCashSetting.DepositAmount, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount, depositDate, updateSkipTime, isDepositFor, sessionIDDeposit, computerIDDeposit)
+                frmDepositCash.ShowDialog()
+                If frmDepositCash.ClickCancel = False Then
+                    If isDepositFor = DepositCashFor.force_to_close Then
+                        clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount = CDec(0)
+                        clsUtilData.POSDepositCashSetting.CurrentDepositAmount = CDec(0)
+                    Else
+                        ' Move the deposited amount between totals, e.g. sales 5000, deposit 3000
+                        ' gives sales 2000 and deposited +3000.
+                        clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount -= frmDepositCash.DepositAmount
+                        clsUtilData.POSDepositCashSetting.CurrentDepositAmount += frmDepositCash.DepositAmount
+                    End If
                 Else
-                    ' Move the deposited amount between totals, e.g. sales 5000, deposit 3000
-                    ' gives sales 2000 and deposited +3000.
-                    clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount -= frmDepositCash.DepositAmount
-                    clsUtilData.POSDepositCashSetting.CurrentDepositAmount += frmDepositCash.DepositAmount
+                    ' Cancel returns False so the caller can stop.
+                    Return False
                 End If
-            Else
-                ' Cancel returns False so the caller can stop.
-                Return False
-            End If
+            End Using
         End If
         Return True
     End Function
