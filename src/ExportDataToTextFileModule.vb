@@ -113,8 +113,9 @@ Module ExportDataToTextFileModule
         Else
             ' With two options the dialog gets the whole list, because its sale button decides
             ' between Airport and AOT from it.
-            Dim clsFormExportData As frmExportDataOption = New frmExportDataOption(clsVariable, canExportFunction)
-            clsFormExportData.ShowDialog()
+            Using clsFormExportData As frmExportDataOption = New frmExportDataOption(clsVariable, canExportFunction)
+                clsFormExportData.ShowDialog()
+            End Using
         End If
     End Sub
 
