@@ -77,7 +77,7 @@ Module ManageOrderFromWebAPIModule
             transAPIDetail.CustomerName = dt.Rows(0).Item("CustomerName")
             transAPIDetail.CustomerTelephone = dt.Rows(0).Item("CustomerTelephone")
             transAPIDetail.CustomerMobile = dt.Rows(0).Item("CustomerMobile")
-            transAPIDetail.CustomerEMail = dt.Rows(0).Item("Remark")
+            transAPIDetail.CustomerEMail = dt.Rows(0).Item("CustomerEMail")
 
             ' Missing timestamps become Nothing, so callers must check for that before using these
             ' times.
