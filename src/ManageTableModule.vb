@@ -531,36 +531,37 @@ Module ManageTableModule
     ''' </summary>
     Friend Function TestReserveOpen(ByVal clsVariable As ClassGlobalVariable, ByVal tableID As Integer, ByVal saleMode As Integer, ByVal noOfCustomer As Integer, ByVal customerName As String, ByVal memberID As Integer, ByRef transactionID As Integer, ByRef computerID As Integer, ByRef returnTableStatus As TableStatus, ByRef resultText As String) As Boolean
         Dim currentTableStatus As TableStatus
-        Dim frm As New frmSelectReserveToOpenTransaction(clsVariable, tableID)
-        frm.ShowDialog()
+        Using frm As New frmSelectReserveToOpenTransaction(clsVariable, tableID)
+            frm.ShowDialog()
 
-        currentTableStatus = POSTransactionSQL.GetTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, tableID, clsUtilData.POSShopID)
-        If frm.OpenTransactionResult = frmSelectReserveToOpenTransaction.OpenTransactionType.CancelOpen Then
-            returnTableStatus = currentTableStatus
-            Return False
-        End If
-
-        Select Case currentTableStatus
-            Case TableStatus.emptytable_or_available, TableStatus.ReserveTable
-                Select Case frm.OpenTransactionResult
-                    Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenFromReserve
-                        ' customerName is passed ByVal, so this value is not seen by the caller.
-                        customerName = frm.ReserveName
-
-                        Return OpenNewTransactionFromReserveTable(clsVariable, frm.ReserveID, frm.ReserveProductLevelID, tableID, frm.ReserveNoOfCustomer, saleMode, transactionID, computerID, resultText)
-
-                    ' OpenNormal reaches the end of the function without a Return.
-                    ' Visual Basic then returns False and leaves returnTableStatus and resultText
-                    ' unchanged.
-                    Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenNormal
-
-                End Select
-
-            Case Else
-                resultText = "โต๊ะตัวนี้มีคนนั่งแล้ว ไม่อนุญาตให้เปิดโต๊ะได้ กรุณาเลือกโต๊ะตัวอื่น"
+            currentTableStatus = POSTransactionSQL.GetTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, tableID, clsUtilData.POSShopID)
+            If frm.OpenTransactionResult = frmSelectReserveToOpenTransaction.OpenTransactionType.CancelOpen Then
                 returnTableStatus = currentTableStatus
                 Return False
-        End Select
+            End If
+
+            Select Case currentTableStatus
+                Case TableStatus.emptytable_or_available, TableStatus.ReserveTable
+                    Select Case frm.OpenTransactionResult
+                        Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenFromReserve
+                            ' customerName is passed ByVal, so this value is not seen by the caller.
+                            customerName = frm.ReserveName
+
+                            Return OpenNewTransactionFromReserveTable(clsVariable, frm.ReserveID, frm.ReserveProductLevelID, tableID, frm.ReserveNoOfCustomer, saleMode, transactionID, computerID, resultText)
+
+                        ' OpenNormal reaches the end of the function without a Return.
+                        ' Visual Basic then returns False and leaves returnTableStatus and resultText
+                        ' unchanged.
+                        Case frmSelectReserveToOpenTransaction.OpenTransactionType.OpenNormal
+
+                    End Select
+
+                Case Else
+                    resultText = "โต๊ะตัวนี้มีคนนั่งแล้ว ไม่อนุญาตให้เปิดโต๊ะได้ กรุณาเลือกโต๊ะตัวอื่น"
+                    returnTableStatus = currentTableStatus
+                    Return False
+            End Select
+        End Using
     End Function
 
     ''' <summary>
@@ -879,6 +880,7 @@ Module ManageTableModule
                 AutoCreateTransactionReferenceNo(clsVariable, transactionID, computerID, "", resultText)
             End If
         Catch ex As Exception
+            UnLockAllTable(clsVariable.POSDBUtil, clsVariable.POSConn)
             resultText = ex.ToString
             Return False
         End Try
@@ -1609,7 +1611,7 @@ Module ManageTableModule
                                 RemoveThisTransactionFromTableForOrder(clsVariable.POSDBUtil, clsVariable.POSConn, fromTransID, fromTransComID)
                             Catch ex As Exception
                                 resultText = "Error When Move Table To Occupied Table. For TransactionID = " & fromTransID & ", ComputerID = " & fromTransComID & vbLf & ex.ToString
-                                InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, moveTableAuthorize.AllReasonText)
+                                InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, resultText)
                                 resultID = 10000
                                 Return False
                             End Try
