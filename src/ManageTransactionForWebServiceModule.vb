@@ -350,6 +350,7 @@ Module ManageTransactionForWebServiceModule
         If transID = 0 And transComID = 0 Then
             resultText = "Transaction Not Found For This Table"
             resultID = 99
+            Return False
         End If
 
         If clsVariable.clsManageOrder.GetTransactionOrderAndProcessList(transComID, transID, isClosed, tableID, isListAllProcessDataInThisTable, orderAndProcessList) = False Then
@@ -563,8 +564,6 @@ Module ManageTransactionForWebServiceModule
                 POSTransactionSQL.RemoveThisTransactionFromTableForOrder(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID)
                 POSTransactionSQL.CloseTransactionOrder(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TransactionID, transDetail.ComputerID, 2, PrintTime)
             End If
-
-            TransactionModule.CompleteTransaction(clsVariable, transDetail, PrintTime)
         End If
 
         TransactionModule.CompleteTransaction(clsVariable, transDetail, PrintTime)
