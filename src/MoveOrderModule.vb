@@ -616,7 +616,7 @@ Module MoveOrderModule
                 POSTransactionSQL.AddNewTableNoForOrder(clsVariable.POSDBUtil, clsVariable.POSConn, toTransactionID, toComputerID, toTableID, 0)
                 POSTransactionSQL.UpdateTableIDInOrderTransactionFront(clsVariable.POSDBUtil, clsVariable.POSConn, toTransactionID, toComputerID, toTableID)
 
-                POSTransactionSQL.UpdateTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, toTableID, TableStatus.OrderSent, CStr(clsUtilData.POSComputerID))
+                POSTransactionSQL.UpdateTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, toTableID, TableStatus.OrderSent, "", clsUtilData.POSComputerID)
                 POSDBSQLFront.POSUtilSQL.UnLockAllTable(clsVariable.POSDBUtil, clsVariable.POSConn)
                 If pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 1075, 0) = 2 Then
                     UpdateCustomerNoForMelvilorWhenCreatNewTransaction(clsVariable, toTransactionID, toComputerID, fromTransactionID, fromComputerID)
@@ -866,7 +866,7 @@ Module MoveOrderModule
                 clsVariable.clsManageOrder.RefreshTransactionDiscountDetailAndSummary(True, True, iTransactionDetail)
 
             End If
-            If pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 1075, 0) = 2 Then
+            If pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 1075, 0) = 2 And totalOrderFromAfterMoveOrder <> 0 Then
                 UpdateCustomerNoForMelvilorWhenCombineTransaction(clsVariable, fromTransactionID, fromComputerID, toTransactionID, toComputerID)
             End If
         Else
