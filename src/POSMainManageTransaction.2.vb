@@ -126,9 +126,11 @@ Partial Public Class POSMainManageTransaction
             Return False
         Else
             Dim resultText As String = ""
-            ' This returns True whenever a row exists. Only the latest transaction for this
-            ' computer, shop and sale date is loaded.
-            RefreshTransactionDetail(dt.Rows(0)("TransactionID"), dt.Rows(0)("ComputerID"), transDetail, resultText)
+            ' This returns True when a row exists and its detail loads. Only the latest transaction
+            ' for this computer, shop and sale date is loaded.
+            If RefreshTransactionDetail(dt.Rows(0)("TransactionID"), dt.Rows(0)("ComputerID"), transDetail, resultText) = False Then
+                Return False
+            End If
 
             Return True
         End If
