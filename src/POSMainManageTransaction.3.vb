@@ -316,6 +316,7 @@ Partial Public Class POSMainManageTransaction
             moveOrderHaveBeenPrintBill = POSTransactionSQL.GetNoPrintBillDetailInOrderTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, afterProcessTransID, afterProcessTransComID, True) > 0
             If moveOrderHaveBeenPrintBill = True Then
                 resultText = FrontUtil.POSLanguageFunction.GetLanguageText(1, 18, "ไม่สามารถให้รวมรายการทั้งสองได้เพราะรายการที่เลือกได้มีการพิมพ์ใบเสร็จให้ลูกค้าแล้ว")
+                Call POSTransactionSQL.UpdateTransactionCurrentAccessComputer(clsVariable.POSDBUtil, clsVariable.POSConn, toTransID, toTransComID, 0)                        'unLock transaction
                 Return False
             End If
 
@@ -332,6 +333,7 @@ Partial Public Class POSMainManageTransaction
             resultText = "Error When Combine Transaction. For TransactionID = " & fromTransID & ", ComputerID = " & fromTransComID & vbLf & ex.ToString
 
             Call POSDBSQLFront.POSUtilSQL.InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, resultText)
+            Call POSTransactionSQL.UpdateTransactionCurrentAccessComputer(clsVariable.POSDBUtil, clsVariable.POSConn, toTransID, toTransComID, 0)                        'unLock transaction
             Return False
 
         End Try
@@ -447,8 +449,9 @@ Partial Public Class POSMainManageTransaction
         ' sees the table's current state.
         sourceTableStatus = POSTransactionSQL.GetTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TableID, FrontUtil.clsUtilData.POSShopID)
 
-        ' This call uses the overload that also returns the after-process status.
-        canUseThisFunction = ChangeOrCombineOrAssignTableProcess(clsVariable, transDetail.TransactionID, transDetail.ComputerID, transDetail.TableID, sourceTableStatus, toTableID, authorizeStaffID, operationType, New Data_POSAuthorize, afterProcessTransID, afterProcessTransComID, resultID, afterProcessCurrentStatus, resultText)
+        ' This call uses the same overload as the table-ID path; the after-process table ID
+        ' is received into a local.
+        canUseThisFunction = ChangeOrCombineOrAssignTableProcess(clsVariable, transDetail.TransactionID, transDetail.ComputerID, transDetail.TableID, sourceTableStatus, toTableID, authorizeStaffID, operationType, New Data_POSAuthorize, afterProcessTransID, afterProcessTransComID, afterProcessCurrentStatus, resultID, resultText)
         If canUseThisFunction = False Then Return False
 
         ' transDetail is reloaded from the after-process IDs. After a change or combine the
