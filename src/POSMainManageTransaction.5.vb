@@ -173,8 +173,8 @@ Partial Public Class POSMainManageTransaction
                 End If
 
                 ' The lock is taken before the table status, table number and order link are
-                ' written. Finally always releases it. An exception inside is not rethrown, so
-                ' check-in and the steps after it still run.
+                ' written. Finally always releases it. An exception inside returns False with its
+                ' text, before check-in.
                 POSTransactionSQL.LockTableForOpenEmptyTable(clsVariable.POSDBUtil, clsVariable.POSConn)
                 Try
                     'เพิ่ม order transaciton ลงใน table order ที่ user เลือกไว้ โดยทำการเพิ่ม table status ลงก่อน
@@ -183,7 +183,9 @@ Partial Public Class POSMainManageTransaction
                     POSTransactionSQL.UpdateTableIDInOrderTransactionFront(clsVariable.POSDBUtil, clsVariable.POSConn, TransactionID, ComputerID, tableID)
 
                 Catch ex As Exception
+                    resultText = ex.ToString
 
+                    Return False
                 Finally
                     POSDBSQLFront.POSUtilSQL.UnLockAllTable(clsVariable.POSDBUtil, clsVariable.POSConn)
                 End Try
@@ -401,13 +403,15 @@ Partial Public Class POSMainManageTransaction
                 ComID(ComID.Length - 1) = dtKDStransaction.Rows(times)("ComputerID")
             Next
 
-            ' If the order details fail to load, an empty table is used. The list is still built,
-            ' but its transactions carry no products.
+            ' If the order details fail to load, the error text is returned and the list is not
+            ' built.
             Try
                 dtForProductList = POSDBSQLFront.POSManageTransaction.GetGroupOfTransactionOrderDetail(clsVariable.POSDBUtil, clsVariable.POSConn, TransID, ComID, clsUtilData.GetCurrentLangIDForProductName, clsUtilData.POSLangIDForProductNameIn2dScreen, clsUtilData.dtProductField, clsUtilData.POSComputerID)
 
             Catch ex As Exception
-                dtForProductList = New DataTable
+                resultText = ex.ToString
+
+                Return False
             End Try
 
             If KDSSystemModule.KDS_InsertDataIntoTransactionList(clsVariable, dtKDStransaction, dtForProductList, KDStransList, resultText) = False Then
