@@ -66,6 +66,7 @@ Partial Public Class POSMainManageTransaction
         ' the user is done.
         frmReserveList.ShowDialog()
         isUpdateReserve = frmReserveList.UpdateReserveDetail
+        frmReserveList.Dispose()
 
         resultText = ""
         Return True
@@ -500,17 +501,21 @@ Partial Public Class POSMainManageTransaction
                 If tblData.Rows.Count = 0 Then
                     ' A member ID with no matching row gets price group 0.
                     groupID = 0
+                    memCode = ""
+                    memFirstName = ""
+                    memLastName = ""
+                    memFullName = ""
                 Else
                     ' The promotion price group depends on the member's group and the current POS
                     ' date, so the same member can get a different group on another day.
                     groupID = clsVariable.clsManageOrder.GetMemberPromotionPriceGroupID(transDetail, CInt(tblData.Rows(0)("MemberGroupID")), clsUtilData.POSCurrentDate)
+                    memCode = CStr(tblData.Rows(0)("MemberCode"))
+                    memFirstName = CStr(tblData.Rows(0)("MemberFirstName"))
+                    memLastName = CStr(tblData.Rows(0)("MemberLastName"))
+                    ' The full name joins first and last name with two spaces, for example "Ann" and
+                    ' "Lee" give "Ann  Lee". This is the value written to the transaction.
+                    memFullName = memFirstName & "  " & memLastName
                 End If
-                memCode = CStr(tblData.Rows(0)("MemberCode"))
-                memFirstName = CStr(tblData.Rows(0)("MemberFirstName"))
-                memLastName = CStr(tblData.Rows(0)("MemberLastName"))
-                ' The full name joins first and last name with two spaces, for example "Ann" and
-                ' "Lee" give "Ann  Lee". This is the value written to the transaction.
-                memFullName = memFirstName & "  " & memLastName
             Else
                 groupID = 0
                 memCode = ""
