@@ -390,6 +390,7 @@ Partial Public Class POSMainManageTransaction
 
         If Not canClear Then
             'ไม่สามารถ clear ได้
+            Exit Sub
         End If
 
         Dim authorizeResult As New Data_POSAuthorize
