@@ -42,7 +42,7 @@ Public Class POSRestaurantReserveSQL
         If strOrderBy = "" Then
             strOrderBy = " Order By  rd.ReserveDate, rd.ReserveTime, rd.ReserveFirstName, rd.ReserveLastName "
         Else
-            strOrderBy = " "
+            strOrderBy = " Order By " & strOrderBy
         End If
         strSQL = "Select rd.*, t.TableName, rr.TimeTableName, rl.TransactionID, rl.ComputerID From ReserveDetail rd INNER JOIN TableNo t ON rd.TableID = t.TableID " & _
                   " INNER JOIN ReserveRoundTimeTable rr ON rd.TimeTableID = rr.TimeTableID " & _
@@ -367,7 +367,7 @@ Public Class POSRestaurantReserveSQL
                 Exit For
             End If
         Next
-        strSQL = "Select rd.ReserveID, rd.ProductLevelID, rd.ReserveTime, rd.ReserveStatusID, rd.TableID, rd.TimeTableID From ReserveDetail rd Where rd.ReserveStatusID IN (" & strValid & " ) AND ReserveDate = " & reserveDate & " AND ReserveType = 1 "
+        strSQL = "Select rd.ReserveID, rd.ProductLevelID, rd.ReserveTime, rd.ReserveStatusID, rd.TableID, rd.TimeTableID From ReserveDetail rd Where rd.ProductLevelID = " & productLevelID & " AND rd.ReserveStatusID IN (" & strValid & " ) AND ReserveDate = " & reserveDate & " AND ReserveType = 1 "
         dtRoundTimeTable = dbUtil.List(strSQL, objCnn)
         Dim flag As Boolean
         strSQL = "Lock Table ReserveDetail WRITE, ReserveDetail rd WRITE, TableNo t WRITE, TableNo WRITE;"
