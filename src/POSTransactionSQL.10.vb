@@ -220,15 +220,15 @@ Partial Class POSTransactionSQL
         'when combine table, question define table will also be combined.
         'the value is accumulate.
         Dim sql As String
-        sql = "Select QDDID, Sum(QDVValue) as QDVValue From QuestionDefineDetail Where (TransactionID = " & _
+        sql = "Select QDDID, Sum(QDVValue) as QDVValue From QuestionDefineDetail Where ((TransactionID = " & _
         fromTransID & " AND ComputerID = " & fromTransComID & ") OR " & _
         " (TransactionID = " & toTransID & " AND ComputerID = " & toTransComID & _
-        ") AND OptionID = 0 Group By QDDID "
+        ")) AND OptionID = 0 Group By QDDID "
         Dim mytable As DataTable = dbUtil.List(sql, objCnn)
-        sql = "Delete From QuestionDefineDetail Where (TransactionID = " & fromTransID & " AND ComputerID = " & _
+        sql = "Delete From QuestionDefineDetail Where ((TransactionID = " & fromTransID & " AND ComputerID = " & _
         fromTransComID & ") OR " & _
         " (TransactionID = " & toTransID & " AND ComputerID = " & toTransComID & _
-        ") "
+        ")) AND OptionID = 0 "
         dbUtil.sqlExecute(sql, objCnn)
 
         For i As Integer = 0 To mytable.Rows.Count - 1
@@ -332,7 +332,7 @@ Partial Class POSTransactionSQL
         "OrderTransactionFront ot LEFT OUTER JOIN DocumentType dt ON " & _
         " ot.DocType = dt.DocumentTypeID AND dt.LangID = 1 "
         If fSystemType = 0 Then
-            sql = sql & " AND ComputerID = 0 AND ShopID = 0 "
+            sql = sql & " AND dt.ComputerID = 0 AND dt.ShopID = 0 "
         Else
             sql = sql & " AND dt.ShopID = 0 AND dt.ComputerID = ot.CloseComputerID "
         End If
