@@ -239,9 +239,9 @@ Partial Class POSTransactionSQL
         Dim str As String = "Select * From PayByVoucherFront Where TransactionID = " & transID & _
                             " AND ComputerID = " & transComID
         Dim dtb As DataTable = dbUtil.List(str, objCnn)
-        If dtb.Rows.Count > 0 Then
+        For count = 0 To dtb.Rows.Count - 1
             POSDBSQLFront.POSManagePriceAndDiscountSQL.DeleteUseVoucherCoupon(dbUtil, objCnn, CInt(dtb.Rows(count).Item("VoucherTypeID")), CInt(dtb.Rows(count).Item("VoucherID")), CInt(dtb.Rows(count).Item("VoucherComputerID")))
-        End If
+        Next
     End Function
 
     Public Shared Function UpdateTransactionHasOrder(ByVal dbUtil As CDBUtil, ByVal objCnn As MySqlConnection, ByVal transID As Integer, ByVal comID As Integer, ByVal hasOrder As Boolean) As Integer
