@@ -118,6 +118,7 @@ Partial Class POSTransactionSQL
             End If
         End If
 
+        noCustomer = noCustomerInTransaction + noCustomerInFront
         Return noCustomer
 
     End Function
