@@ -143,9 +143,10 @@ Partial Class POSTransactionSQL
             dbUtil.sqlExecute(sql, objCnn)
             Return 1
         End If
-        sql = "Update MaxRecordOrderTransactionID Set MaxRecordID = " & dTable.Rows(0)("MaxRecordID") + 1
+        sql = "Update MaxRecordOrderTransactionID Set MaxRecordID = LAST_INSERT_ID(MaxRecordID + 1)"
         dbUtil.sqlExecute(sql, objCnn)
-        Return dTable.Rows(0)("MaxRecordID") + 1
+        dTable = dbUtil.List("Select LAST_INSERT_ID() AS MaxRecordID", objCnn)
+        Return CInt(dTable.Rows(0)("MaxRecordID"))
     End Function
 
     Public Shared Function InsertNewRecordTransaction(ByVal dbUtil As CDBUtil, ByVal objCnn As MySqlConnection, ByVal objTrans As MySqlTransaction, ByVal recordID As Integer, ByVal transID As Integer, ByVal transComID As Integer, ByVal frontFunctionID As Integer, ByVal saleDate As String, ByVal shopID As Integer, ByVal tableID As Integer, ByVal serviceCharge As Decimal, ByVal serviceChargeVAT As Decimal, ByVal transExcludeVAT As Decimal, ByVal isCalculateServiceCharge As Integer, ByVal serviceChargePercent As Decimal, ByVal VATPercent As Decimal, ByVal otherAmountDiscount As Decimal, ByVal totalProductAmount As Decimal, ByVal totalPayAmount As Decimal, ByVal receiptNumber As String, ByVal noPrintBillDetail As Integer, ByVal recordStaffID As Integer, ByVal recordComID As Integer, ByVal recordDateTime As String) As Integer
@@ -212,7 +213,7 @@ Partial Class POSTransactionSQL
         'Update PriceDiscount
         sql = "Update RecordOrderDetail Set PriceDiscount = TotalRetailPrice - TotalPrice Where " _
         & "TransactionID = " & CStr(transID) & " AND ComputerID = " & CStr(transComID) & " AND  " _
-        & "((ProductSetType >= 0) OR (ProductSetType = 6 AND TotalPrice > 0)) "
+        & "((ProductSetType >= 0 AND ProductSetType <> 6) OR (ProductSetType = 6 AND TotalPrice > 0)) "
         dbUtil.sqlExecute(sql, objCnn, objTrans)
     End Function
 
