@@ -425,7 +425,9 @@ Partial Module TransactionModule
             Return False
         End If
 
-        FrontDisplayDevice.FrontDisplayDevice.DisplayDefaultTextInDisplayDevice()
+        If clsVariable.FromWebService = False Then
+            FrontDisplayDevice.FrontDisplayDevice.DisplayDefaultTextInDisplayDevice()
+        End If
 
         resultText = ""
         Return True
