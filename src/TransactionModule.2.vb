@@ -96,6 +96,7 @@ Partial Module TransactionModule
                         Dim frmSelectNoCopy As New frmNoCopy(clsVariable, 2, 1)
                         frmSelectNoCopy.ShowDialog()
                         noCopy = frmSelectNoCopy.NoCopy
+                        frmSelectNoCopy.Dispose()
                     Case 2 To 5
                         noCopy = POSComputerProperty("PrintReceiptHasCopy")
                     Case Is <= 1
