@@ -115,7 +115,10 @@ Partial Module TransactionModule
 
         clsVariable.clsManageOrder.RefreshTransactionDiscountDetailAndSummary(False, True, transDetail)
 
-        If clsVariable.clsManageOrder.InsertPricePromotionAndBonusProductIntoOrderPromotionDetail(transDetail, resultText) = False Then Return False
+        If clsVariable.clsManageOrder.InsertPricePromotionAndBonusProductIntoOrderPromotionDetail(transDetail, resultText) = False Then
+            resultID = 99
+            Return False
+        End If
 
         If clsUtilData.POSShopProperty("HasBuffetFeature") <> 0 And clsUtilData.POSBuffet_SaveNoCustomerByBuffetProductType <> 0 Then
             'if shop is buffet, must set No Customer = 1 for Buffet Product Type
@@ -350,6 +353,10 @@ Partial Module TransactionModule
             Else
                 resultText = "Error At Retreive Print Bill Detail List : " & vbLf & ex.ToString
             End If
+            SetProductSetTypeBackToOldProductSetForPrintBillDetail(clsVariable, transDetail.TransactionID, transDetail.ComputerID, orderProductSetTypeFlexible, orderProductSetTypeComment)
+            If clsUtilData.POSConvertNPromoToBonusProduct.IsConvertData = True Then
+                clsVariable.clsManageOrder.Discount_ConvertNPromotionOrderToBonusProduct(transDetail, False)
+            End If
 
             resultID = 99
             Return False
@@ -362,6 +369,10 @@ Partial Module TransactionModule
                                                                       , authorizeData.AuthorizeStaffID, clsUtilData.POSComputerID, pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForMySQL(serverDateTime), resultText)
 
             If isSuccess = False Then
+                SetProductSetTypeBackToOldProductSetForPrintBillDetail(clsVariable, transDetail.TransactionID, transDetail.ComputerID, orderProductSetTypeFlexible, orderProductSetTypeComment)
+                If clsUtilData.POSConvertNPromoToBonusProduct.IsConvertData = True Then
+                    clsVariable.clsManageOrder.Discount_ConvertNPromotionOrderToBonusProduct(transDetail, False)
+                End If
                 resultID = 99
                 Return False
             End If
@@ -477,7 +488,7 @@ Partial Module TransactionModule
                 End If
             End If
 
-        ElseIf currentTime.Hour = hourFrom And currentTime.Minute >= minuteFrom Then
+        ElseIf currentTime.Hour = hourFrom And currentTime.Minute >= minuteFrom And (hourTo <> currentTime.Hour Or minuteTo >= currentTime.Minute) Then
             isInRange = True
         Else
             ' Before the start hour, the time is in range only for a wrapping window, in its part
