@@ -435,6 +435,9 @@ Partial Module TransactionModule
 
             End While
 
+            If refCheckStatus = False Then
+                Return False
+            End If
 
             resultReferenceNo = ref
 
