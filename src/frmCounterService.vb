@@ -109,6 +109,7 @@ Friend Class frmCounterService
         currentInvoiceDetail = New GARLARIA_InvoiceDetail
         Dim ErrMsg As String = ""
         If GetCounterServiceInvoiceDetailFromWebService(clsVariable.POSDBUtil, clsVariable.POSConn, Trim(txtInvoiceNo.Text), currentInvoiceDetail, ErrMsg) = False Then
+            currentInvoiceDetail = Nothing
             POSAuthorizeAndMessageModule.POSFrontAuthorizeAndMessage.MessageDialog(ErrMsg, "Invalid Data", MessageBoxIcon.Exclamation)
             txtInvoiceNo.Select()
             ' The dialog shows the service message alone; only the error log gets the invoice
@@ -159,6 +160,11 @@ Friend Class frmCounterService
     ''' pay, print, complete. Each failure undoes what earlier steps created.
     ''' </summary>
     Private Sub PaymentInvoiceProcess()
+        If currentInvoiceDetail Is Nothing OrElse String.IsNullOrEmpty(currentInvoiceDetail.InvoiceNo) Then
+            POSAuthorizeAndMessageModule.POSFrontAuthorizeAndMessage.MessageDialog("กรุณาค้นหา Invoice ก่อน", "Invalid Data", MessageBoxIcon.Exclamation)
+            txtInvoiceNo.Select()
+            Exit Sub
+        End If
         Dim dtMapping As DataTable = CACSQL.GetMappingInvoiceProduct(clsVariable.POSDBUtil, clsVariable.POSConn)
         ' Only the first mapping row is used; an empty table stops before any transaction is
         ' created.
@@ -238,6 +244,7 @@ Friend Class frmCounterService
             ' the screen cleared.
             If TransactionModule.PrintReceiptAfterFinalizeTransaction(clsVariable, transDetail, clsPaidStaff, True, ErrMsg) = False Then POSAuthorizeAndMessageModule.POSFrontAuthorizeAndMessage.MessageDialog(ErrMsg, "Invalid Data", MessageBoxIcon.Exclamation)
             TransactionModule.CompleteTransaction(clsVariable, transDetail, InvoicePayDateForMySQL)
+            currentInvoiceDetail = Nothing
             ClearAllDataInTextBox()
         End If
     End Sub
