@@ -141,7 +141,8 @@ Friend Class frmDisplayRequestOrderingCode
     End Sub
 
     Private Sub xcmdDisplayCurrentOrderingCode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles xcmdDisplayCurrentOrderingCode.Click
-        Dim frmOrderingCode As New frmDisplayCurrentOrderingCode(clsVariable)
-        frmOrderingCode.ShowDialog()
+        Using frmOrderingCode As New frmDisplayCurrentOrderingCode(clsVariable)
+            frmOrderingCode.ShowDialog()
+        End Using
     End Sub
 End Class
