@@ -174,8 +174,8 @@ Friend Class frmGARLARIAUsePrivilege
 
             tranOrder.TransactionID = newtran.TransactionID
             tranOrder.ComputerID = newtran.ComputerID
-            ' Each use row is tied to the order at index 0 of the transaction's order list.
-            tranOrder.OrderID = newtran.OrderList(0).iOrderID
+            ' Each use row is tied to the order added for it, at the same index in the order list.
+            tranOrder.OrderID = newtran.OrderList(currentUsePrivilegeList.IndexOf(tranOrder)).iOrderID
             ' Each use row gets its own new GUID as reference number.
             tranOrder.ReferenceNo = POSDBSQLFront.POSUtilSQL.CreateNewGUID()
             tranOrder.SessionID = clsUtilData.POSCurrentSessionID
