@@ -342,7 +342,7 @@ Friend Class frmMoveOrderToOtherTable
                                                                                     , _ToComputerID, "", FrontUtil.clsUtilData.POSComputerID, FrontUtil.clsUtilData.POSDisplayOrderAtEndOfList, FrontUtil.clsUtilData.GetCurrentLangIDForProductName, FrontUtil.clsUtilData.POSLangIDForProductNameIn2dScreen, FrontUtil.clsUtilData.dtProductField)
                 POSDBSQLFront.POSManageTransaction.GetOrderForReturn(clsVariable.POSDBUtil, clsVariable.POSConn, _ToTransactionID, _ToComputerID, FrontUtil.clsUtilData.POSComputerID, True, FrontUtil.clsUtilData.GetCurrentLangIDForProductName, dtOrderForReturn)
                 '******* Common Function for use in Manage Order and Map Table When query data *******
-                clsVariable.clsManageOrder.SetSeatAndOrderGroupNameInOrderDataTable(_fromTransactionID, _fromComputerID, dtOrder)
+                clsVariable.clsManageOrder.SetSeatAndOrderGroupNameInOrderDataTable(_ToTransactionID, _ToComputerID, dtOrder)
                 '***********************************************************************************
             Else
                 ' In change-product mode the right-hand side always starts empty; the user builds
@@ -673,10 +673,12 @@ Friend Class frmMoveOrderToOtherTable
         moveOrderAmountForm.ShowDialog()
         ' 0 from the dialog means nothing was chosen, so no move is made.
         If moveOrderAmountForm.MoveOrderAmount = 0 Then
+            moveOrderAmountForm.Dispose()
             Exit Sub
 
         Else
             MoveOrderBetweenTableListview(True, xptMoveOrderFrom, moveOrderFromList, moveFromIndex, moveOrderAmountForm.MoveOrderAmount, xptMoveOrderTo, moveOrderToList, _ToTransactionID, _ToComputerID)
+            moveOrderAmountForm.Dispose()
         End If
 
     End Sub
@@ -753,10 +755,12 @@ Friend Class frmMoveOrderToOtherTable
         moveOrderAmountForm.ShowDialog()
 
         If moveOrderAmountForm.MoveOrderAmount = 0 Then
+            moveOrderAmountForm.Dispose()
             Exit Sub
 
         Else
             MoveOrderBetweenTableListview(False, xptMoveOrderTo, moveOrderToList, moveToIndex, moveOrderAmountForm.MoveOrderAmount, xptMoveOrderFrom, moveOrderFromList, _fromTransactionID, _fromComputerID)
+            moveOrderAmountForm.Dispose()
 
         End If
     End Sub
