@@ -11,7 +11,7 @@ Class frmNoCopy
 #Region "property"
     Public ReadOnly Property NoCopy() As Integer
         Get
-            Return CInt(Me.nudNoCopy.Value)
+            Return Math.Max(CInt(Me.nudNoCopy.Value), _minimumAmount)
         End Get
     End Property
 #End Region
