@@ -218,6 +218,7 @@ Friend Class frmReserveDetail
     ''' <summary>Check valid reserve data, beside table detail</summary> 
     Private Function CheckValidReserveData() As Boolean
         If Me.optNonMember.Checked Then
+            Me.reserveMemberID = -1
             If Trim(Me.txtCustomerFirstName.Text) = "" Then
                 Call POSFrontAuthorizeAndMessage.MessageDialog("กรุณาใส่ชื่อลูกค้าที่ทำการจองก่อน", "Invalid Data", MessageBoxIcon.Hand)
                 Me.txtMemberCode.Select()
@@ -436,6 +437,11 @@ Friend Class frmReserveDetail
         ' Load Reserve data into txtbox
         Dim errMessage As String = ""
         Call RefershReserveDetail(clsVariable, _reserveID, _reserveProductLevelID, _reserveData, errMessage)
+        If errMessage <> "" Then
+            Call POSFrontAuthorizeAndMessage.MessageDialog("มีข้อผิดพลาดเกิดขึ้น" & vbLf & errMessage, "Error", MessageBoxIcon.Stop)
+            Me.xcmdSubmitReserve.Enabled = False
+            Exit Sub
+        End If
 
         If _reserveData.ReserveID <> -1 Then
             If _reserveData.ReserveMemberID > 0 Then
@@ -514,7 +520,7 @@ Friend Class frmReserveDetail
         Me.txtCustomerLastName.Text = ""
         Me.txtMemberCode.Text = ""
         Me.txtReserveTelephone.Text = ""
-        Me.dtpReserveDate.Value = Now.Date
+        Me.dtpReserveDate.Value = clsUtilData.POSCurrentDate
         Me.cboReserveTimeTable.SelectedIndex = Me.currentTimeTableIndex
         Me.cboReserveHour.SelectedIndex = Now.Hour
         Me.cboReserveMinute.SelectedIndex = Now.Minute \ RESERVEMINUTERANGE_INHOUR
@@ -664,6 +670,7 @@ Friend Class frmReserveDetail
             Me.reserveTableID = searchTableForm.SelectTableID
             Me.txtTableName.Text = searchTableForm.SelectTableName
         End If
+        searchTableForm.Dispose()
     End Sub
 
 #End Region
