@@ -304,7 +304,7 @@ Friend Class frmSetReserveRoundTimeTable
         endTimeString = endTimeString & endMinute
 
         InsertUpdatePointSettingIntoListview(editTimeTableIndex, txtTimeTableName.Text, startTimeString, endTimeString, _
-                                             startHour, startMinute, endHour, endMinute, timeTableID)
+                                             startHour, startMinute, endHour, endMinute, reserveRoundTimeTable.TimeTableID)
         ' Leaving edit mode resets the row colour and the index, so the next Update adds a new
         ' slot.
         If editTimeTableIndex <> -1 Then
@@ -394,8 +394,18 @@ Friend Class frmSetReserveRoundTimeTable
             Exit Sub
         End If
         ' Rows are removed only after the store has deleted them.
+        Dim editItem As ListViewItem = Nothing
+        If editTimeTableIndex <> -1 Then editItem = lvwDisplayTimeTable.Items(editTimeTableIndex)
         For ListviewIndex = 0 To lvwDisplayTimeTable.SelectedItems.Count - 1
             lvwDisplayTimeTable.SelectedItems(ListviewIndex).Remove()
         Next
+        ' The row being edited may have moved or been removed.
+        If editItem IsNot Nothing Then
+            editTimeTableIndex = editItem.Index
+            If editTimeTableIndex = -1 Then
+                ClearTimeTableControl()
+                SetEnableTimeTableControl(False)
+            End If
+        End If
     End Sub
 End Class
