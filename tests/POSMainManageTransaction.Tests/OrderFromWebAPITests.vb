@@ -18,6 +18,7 @@ Public Class OrderFromWebAPITests
         Assert.Equal(2, apiDetail.APISaleType)
         Assert.Equal("Malee", apiDetail.CustomerName)
         Assert.Equal("0811111111", apiDetail.CustomerMobile)
+        Assert.Equal("order@example.com", apiDetail.CustomerEMail)
         Assert.Equal("", apiDetail.ReceiptNo)
         Assert.Equal(New Date(2024, 1, 2, 11, 30, 0), apiDetail.PickupTime)
     End Sub
@@ -170,8 +171,8 @@ Public Class OrderFromWebAPITests
         db.Execute("Insert Into OrderTransactionFront(TransactionID, ComputerID, ShopID, SaleDate, SaleMode, TableID, TransactionStatusID, TransactionName, ReferenceNo, TransactionAdditionalType, OpenTime, OpenStaffID, NoCustomer) " &
                    "Values(@p0, @p1, @p2, CurDate(), 1, 0, 1, @p3, @p4, @p5, Now(), @p6, 1)",
                    transID, FrontDatabase.ComputerID, FrontDatabase.ShopID, customerName, referenceNo, CInt(POSMySQL.POSControl.TransactionAdditionalTypeEnum.WebAPI), FrontDatabase.StaffID)
-        db.Execute("Insert Into OrderTransactionOrderAPIFront(TransactionID, ComputerID, ShopID, SaleMode, APISaleType, OrderAPIStatus, InsertDate, PickupTime, CustomerName, CustomerMobile, Remark) " &
-                   "Values(@p0, @p1, @p2, 1, 2, @p3, Now(), '2024-01-02 11:30:00', @p4, '0811111111', '')",
+        db.Execute("Insert Into OrderTransactionOrderAPIFront(TransactionID, ComputerID, ShopID, SaleMode, APISaleType, OrderAPIStatus, InsertDate, PickupTime, CustomerName, CustomerMobile, CustomerEMail) " &
+                   "Values(@p0, @p1, @p2, 1, 2, @p3, Now(), '2024-01-02 11:30:00', @p4, '0811111111', 'order@example.com')",
                    transID, FrontDatabase.ComputerID, FrontDatabase.ShopID, CInt(POSMySQL.POSControl.OrderAPIStatusEnum.NewOrder), customerName)
     End Sub
 

@@ -187,8 +187,7 @@ Public Class QueueCustomerTests
         AddBill("OrderTransactionFront", 6, 2, 6, 13)
         Dim inTransaction, inFront As Integer
 
-        manager.NumberOfCustomerInShop(inTransaction, inFront)
-
+        Assert.Equal(10, manager.NumberOfCustomerInShop(inTransaction, inFront))
         Assert.Equal(6, inTransaction)
         Assert.Equal(4, inFront)
     End Sub

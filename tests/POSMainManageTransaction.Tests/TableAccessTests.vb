@@ -126,10 +126,10 @@ Public Class TableAccessTests
     End Sub
 
     <Fact>
-    Public Sub CloseTable_FreesTheVoucherPaidOnABillWithoutOrders()
+    Public Sub CloseTable_FreesTheVouchersPaidOnABillWithoutOrders()
         Dim transID As Integer = OpenTable(2)
-        ' A voucher paid on the bill before anything was ordered, and one used on another bill.
-        db.Execute("Insert Into PayByVoucherFront(TransactionID, ComputerID, VoucherTypeID, VoucherID, VoucherComputerID) Values(@p0, 1, 1, 7, 1), (99, 1, 1, 8, 1)", transID)
+        ' Two vouchers paid on the bill before anything was ordered, and one used on another bill.
+        db.Execute("Insert Into PayByVoucherFront(TransactionID, ComputerID, VoucherTypeID, VoucherID, VoucherComputerID) Values(@p0, 1, 1, 7, 1), (@p0, 1, 1, 9, 1), (99, 1, 1, 8, 1)", transID)
 
         Assert.True(manager.CloseTable(2, resultText), resultText)
 
@@ -175,6 +175,21 @@ Public Class TableAccessTests
         Assert.True(manager.GetTableList(tables, {1, 2, 3}, {TableStatus.Available}, resultText), resultText)
 
         Assert.Equal({1}, tables.Select(Function(t) t.iTableID))
+    End Sub
+
+    <Fact>
+    Public Sub GetTableList_ExpiresOnlyThisShopsOverdueReservations()
+        db.Execute("Update ProductLevel Set HasReserveFeature = 1 Where ProductLevelID = @p0", FrontDatabase.ShopID)
+        db.LoadFrontState()
+        db.AddTable(1)
+        ' A booking of this shop and one of another shop, both for midnight today and not confirmed.
+        db.Execute("Insert Into ReserveDetail(ReserveID, ProductLevelID, ReserveDate, ReserveTime, ReserveStatusID, ReserveType, TableID) " &
+                   "Values(1, @p0, CurDate(), CurDate(), 3, 1, 1), (1, @p1, CurDate(), CurDate(), 3, 1, 1)", FrontDatabase.ShopID, FrontDatabase.ShopID + 1)
+        Dim tables As New List(Of Data_TableDetail)
+
+        Assert.True(manager.GetTableList(tables, 1, resultText), resultText)
+
+        Assert.Equal({14, 3}, db.Query("Select ReserveStatusID From ReserveDetail Order By ProductLevelID").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
     End Sub
 
     <Fact>
