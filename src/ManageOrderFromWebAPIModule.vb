@@ -174,18 +174,18 @@ Module ManageOrderFromWebAPIModule
         ' array.
         Dim tableAssignList(0) As Integer
         tableAssignList(0) = assignTableID
-        Dim newTransactionID As Integer = 0
-        Dim newTransactionComID As Integer = 0
+        Dim afterProcessTableID As Integer = 0
+        Dim resultID As Integer = 0
 
         If ManageTableModule.ChangeOrCombineOrAssignTableProcess(clsVariable, transID, transComID, 0, _
                                                    transStatus, tableAssignList, _
                                                    clsUtilData.POSStaffData.iStaffID, ManageTableModule.MoveOrMergeTableType.AssignTableToTransaction, New Data_POSAuthorize, _
-                                                   transID, transComID, newTransactionID, newTransactionComID, _
+                                                   transID, transComID, afterProcessTableID, resultID, _
                                                    resultText) = False Then
             Return False
         End If
 
-        transDetail.TableID = newTransactionID
+        transDetail.TableID = afterProcessTableID
 
         ' Only mapping entries that match both the API sale type and the transaction's sale mode
         ' are considered.

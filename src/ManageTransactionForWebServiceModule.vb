@@ -341,19 +341,19 @@ Module ManageTransactionForWebServiceModule
     Public Function GetLastTransactionOrderAndProcessListFromTableID(ByVal clsVariable As ClassGlobalVariable, ByVal tableID As Integer, ByVal isListAllProcessDataInThisTable As Boolean, ByRef orderAndProcessList As List(Of POSTypeClass.Data_OrderAndProcessDetail), ByRef resultID As Integer, ByRef resultText As String) As Boolean
         orderAndProcessList = New List(Of POSTypeClass.Data_OrderAndProcessDetail)
 
-        Dim isClosed As Boolean
+        Dim isInFrontTable As Boolean
         ' The sale date is POSCurrentDate as last set by RefreshAllFrontUtilForWebService. It is
         ' not reloaded here, so it reflects whichever request set it last.
         Dim saleDate As String = pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(FrontUtil.clsUtilData.POSCurrentDate)
         Dim transID, transComID As Integer
-        POSTransactionSQL.GetLastTransactionFromTableID(clsVariable.POSDBUtil, clsVariable.POSConn, saleDate, tableID, transComID, transID, isClosed)
+        POSTransactionSQL.GetLastTransactionFromTableID(clsVariable.POSDBUtil, clsVariable.POSConn, saleDate, tableID, transID, transComID, isInFrontTable)
         If transID = 0 And transComID = 0 Then
             resultText = "Transaction Not Found For This Table"
             resultID = 99
             Return False
         End If
 
-        If clsVariable.clsManageOrder.GetTransactionOrderAndProcessList(transComID, transID, isClosed, tableID, isListAllProcessDataInThisTable, orderAndProcessList) = False Then
+        If clsVariable.clsManageOrder.GetTransactionOrderAndProcessList(transID, transComID, isInFrontTable, tableID, isListAllProcessDataInThisTable, orderAndProcessList) = False Then
             resultID = 99
             Return False
         End If
@@ -363,17 +363,17 @@ Module ManageTransactionForWebServiceModule
     End Function
 
     Public Function GetLastTransactionOrderAndProcessListFromTransactionID(ByVal clsVariable As ClassGlobalVariable, ByVal transID As Integer, ByVal transComID As Integer, ByRef orderAndProcessList As List(Of POSTypeClass.Data_OrderAndProcessDetail), ByRef resultID As Integer, ByRef resultText As String) As Boolean
-        ' The transaction counts as closed when this query returns any row.
+        ' The transaction is still in the front tables when this query returns any row.
         Dim dtTransDetail As DataTable = POSTransactionSQL.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, True)
-        Dim isClosed As Boolean
+        Dim isInFrontTable As Boolean
         If dtTransDetail.Rows.Count <> 0 Then
-            isClosed = True
+            isInFrontTable = True
         Else
-            isClosed = False
+            isInFrontTable = False
         End If
 
         orderAndProcessList = New List(Of POSTypeClass.Data_OrderAndProcessDetail)
-        If clsVariable.clsManageOrder.GetTransactionOrderAndProcessList(transID, transComID, isClosed, 0, False, orderAndProcessList) = False Then
+        If clsVariable.clsManageOrder.GetTransactionOrderAndProcessList(transID, transComID, isInFrontTable, 0, False, orderAndProcessList) = False Then
             resultID = 99
             Return False
         End If

@@ -431,7 +431,7 @@ Partial Public Class POSMainManageTransaction
         ' unchanged.
         Dim canUseThisFunction As Boolean, authorizeStaffID As Integer, sourceTableStatus As TableStatus
         Dim operationType As ManageTableModule.MoveOrMergeTableType
-        Dim afterProcessTransID As Integer, afterProcessTransComID As Integer, afterProcessCurrentStatus As Integer
+        Dim afterProcessTransID As Integer, afterProcessTransComID As Integer, afterProcessTableID As Integer
 
         If isChangeTable = True Then
             canUseThisFunction = TransactionModule.CanUseThisFunction(clsVariable, transDetail, ManageOrderOperation.ChangeTable, authorizeStaffID, resultText)
@@ -449,9 +449,7 @@ Partial Public Class POSMainManageTransaction
         ' sees the table's current state.
         sourceTableStatus = POSTransactionSQL.GetTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TableID, FrontUtil.clsUtilData.POSShopID)
 
-        ' This call uses the same overload as the table-ID path; the after-process table ID
-        ' is received into a local.
-        canUseThisFunction = ChangeOrCombineOrAssignTableProcess(clsVariable, transDetail.TransactionID, transDetail.ComputerID, transDetail.TableID, sourceTableStatus, toTableID, authorizeStaffID, operationType, New Data_POSAuthorize, afterProcessTransID, afterProcessTransComID, afterProcessCurrentStatus, resultID, resultText)
+        canUseThisFunction = ChangeOrCombineOrAssignTableProcess(clsVariable, transDetail.TransactionID, transDetail.ComputerID, transDetail.TableID, sourceTableStatus, toTableID, authorizeStaffID, operationType, New Data_POSAuthorize, afterProcessTransID, afterProcessTransComID, afterProcessTableID, resultID, resultText)
         If canUseThisFunction = False Then Return False
 
         ' transDetail is reloaded from the after-process IDs. After a change or combine the

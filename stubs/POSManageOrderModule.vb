@@ -1349,11 +1349,11 @@ Namespace POSManageOrderModule
             StandInLog.Write("POSManageOrderModule.InsertKDSRefreshDataForDisplayQueueAndSendMessage", "TransactionID=" & transactionID, "ComputerID=" & computerID)
         End Sub
 
-        Public Function GetTransactionOrderAndProcessList(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal isClosed As Boolean,
+        Public Function GetTransactionOrderAndProcessList(ByVal transactionID As Integer, ByVal computerID As Integer, ByVal isInFrontTable As Boolean,
                                                           ByVal tableID As Integer, ByVal isListAllProcessDataInThisTable As Boolean,
                                                           ByRef orderAndProcessList As List(Of POSTypeClass.Data_OrderAndProcessDetail)) As Boolean
             ' The callers pass True when the bill is still in the front tables (see GetLastTransactionFromTableID).
-            Dim suffix As String = If(isClosed, "Front", "")
+            Dim suffix As String = If(isInFrontTable, "Front", "")
             Dim sql As String = "Select od.ProductID, od.Amount, od.SeatID, IfNull(op.ProcessStatus, 0) As ProcessStatus From OrderDetail" & suffix & " od " &
                 "Left Join OrderProcessDetailFront op On op.TransactionID = od.TransactionID AND op.ComputerID = od.ComputerID AND op.OrderDetailID = od.OrderDetailID " &
                 "Where (od.TransactionID = @p0 AND od.ComputerID = @p1) OR (@p2 = 1 AND op.TableID = @p3) Order By od.OrderDetailID"
