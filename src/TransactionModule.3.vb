@@ -97,7 +97,6 @@ Partial Module TransactionModule
             ' The drawer opens before FinalizeTransaction runs. A later failure in this
             ' function does not close or undo it.
             If hasOpenDrawer = True And fromWebService = False Then
-                'edit 12/3/56 fix issue 60412
                 If FrontUtil.clsUtilData.POSSaveToLogFile = True Then
                     FrontUtil.clsUtilData.WriteDataToLogFile("Open Cash Drawer", "")
                 End If
