@@ -46,7 +46,7 @@ Namespace POSInventoryAtFront
 
     End Class
 
-    ''' <summary>Imported by src/POSTransactionSQL.9.vb; nothing of it is called.</summary>
+    ''' <summary>Imported by src/POSTransactionSQL.HoldOrderAndDelivery.vb; nothing of it is called.</summary>
     Public Class clsInventoryAtFront
     End Class
 

@@ -61,7 +61,7 @@ Namespace POSMySQL.POSControl
 
     End Class
 
-    ' Status and kind numbers written into SQL by POSTransactionSQL.11.vb, which imports only
+    ' Status and kind numbers written into SQL by POSTransactionSQL.MiscInformation.vb, which imports only
     ' this namespace. Values inferred from the literal numbers the rest of src/ uses for the
     ' same columns (noted on each).
 
@@ -77,7 +77,7 @@ Namespace POSMySQL.POSControl
         Paid = 2
         ''' <summary>11: the other status of paid transactions with a receipt.</summary>
         PaidFromTBS = 11
-        ''' <summary>99: the status end of day gives to the transactions it closes (POSTransactionSQL.8.vb).</summary>
+        ''' <summary>99: the status end of day gives to the transactions it closes (POSTransactionSQL.OrderTransactionFront.vb).</summary>
         EndOfDayClosed = 99
     End Enum
 

@@ -210,7 +210,7 @@ Namespace POSReprintAndVoidModule
     Public Class POSReprintVoidFunction
     End Class
 
-    ''' <summary>Imported by src/POSMainManageTransaction.2.vb; nothing of it is called.</summary>
+    ''' <summary>Imported by src/POSMainManageTransaction.FastFoodAndDelivery.vb; nothing of it is called.</summary>
     Public Class POSReprintAndVoidTransactionModule
     End Class
 

@@ -267,7 +267,7 @@ Namespace POSSessionModule
 
     End Class
 
-    ''' <summary>Imported by src/TransactionModule.10.vb; nothing of it is called.</summary>
+    ''' <summary>Imported by src/TransactionModule.RefreshAndNewTransaction.vb; nothing of it is called.</summary>
     Public Class FrontSessionModule
     End Class
 

@@ -165,7 +165,7 @@ Namespace POSTypeClass
         Product_Set_Mix_And_Match = 3
     End Enum
 
-    ' 0 (the default) is none of these; 5 is the company whose orders get GP figures (TransactionModule.8.vb
+    ' 0 (the default) is none of these; 5 is the company whose orders get GP figures (TransactionModule.SessionAndEndDay.vb
     ' recalculates missing GP when POSMainSystemCompany = 5, FinalizeBill calculates them for GP).
     Public Enum MainSystemForCompany
         TORREVIK = 1
@@ -398,7 +398,7 @@ Namespace POSTypeClass
     End Class
 
     ''' <summary>
-    ''' POSTransactionSQL.8.vb imports POSTypeClass.POSType; as a module its enums are also reached by
+    ''' POSTransactionSQL.OrderTransactionFront.vb imports POSTypeClass.POSType; as a module its enums are also reached by
     ''' files that import only POSTypeClass (MoveOrderModule, POSMainManageTransaction).
     ''' </summary>
     Public Module POSType
@@ -429,7 +429,7 @@ Namespace POSTypeClass
         End Enum
     End Module
 
-    ''' <summary>Constants imported by POSMainManageTransaction.2.vb.</summary>
+    ''' <summary>Constants imported by POSMainManageTransaction.FastFoodAndDelivery.vb.</summary>
     Public Module POSTypeConstants
         Public Enum Enum_ProcessStatus
             ' Transaction status written when a sale is voided before transfer (5 and 8 are the
@@ -1489,7 +1489,7 @@ Namespace POSTypeClass
 End Namespace
 
 Namespace POSTypeClass.Common
-    ''' <summary>Imported by POSMainManageTransaction.3.vb.</summary>
+    ''' <summary>Imported by POSMainManageTransaction.TableMoveAndList.vb.</summary>
     Public Module CommonTranslate
         Public Enum AuthorizeType
             MoveOrder = 0
