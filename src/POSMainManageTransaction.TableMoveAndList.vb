@@ -316,6 +316,7 @@ Partial Public Class POSMainManageTransaction
             moveOrderHaveBeenPrintBill = POSTransactionSQL.GetNoPrintBillDetailInOrderTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, afterProcessTransID, afterProcessTransComID, True) > 0
             If moveOrderHaveBeenPrintBill = True Then
                 resultText = FrontUtil.POSLanguageFunction.GetLanguageText(1, 18, "ไม่สามารถให้รวมรายการทั้งสองได้เพราะรายการที่เลือกได้มีการพิมพ์ใบเสร็จให้ลูกค้าแล้ว")
+                Call POSTransactionSQL.UpdateTransactionCurrentAccessComputer(clsVariable.POSDBUtil, clsVariable.POSConn, toTransID, toTransComID, 0)                        'unLock transaction
                 Return False
             End If
 
@@ -332,6 +333,7 @@ Partial Public Class POSMainManageTransaction
             resultText = "Error When Combine Transaction. For TransactionID = " & fromTransID & ", ComputerID = " & fromTransComID & vbLf & ex.ToString
 
             Call POSDBSQLFront.POSUtilSQL.InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, resultText)
+            Call POSTransactionSQL.UpdateTransactionCurrentAccessComputer(clsVariable.POSDBUtil, clsVariable.POSConn, toTransID, toTransComID, 0)                        'unLock transaction
             Return False
 
         End Try
@@ -429,7 +431,7 @@ Partial Public Class POSMainManageTransaction
         ' unchanged.
         Dim canUseThisFunction As Boolean, authorizeStaffID As Integer, sourceTableStatus As TableStatus
         Dim operationType As ManageTableModule.MoveOrMergeTableType
-        Dim afterProcessTransID As Integer, afterProcessTransComID As Integer, afterProcessCurrentStatus As Integer
+        Dim afterProcessTransID As Integer, afterProcessTransComID As Integer, afterProcessTableID As Integer
 
         If isChangeTable = True Then
             canUseThisFunction = TransactionModule.CanUseThisFunction(clsVariable, transDetail, ManageOrderOperation.ChangeTable, authorizeStaffID, resultText)
@@ -447,8 +449,7 @@ Partial Public Class POSMainManageTransaction
         ' sees the table's current state.
         sourceTableStatus = POSTransactionSQL.GetTableStatus(clsVariable.POSDBUtil, clsVariable.POSConn, transDetail.TableID, FrontUtil.clsUtilData.POSShopID)
 
-        ' This call uses the overload that also returns the after-process status.
-        canUseThisFunction = ChangeOrCombineOrAssignTableProcess(clsVariable, transDetail.TransactionID, transDetail.ComputerID, transDetail.TableID, sourceTableStatus, toTableID, authorizeStaffID, operationType, New Data_POSAuthorize, afterProcessTransID, afterProcessTransComID, resultID, afterProcessCurrentStatus, resultText)
+        canUseThisFunction = ChangeOrCombineOrAssignTableProcess(clsVariable, transDetail.TransactionID, transDetail.ComputerID, transDetail.TableID, sourceTableStatus, toTableID, authorizeStaffID, operationType, New Data_POSAuthorize, afterProcessTransID, afterProcessTransComID, afterProcessTableID, resultID, resultText)
         If canUseThisFunction = False Then Return False
 
         ' transDetail is reloaded from the after-process IDs. After a change or combine the
