@@ -205,8 +205,8 @@ Module ManageTransactionForWebServiceModule
 
         ' Products missing from dtProductData are skipped without an error, because
         ' CheckValidProductInAddOrderFromCodeList rejects them beforehand. The first
-        ' AddNewProductProcess failure stops the loop, and items added before it stay in
-        ' transDetail.
+        ' AddNewProductProcess or AddCommentToOrder failure stops the loop, and items added
+        ' before it stay in transDetail.
         For i As Integer = 0 To addOrderList.Count - 1
             Dim objAddProduct As POSTypeClass.Data_AddProductCodeToTransaction = addOrderList.Item(i)
             Dim row() As DataRow = dtProductData.Select("ProductCode = '" & pRoMiSeUtil.pRoMiSeUtil.ReplaceSuitableStringForSQL(objAddProduct.szProductCode) & "'")
@@ -250,7 +250,9 @@ Module ManageTransactionForWebServiceModule
                             End Select
 
                             If isValidProductForAddComment Then
-                                clsVariable.clsManageOrder.AddCommentToOrder(objOrder, addCommentList(i), "", transDetail, resultText)
+                                If clsVariable.clsManageOrder.AddCommentToOrder(objOrder, addCommentList(i), "", transDetail, resultText) = False Then
+                                    Return False
+                                End If
                                 Exit For
                             End If
                         End If

@@ -221,7 +221,7 @@ Partial Module TransactionModule
             End If
         End If
         ' The KDS insert runs in its own serializable transaction. On failure it is rolled back
-        ' with no message, and export still runs.
+        ' and written to the error table, and export still runs.
         If clsUtilData.POSHasKDSSystem = True Then
             Dim sqlTrans As MySqlTransaction = clsVariable.POSConn.BeginTransaction(IsolationLevel.Serializable)
             Try
@@ -230,6 +230,7 @@ Partial Module TransactionModule
                 sqlTrans.Commit()
             Catch ex As Exception
                 sqlTrans.Rollback()
+                POSDBSQLFront.POSUtilSQL.InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, "Error When Insert KDS Detail (TransactionID = " & transDetail.TransactionID & ", ComputerID = " & transDetail.ComputerID & ") : " & ex.ToString)
             End Try
         End If
 

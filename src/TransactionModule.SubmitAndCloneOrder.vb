@@ -683,6 +683,7 @@ Partial Module TransactionModule
 
         Dim bResult As Boolean
         bResult = POSPickTransSyncData.POSPickTransactionSyncData.SyncData_PickTransactionToSecondDB_OnlyNewTransaction(clsVariable.POSConn, conn2, clsUtilData.POSShopID, resultText)
+        conn2.Close()
 
         If bResult = False Then
             sFullDBAddress = "Send Transaction To Second DB Failed : " & resultText

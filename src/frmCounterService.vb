@@ -214,7 +214,7 @@ Friend Class frmCounterService
                    currentInvoiceDetail.InvoiceID, currentInvoiceDetail.InvoiceProductLevelID,
                    transDetail.TransactionID, transDetail.ComputerID, clsUtilData.POSCurrentSessionID, clsUtilData.POSComputerID, pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(clsUtilData.POSCurrentDate),
                    currentInvoiceDetail.InvoiceNo, currentInvoiceDetail.CustomerName, currentInvoiceDetail.BusinessPlace, currentInvoiceDetail.TaxID, currentInvoiceDetail.ContactEMail, currentInvoiceDetail.ContactTelephone,
-           pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(currentInvoiceDetail.InvoiceDate), currentInvoiceDetail.NetPrice, clsPaidStaff.iPaidStaffID, InvoicePayDateForMySQL)
+           pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(currentInvoiceDetail.InvoiceDate), currentInvoiceDetail.NetPrice, clsUtilData.POSStaffData.iStaffID, InvoicePayDateForMySQL)
 
             Dim iOrder As GARLARIA_InvoiceOrderDetail
             For Each iOrder In currentInvoiceDetail.InvoiceOrderList

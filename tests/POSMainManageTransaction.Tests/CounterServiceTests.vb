@@ -69,7 +69,7 @@ Public Class CounterServiceTests
         Assert.Equal({"20:150.0000"}, db.Query("Select Concat(PayTypeID, ':', PayPrice) From PayDetail").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
         Dim invoice As DataRow = db.Query("Select * From GARLARIA_CounterService_InvoiceDetail").Rows(0)
         Assert.Equal({"INV-7", "Malee", "0105"}, {invoice("InvoiceNo"), invoice("CustomerName"), invoice("TaxID")})
-        Assert.Equal({CInt(bill("TransactionID")), 150}, {CInt(invoice("TransactionID")), CInt(invoice("NetPrice"))})
+        Assert.Equal({CInt(bill("TransactionID")), 150, FrontDatabase.StaffID}, {CInt(invoice("TransactionID")), CInt(invoice("NetPrice")), CInt(invoice("PaidStaffID"))})
         Assert.Equal(New Date(2026, 12, 1), CDate(invoice("InvoiceDate")))
         Assert.Equal({"1:Water:100.0000", "2:Power:50.0000"}, db.Query("Select Concat(OrderID, ':', ServiceType, ':', TotalPrice) From GARLARIA_CounterService_InvoiceOrderDetail Order By OrderID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
     End Sub

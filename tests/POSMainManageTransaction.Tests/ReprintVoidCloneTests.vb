@@ -78,6 +78,23 @@ Public Class ReprintVoidCloneTests
     End Sub
 
     <Fact>
+    Public Sub VoidTransaction_ClosesItsConnectionToTheSecondDatabaseAfterSendingSales()
+        ' Receipt account type 4 sends the unsent pick sales to the second database of program property 30 ("host|database").
+        AddReceipt(100, 2, 0)
+        db.Execute("Insert Into PickTransactionDetail(AlreadySyncData, ProductLevelID, SaleDate) Values(0, @p0, @p1)", FrontDatabase.ShopID, clsUtilData.POSCurrentDate)
+        db.Execute("Insert Into ProgramProperty(PropertyID, PropertyValue, PropertyTextValue) Values(30, 0, @p0)", db.Conn.DataSource & "|information_schema")
+        db.LoadFrontState()
+        clsUtilData.POS2ReceiptAccountType = ReceiptAccountType._4_SEND_SALE_TO_2ND_DB
+        Dim resultText As String = ""
+
+        Assert.True(Answering(Function() db.NewManager().VoidTransaction(resultText), PickReceipt(0)), resultText)
+
+        Assert.Contains(standInLog.Lines(), Function(l) l.Contains("SyncData_PickTransactionToSecondDB_OnlyNewTransaction") AndAlso l.Contains("/information_schema"))
+        MySqlConnection.ClearAllPools()
+        Assert.Equal(0L, CLng(db.Query("Select Count(*) From information_schema.PROCESSLIST Where DB = 'information_schema'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub VoidTransaction_RefusesAnUnpaidBill()
         ' A bill cleared before payment (status 8, no receipt).
         AddReceipt(100, 8, 0, receiptID:=0)
@@ -346,6 +363,7 @@ Public Class ReprintVoidCloneTests
     Public Sub Dispose() Implements IDisposable.Dispose
         standInLog.Dispose()
         clsUtilData.POSCloneTransactionType = CloneTransactionType.Copy
+        clsUtilData.POS2ReceiptAccountType = Nothing
         db.Dispose()
     End Sub
 End Class
